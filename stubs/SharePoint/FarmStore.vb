@@ -1,0 +1,55 @@
+' Stand-in for the SharePoint farm's configuration and content databases:
+' the farm file (plain XML) that the stand-in object model reads and writes.
+Imports System.IO
+Imports System.Xml.Linq
+
+Namespace Microsoft.SharePoint.Stub
+
+    Public Module FarmStore
+
+        Private ReadOnly SyncRoot As New Object
+        Private MDoc As XDocument
+        Private MChanged As Boolean
+
+        ' ARKSP_FARM if set, else SampleFarm\farm.xml beside the program.
+        Public ReadOnly Property FilePath As String
+            Get
+                Dim p As String = Environment.GetEnvironmentVariable("ARKSP_FARM")
+                If String.IsNullOrEmpty(p) Then p = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SampleFarm", "farm.xml")
+                Return Path.GetFullPath(p)
+            End Get
+        End Property
+
+        ' The <Farm> element, loaded once on first use.
+        Public ReadOnly Property Root As XElement
+            Get
+                SyncLock SyncRoot
+                    If MDoc Is Nothing Then
+                        Dim d As XDocument = XDocument.Load(FilePath)
+                        AddHandler d.Changed, Sub(s, e) MChanged = True
+                        MDoc = d
+                    End If
+                    Return MDoc.Root
+                End SyncLock
+            End Get
+        End Property
+
+        ' Folder "content" beside the farm file: files written through the object model.
+        Public Function ContentFolder() As String
+            Dim f As String = Path.Combine(Path.GetDirectoryName(FilePath), "content")
+            If Not Directory.Exists(f) Then Directory.CreateDirectory(f)
+            Return f
+        End Function
+
+        ' Writes the farm file back if the model changed it.
+        Public Sub Save()
+            SyncLock SyncRoot
+                If MDoc Is Nothing OrElse Not MChanged Then Exit Sub
+                MDoc.Save(FilePath)
+                MChanged = False
+            End SyncLock
+        End Sub
+
+    End Module
+
+End Namespace
