@@ -1,0 +1,15 @@
+#!/usr/bin/env bash
+# Builds the whole suite into out/ and runs the tests with xunit's console runner under Mono and Xvfb.
+set -uo pipefail
+cd "$(dirname "$0")"
+dotnet build ARKSP.slnx -nologo -v q -clp:ErrorsOnly || exit 1
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+cd out
+MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" Tests.dll -noshadow -parallel none -xml ../TestResults.xml | tee ../TestResults.txt
+rc=${PIPESTATUS[0]}
+python3 - <<'PY'
+import xml.etree.ElementTree as E
+a = E.parse('../TestResults.xml').getroot().find('assembly')
+print(f"{int(a.get('passed'))} passed, {int(a.get('failed')) + int(a.get('errors', 0))} failed")
+PY
+exit $rc
