@@ -1,6 +1,6 @@
 Imports VB = Microsoft.VisualBasic
 Imports System.IO
-Imports PELMEDORSupport
+Imports ARKSPSupport
 Partial Public Class frmSchedule
     Inherits System.Windows.Forms.Form
 
@@ -52,8 +52,8 @@ Partial Public Class frmSchedule
         ' Until the path is reset after "-Schedule End-", errors go to this run's folder.
         MObjGlobal.SetLogPath(LStrDataDir & "\PRTErrorLog.txt")
         'Initialize Data File path, Database path
-        LStrDataFile = LStrDataDir & "\" & "PELMEDOR_Data.mdb"
-        LStrGlobalDb = LStrAppDir & "PELMEDOR_Global.mdb"
+        LStrDataFile = LStrDataDir & "\" & "ARKSP_Data.mdb"
+        LStrGlobalDb = LStrAppDir & "ARKSP_Global.mdb"
         'Check
         If Not System.IO.File.Exists(LStrGlobalDb) Then
             MObjGlobal.Log_Error("Schedule exited due to Schedule Database does not exists.")

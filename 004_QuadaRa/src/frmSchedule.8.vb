@@ -65,7 +65,7 @@ Partial Public Class frmSchedule
                         ' area. Because Or does not short-circuit, IsPortal and IsArea both run
                         ' every time.
                         If GBlnIsWss = False Then
-                            If PELMEDORSupport.clsInfo.IsPortal(MStrUrl) Or PELMEDORSupport.clsInfo.IsArea(MObjGlobal, MStrUrl) Then
+                            If ARKSPSupport.clsInfo.IsPortal(MStrUrl) Or ARKSPSupport.clsInfo.IsArea(MObjGlobal, MStrUrl) Then
                                 Return "Select [Web URL]" & IIf(VB.InStr(AStrCols, "[Path]") > 0, ", [Path]", "") & IIf(VB.InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & ", [Site Group]" & IIf(VB.InStr(AStrCols, "[Site Group Description]") > 0, ", [Site Group Description]", "") & IIf(VB.InStr(AStrCols, "[Rights]") > 0, ", [Rights]", "") & IIf(VB.InStr(AStrCols, "[Members]") > 0, ", [Members]", "") & " From " & MStrTableName & " " & SubQuery(CInt(AStrConnectionType))
                             Else
                                 Return "Select [Web URL]" & IIf(VB.InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & ", [Site Group]" & IIf(VB.InStr(AStrCols, "[Site Group Description]") > 0, ", [Site Group Description]", "") & IIf(VB.InStr(AStrCols, "[Rights]") > 0, ", [Rights]", "") & IIf(VB.InStr(AStrCols, "[Members]") > 0, ", [Members]", "") & " From " & MStrTableName & " " & SubQuery(CInt(AStrConnectionType))
@@ -75,7 +75,7 @@ Partial Public Class frmSchedule
                         End If
                     Case "Site Group"
                         If GBlnIsWss = False Then
-                            If PELMEDORSupport.clsInfo.IsPortal(MStrUrl) Or PELMEDORSupport.clsInfo.IsArea(MObjGlobal, MStrUrl) Then
+                            If ARKSPSupport.clsInfo.IsPortal(MStrUrl) Or ARKSPSupport.clsInfo.IsArea(MObjGlobal, MStrUrl) Then
                                 ' Grouped by site group, the group's own columns come first. [Web
                                 ' URL] is always selected after them, and [Path] and [Web Title]
                                 ' follow it.
@@ -91,7 +91,7 @@ Partial Public Class frmSchedule
                 Select Case AStrGroupBy
                     Case "Web URL"
                         If GBlnIsWss = False Then
-                            If PELMEDORSupport.clsInfo.IsPortal(MStrUrl) Or PELMEDORSupport.clsInfo.IsArea(MObjGlobal, MStrUrl) Then
+                            If ARKSPSupport.clsInfo.IsPortal(MStrUrl) Or ARKSPSupport.clsInfo.IsArea(MObjGlobal, MStrUrl) Then
                                 ' [Permissions] and [Path] exist only in this portal or area
                                 ' branch. The other two branches leave them out even if AStrCols
                                 ' names them.
@@ -104,7 +104,7 @@ Partial Public Class frmSchedule
                         End If
                     Case "User Name"
                         If GBlnIsWss = False Then
-                            If PELMEDORSupport.clsInfo.IsPortal(MStrUrl) Or PELMEDORSupport.clsInfo.IsArea(MObjGlobal, MStrUrl) Then
+                            If ARKSPSupport.clsInfo.IsPortal(MStrUrl) Or ARKSPSupport.clsInfo.IsArea(MObjGlobal, MStrUrl) Then
                                 ' In this grouping [User Name] leads and [Web URL] is always
                                 ' selected after the name and e-mail columns.
                                 Return "Select [User Name]" & IIf(VB.InStr(AStrCols, "[Display Name]") > 0, ", [Display Name]", "") & IIf(VB.InStr(AStrCols, "[E-mail]") > 0, ", [E-mail]", "") & ", [Web URL]" & IIf(VB.InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & IIf(VB.InStr(AStrCols, "[Path]") > 0, ", [Path]", "") & IIf(VB.InStr(AStrCols, "[Member Of]") > 0, ", [Member Of]", "") & IIf(VB.InStr(AStrCols, "[Permissions]") > 0, ", [Permissions]", "") & " From " & MStrTableName & " " & SubQuery(CInt(AStrConnectionType))

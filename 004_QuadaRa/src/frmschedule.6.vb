@@ -1,4 +1,4 @@
-Imports PELMEDORSupport
+Imports ARKSPSupport
 
 Partial Public Class frmSchedule
     Inherits System.Windows.Forms.Form

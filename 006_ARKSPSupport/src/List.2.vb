@@ -25,7 +25,6 @@ Partial Public Class List
 #Region "Module Constants for Logging"
 #End Region
 
-    Private Property processStatusUpdater As Pelvera.SharePoint.Browsing.SPProcessStatusUpdater
 
 
 #Region "List Summary Report"

@@ -10,7 +10,6 @@ Partial Public Class List
 
 
 
-    Private Property processStatusUpdater As SPProcessStatusUpdater
 
     Private Sub EnumerateListsForFileTypesReport(ByVal web As SPWeb, ByVal listcollection As SPListCollection, ByVal processCount As Integer, ByRef processIndex As Integer)
         On Error GoTo PROC_ERR

@@ -10,7 +10,6 @@ Imports Microsoft.SharePoint.Administration
 
 Partial Public Class List
 
-    Private Property processStatusUpdater() As SPProcessStatusUpdater
 
     Private Sub CollectListUnusedReport(ByVal web As SPWeb, ByVal list As SPList, ByVal processCount As Integer, ByRef processIndex As Integer)
         On Error GoTo Err_Renamed

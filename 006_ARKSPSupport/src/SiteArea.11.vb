@@ -10,7 +10,6 @@ Imports JalreNo.Logger.clsLogger
 
 Partial Public Class SiteArea
     Private MObj_Cn As Object
-    Private Property processStatusUpdater As Pelvera.SharePoint.Browsing.SPProcessStatusUpdater
 
 #Region "File Usage Methods"
     Private Sub LoadFileUsage(ByVal a_web As SPWeb, ByVal processCount As Integer, ByRef processIndex As Integer)

@@ -10,29 +10,6 @@ Imports ARKSPSupport.modFunctions
 Imports ARKSPSupport.FENNODEXUtility
 
 Partial Public Class SiteArea
-    Public PObj_Status As Object
-
-#Region "Private Data Members"
-    Private Const Name As String = "Support.clsSiteArea"
-    Private MStr_DBPath As String
-    Private MObj_Global As JalreNo.clsGlobal
-    Private MBlnScheduleReportType As Boolean
-    Private MObj_Rs As Object
-    Private MStr_TabName As String
-    Private MStr_TableName As String
-    Private MB_IsVS As Boolean
-    Private MB_IsConnected As Boolean
-    Private MBln_IsArea As Boolean
-    Private MStr_Url As String
-    Private MObj_Site As Object
-    Private MObj_Area As Object
-    Private GStr_InvalidWebs As String
-    Private GStr_ConfigDBError As String
-#End Region
-#Region "Private Enumeration"
-    Private processCancelRequest As Boolean
-    Private WithEvents processStatusUpdater As SPProcessStatusUpdater
-#End Region
 #Region "Read Data from the Share point and store it in the database"
     ''' <summary>
     ''' Writes rows for one web according to MStr_TabName, then walks its child webs. Portal areas

@@ -1,3 +1,4 @@
+Imports ARKSPSupport.clsInfo
 Imports Pelvera.SharePoint.Browsing
 Imports System.Xml
 Public Class VirtualServer
