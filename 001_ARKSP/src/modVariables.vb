@@ -109,4 +109,10 @@ Module modVariables
     Public Const GStrInvalidTaskNameChars = "/\|<>&*?:.""" 'Invalid Task Char
     Public Const GStrInvalidCharsForMDBFormat = "/\|<>*?:;""" 'Invalid char for MDB format 
 
+    ' Tree images of the task wizard's report tree: 16 not picked, 17 picked.
+    Public Enum eImageIndices
+        eHidden = 16
+        eAppear = 17
+    End Enum
+
 End Module

@@ -24,10 +24,10 @@ Module modStartup
 
         ' Keeps the trailing backslash, so file names are appended directly.
         GStrAPPPath = Mid(StrCmdLineParam(0), 1, InStrRev(StrCmdLineParam(0), "\"))
-        GStrSchedulePath = GStrAPPPath & "PELMEDOR_Global.mdb"
+        GStrSchedulePath = GStrAPPPath & "ARKSP_Global.mdb"
 
-        If System.IO.File.Exists(GStrAPPPath & "PELMEDOR_Data.mdb") = True Then
-            System.IO.File.Delete(GStrAPPPath & "PELMEDOR_Data.mdb")
+        If System.IO.File.Exists(GStrAPPPath & "ARKSP_Data.mdb") = True Then
+            System.IO.File.Delete(GStrAPPPath & "ARKSP_Data.mdb")
         End If
         ' Without the schedule database, folders and tasks are left in place.
         If System.IO.File.Exists(GStrSchedulePath) = False Then Exit Sub
@@ -35,8 +35,8 @@ Module modStartup
         ClearDirectories()
         CheckTasks()
 
-        If System.IO.File.Exists(GStrAPPPath & "PELMEDOR_Global.mdb") = True Then
-            System.IO.File.Delete(GStrAPPPath & "PELMEDOR_Global.mdb")
+        If System.IO.File.Exists(GStrAPPPath & "ARKSP_Global.mdb") = True Then
+            System.IO.File.Delete(GStrAPPPath & "ARKSP_Global.mdb")
         End If
 
 Err_Main:
