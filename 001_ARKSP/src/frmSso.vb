@@ -33,8 +33,8 @@ Partial Public Class frmSso
     End Sub
 
     Private Sub frmSso_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
-        ShowPanel(False)
-        EnableToolbars(False, , blnCanFilter, blnFiltered)
+        ShowPanel(False, False)
+        EnableToolbars(False, 0, blnCanFilter, blnFiltered)
     End Sub
 
     Private Sub PortalTab_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PortalTab.SelectedIndexChanged
