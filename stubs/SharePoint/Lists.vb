@@ -1,0 +1,1021 @@
+' Stand-in for the SharePoint list object model (lists, items, queries, fields, views, list and
+' web templates), serving the farm file of FarmStore.
+Imports System.Globalization
+Imports Microsoft.SharePoint.Stub
+Imports Microsoft.SharePoint.Stub.FarmXml
+
+Namespace Microsoft.SharePoint
+
+    Public Enum SPBaseType
+        UnspecifiedBaseType = -1
+        GenericList = 0
+        DocumentLibrary = 1
+        Unused = 2
+        DiscussionBoard = 3
+        Survey = 4
+        Issue = 5
+    End Enum
+
+    Public Enum SPListTemplateType
+        InvalidType = -1
+        GenericList = 100
+        DocumentLibrary = 101
+        Survey = 102
+        Links = 103
+        Announcements = 104
+        Contacts = 105
+        Events = 106
+        Tasks = 107
+        DiscussionBoard = 108
+        PictureLibrary = 109
+        DataSources = 110
+        WebTemplateCatalog = 111
+        UserInformation = 112
+        WebPartCatalog = 113
+        ListTemplateCatalog = 114
+        XMLForm = 115
+        CustomGrid = 120
+        IssueTracking = 1100
+    End Enum
+
+    Public Enum SPFieldType
+        Invalid = 0
+        [Integer] = 1
+        Text = 2
+        Note = 3
+        DateTime = 4
+        Counter = 5
+        Choice = 6
+        Lookup = 7
+        [Boolean] = 8
+        Number = 9
+        Currency = 10
+        URL = 11
+        Computed = 12
+        Threading = 13
+        Guid = 14
+        MultiChoice = 15
+        GridChoice = 16
+        Calculated = 17
+        File = 18
+        Attachments = 19
+        User = 20
+        Recurrence = 21
+        CrossProjectLink = 22
+        ModStat = 23
+        [Error] = 24
+    End Enum
+
+    Public Class SPListCollection
+        Implements IEnumerable
+
+        Private ReadOnly MWeb As SPWeb
+        Private ReadOnly MItems As List(Of SPList)
+
+        Friend Sub New(ByVal web As SPWeb, ByVal items As List(Of SPList))
+            MWeb = web
+            MItems = items
+            For Each l As SPList In items
+                l.Owner = Me
+            Next
+        End Sub
+
+        Public Property IncludeRootFolder As Boolean
+
+        Public ReadOnly Property Web As SPWeb
+            Get
+                Return MWeb
+            End Get
+        End Property
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return MItems.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As SPList
+            Get
+                Return MItems(index)
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal strListName As String) As SPList
+            Get
+                For Each l As SPList In MItems
+                    If String.Equals(l.Title, strListName, StringComparison.OrdinalIgnoreCase) Then Return l
+                Next
+                Throw New ArgumentException("Value does not fall within the expected range.")
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal uniqueID As Guid) As SPList
+            Get
+                For Each l As SPList In MItems
+                    If l.ID = uniqueID Then Return l
+                Next
+                Throw New SPException("List does not exist.")
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return MItems.GetEnumerator()
+        End Function
+    End Class
+
+    Public Class SPList
+        Friend ReadOnly E As XElement
+        Friend ReadOnly MWeb As SPWeb
+        Friend Owner As SPListCollection
+
+        Friend Sub New(ByVal web As SPWeb, ByVal e As XElement)
+            MWeb = web
+            Me.E = e
+        End Sub
+
+        Friend Shared Function Create(ByVal web As SPWeb, ByVal e As XElement) As SPList
+            Select Case AttrInt(e, "Template", 100)
+                Case 109 : Return New SPPictureLibrary(web, e)
+                Case 1100 : Return New SPIssueList(web, e)
+                Case Else
+                    If BaseTypeOf(AttrInt(e, "Template", 100)) = SPBaseType.DocumentLibrary Then Return New SPDocumentLibrary(web, e)
+                    Return New SPList(web, e)
+            End Select
+        End Function
+
+        Friend Shared Function BaseTypeOf(ByVal template As Integer) As SPBaseType
+            Select Case template
+                Case 101, 109, 110, 111, 113, 114, 115 : Return SPBaseType.DocumentLibrary
+                Case 102 : Return SPBaseType.Survey
+                Case 108 : Return SPBaseType.DiscussionBoard
+                Case 1100 : Return SPBaseType.Issue
+                Case Else
+                    ' Custom templates name their base type in the farm's template list.
+                    For Each t As XElement In FarmStore.Root.Elements("ListTemplate")
+                        If AttrInt(t, "Type") = template AndAlso Attr(t, "BaseType") <> "" Then Return CType([Enum].Parse(GetType(SPBaseType), Attr(t, "BaseType"), True), SPBaseType)
+                    Next
+                    Return SPBaseType.GenericList
+            End Select
+        End Function
+
+        Public ReadOnly Property ID As Guid
+            Get
+                Return AttrGuid(E, "ID")
+            End Get
+        End Property
+
+        Public Property Title As String
+            Get
+                Return Attr(E, "Title")
+            End Get
+            Set(ByVal value As String)
+                E.SetAttributeValue("Title", value)
+            End Set
+        End Property
+
+        Public ReadOnly Property Description As String
+            Get
+                Return Attr(E, "Description")
+            End Get
+        End Property
+
+        Public ReadOnly Property BaseTemplate As SPListTemplateType
+            Get
+                Return CType(AttrInt(E, "Template", 100), SPListTemplateType)
+            End Get
+        End Property
+
+        Public ReadOnly Property BaseType As SPBaseType
+            Get
+                Return BaseTypeOf(AttrInt(E, "Template", 100))
+            End Get
+        End Property
+
+        Public ReadOnly Property ParentWeb As SPWeb
+            Get
+                Return MWeb
+            End Get
+        End Property
+
+        Public ReadOnly Property Lists As SPListCollection
+            Get
+                If Owner Is Nothing Then Owner = MWeb.Lists
+                Return Owner
+            End Get
+        End Property
+
+        ' Web-relative URL of the list's root folder.
+        Friend ReadOnly Property FolderUrl As String
+            Get
+                Return TrimSlashes(Attr(E, "Folder", If(BaseType = SPBaseType.DocumentLibrary, Title, "Lists/" & Title)))
+            End Get
+        End Property
+
+        Public ReadOnly Property RootFolder As SPFolder
+            Get
+                Return New SPFolder(MWeb, FolderUrl)
+            End Get
+        End Property
+
+        Public ReadOnly Property Created As DateTime
+            Get
+                Return AttrDate(E, "Created")
+            End Get
+        End Property
+
+        Public ReadOnly Property Author As SPUser
+            Get
+                Return SPUser.ById(MWeb.SiteElement, AttrInt(E, "Author", AttrInt(MWeb.SiteElement, "Owner")), MWeb)
+            End Get
+        End Property
+
+        Public ReadOnly Property LastItemModifiedDate As DateTime
+            Get
+                Dim d As DateTime = Created
+                For Each i As XElement In ItemElements()
+                    Dim m As DateTime = AttrDate(i, "Modified")
+                    If m > d Then d = m
+                Next
+                Return d
+            End Get
+        End Property
+
+        Public ReadOnly Property LastItemDeletedDate As DateTime
+            Get
+                Dim d As DateTime = AttrDate(E, "LastItemDeleted")
+                If d = DateTime.MinValue Then Return Created
+                Return d
+            End Get
+        End Property
+
+        Public ReadOnly Property DefaultViewUrl As String
+            Get
+                Dim v As SPView = Views.DefaultView
+                Return MWeb.ServerRelativeUrl.TrimEnd("/"c) & "/" & If(v Is Nothing, FolderUrl & "/AllItems.aspx", v.Url)
+            End Get
+        End Property
+
+        Public ReadOnly Property EnableVersioning As Boolean
+            Get
+                Return AttrBool(E, "EnableVersioning")
+            End Get
+        End Property
+
+        Public ReadOnly Property EnableAttachments As Boolean
+            Get
+                Return AttrBool(E, "EnableAttachments", BaseType <> SPBaseType.DocumentLibrary)
+            End Get
+        End Property
+
+        Public ReadOnly Property EnableModeration As Boolean
+            Get
+                Return AttrBool(E, "EnableModeration")
+            End Get
+        End Property
+
+        Public ReadOnly Property OnQuickLaunch As Boolean
+            Get
+                Return AttrBool(E, "OnQuickLaunch")
+            End Get
+        End Property
+
+        Public ReadOnly Property Hidden As Boolean
+            Get
+                Return AttrBool(E, "Hidden")
+            End Get
+        End Property
+
+        Public ReadOnly Property ReadSecurity As Integer
+            Get
+                Return AttrInt(E, "ReadSecurity", 1)
+            End Get
+        End Property
+
+        Public ReadOnly Property WriteSecurity As Integer
+            Get
+                Return AttrInt(E, "WriteSecurity", 1)
+            End Get
+        End Property
+
+        Public ReadOnly Property AllowMultiResponses As Boolean
+            Get
+                Return AttrBool(E, "AllowMultiResponses")
+            End Get
+        End Property
+
+        Public ReadOnly Property ShowUser As Boolean
+            Get
+                Return AttrBool(E, "ShowUser", True)
+            End Get
+        End Property
+
+        Public ReadOnly Property Permissions As SPPermissionCollection
+            Get
+                If E.Elements("Permission").Any() OrElse Attr(E, "InheritPermissions") = "false" Then
+                    Return New SPPermissionCollection(MWeb, E, False)
+                End If
+                Return New SPPermissionCollection(MWeb, MWeb.SecurityWeb, True)
+            End Get
+        End Property
+
+        Public ReadOnly Property Fields As SPFieldCollection
+            Get
+                Return New SPFieldCollection(Me, FieldDefs.For(Me))
+            End Get
+        End Property
+
+        Public ReadOnly Property Views As SPViewCollection
+            Get
+                Dim vs As List(Of SPView) = E.Elements("View").Select(Function(v) New SPView(Me, v)).ToList()
+                If vs.Count = 0 Then
+                    Dim page As String = If(BaseType = SPBaseType.DocumentLibrary, "Forms/AllItems.aspx", "AllItems.aspx")
+                    vs.Add(New SPView(Me, New XElement("View", New XAttribute("Title", If(BaseType = SPBaseType.DocumentLibrary, "All Documents", "All Items")), New XAttribute("Default", "true"), New XAttribute("Page", page))))
+                End If
+                Return New SPViewCollection(vs)
+            End Get
+        End Property
+
+        ' Items are <Item> (lists) and <File> (libraries) elements at any folder depth.
+        Friend Function ItemElements(Optional ByVal recursive As Boolean = True) As List(Of XElement)
+            If recursive Then Return E.Descendants().Where(Function(x) x.Name.LocalName = "Item" OrElse x.Name.LocalName = "File").ToList()
+            Return E.Elements().Where(Function(x) x.Name.LocalName = "Item" OrElse x.Name.LocalName = "File").ToList()
+        End Function
+
+        Public ReadOnly Property ItemCount As Integer
+            Get
+                Return ItemElements().Count
+            End Get
+        End Property
+
+        Public ReadOnly Property Items As SPListItemCollection
+            Get
+                Return New SPListItemCollection(Me, ItemElements().Select(Function(x) New SPListItem(Me, x)).ToList(), Nothing)
+            End Get
+        End Property
+
+        ' Honours Scope='Recursive' and RowLimit paging; the CAML Query text is not evaluated
+        ' (the callers pass an empty one).
+        Public Function GetItems(ByVal query As SPQuery) As SPListItemCollection
+            Dim recursive As Boolean = query.ViewAttributes IsNot Nothing AndAlso query.ViewAttributes.IndexOf("Recursive", StringComparison.OrdinalIgnoreCase) >= 0
+            Dim all As List(Of XElement) = ItemElements(recursive).OrderBy(Function(x) AttrInt(x, "ID")).ToList()
+            Dim start As Integer = 0
+            If query.ListItemCollectionPosition IsNot Nothing Then start = query.ListItemCollectionPosition.Index
+            Dim take As Integer = If(query.RowLimit = 0, all.Count, CInt(query.RowLimit))
+            Dim page As List(Of XElement) = all.Skip(start).Take(take).ToList()
+            Dim nextPos As SPListItemCollectionPosition = Nothing
+            If start + page.Count < all.Count Then nextPos = New SPListItemCollectionPosition(start + page.Count)
+            Return New SPListItemCollection(Me, page.Select(Function(x) New SPListItem(Me, x)).ToList(), nextPos)
+        End Function
+
+        Public Function GetItemById(ByVal id As Integer) As SPListItem
+            For Each x As XElement In ItemElements()
+                If AttrInt(x, "ID") = id Then Return New SPListItem(Me, x)
+            Next
+            Throw New ArgumentException("Value does not fall within the expected range.")
+        End Function
+
+        Public Overrides Function ToString() As String
+            Return Title
+        End Function
+    End Class
+
+    Public Class SPDocumentLibrary
+        Inherits SPList
+
+        Friend Sub New(ByVal web As SPWeb, ByVal e As XElement)
+            MyBase.New(web, e)
+        End Sub
+
+        Public ReadOnly Property DocumentTemplateUrl As String
+            Get
+                Return Attr(E, "DocumentTemplateUrl", FolderUrl & "/Forms/template.doc")
+            End Get
+        End Property
+    End Class
+
+    Public Class SPPictureLibrary
+        Inherits SPDocumentLibrary
+
+        Friend Sub New(ByVal web As SPWeb, ByVal e As XElement)
+            MyBase.New(web, e)
+        End Sub
+    End Class
+
+    Public Class SPIssueList
+        Inherits SPList
+
+        Friend Sub New(ByVal web As SPWeb, ByVal e As XElement)
+            MyBase.New(web, e)
+        End Sub
+
+        Public ReadOnly Property EnableAssignedToEmail As Boolean
+            Get
+                Return AttrBool(E, "EnableAssignedToEmail")
+            End Get
+        End Property
+    End Class
+
+    Public Class SPListItemCollectionPosition
+        Friend ReadOnly Index As Integer
+
+        Friend Sub New(ByVal index As Integer)
+            Me.Index = index
+        End Sub
+
+        Public ReadOnly Property PagingInfo As String
+            Get
+                Return "Paged=TRUE&p_ID=" & Index.ToString(CultureInfo.InvariantCulture)
+            End Get
+        End Property
+    End Class
+
+    Public Class SPQuery
+        Public Property Query As String = ""
+        Public Property ViewAttributes As String = ""
+        Public Property ViewFields As String = ""
+        Public Property RowLimit As UInteger
+        Public Property ListItemCollectionPosition As SPListItemCollectionPosition
+    End Class
+
+    Public Class SPListItemCollection
+        Implements IEnumerable
+
+        Private ReadOnly MList As SPList
+        Private ReadOnly MItems As List(Of SPListItem)
+        Private ReadOnly MNext As SPListItemCollectionPosition
+
+        Friend Sub New(ByVal list As SPList, ByVal items As List(Of SPListItem), ByVal nextPos As SPListItemCollectionPosition)
+            MList = list
+            MItems = items
+            MNext = nextPos
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return MItems.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As SPListItem
+            Get
+                Return MItems(index)
+            End Get
+        End Property
+
+        Public ReadOnly Property ListItemCollectionPosition As SPListItemCollectionPosition
+            Get
+                Return MNext
+            End Get
+        End Property
+
+        Public ReadOnly Property List As SPList
+            Get
+                Return MList
+            End Get
+        End Property
+
+        ' One column per field of the list (by internal name) plus the item's values.
+        Public Function GetDataTable() As DataTable
+            If MItems.Count = 0 Then Return Nothing
+            Dim dt As New DataTable(MList.Title)
+            Dim defs As List(Of FieldDef) = FieldDefs.For(MList)
+            For Each f As FieldDef In defs
+                If Not dt.Columns.Contains(f.Name) Then dt.Columns.Add(f.Name, GetType(Object))
+            Next
+            For Each it As SPListItem In MItems
+                Dim r As DataRow = dt.NewRow()
+                For Each c As DataColumn In dt.Columns
+                    Dim v As Object = it.ValueOf(c.ColumnName)
+                    r(c) = If(v Is Nothing, DBNull.Value, v)
+                Next
+                dt.Rows.Add(r)
+            Next
+            Return dt
+        End Function
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return MItems.GetEnumerator()
+        End Function
+    End Class
+
+    Public Class SPListItem
+        Friend ReadOnly E As XElement
+        Private ReadOnly MList As SPList
+
+        Friend Sub New(ByVal list As SPList, ByVal e As XElement)
+            MList = list
+            Me.E = e
+        End Sub
+
+        Public ReadOnly Property ID As Integer
+            Get
+                Return AttrInt(E, "ID")
+            End Get
+        End Property
+
+        Public ReadOnly Property ParentList As SPList
+            Get
+                Return MList
+            End Get
+        End Property
+
+        Public ReadOnly Property Title As String
+            Get
+                Return CStr(ValueOf("Title"))
+            End Get
+        End Property
+
+        Public ReadOnly Property Name As String
+            Get
+                Return CStr(ValueOf("LinkFilename"))
+            End Get
+        End Property
+
+        ' Web-relative URL of the item's file or display form.
+        Public ReadOnly Property Url As String
+            Get
+                If E.Name.LocalName = "File" Then Return File.Url
+                Return MList.FolderUrl & "/" & ID.ToString(CultureInfo.InvariantCulture) & "_.000"
+            End Get
+        End Property
+
+        Public ReadOnly Property File As SPFile
+            Get
+                If E.Name.LocalName <> "File" Then Return Nothing
+                Return SPFile.FromElement(MList.ParentWeb, E)
+            End Get
+        End Property
+
+        Default Public Property Item(ByVal fieldName As String) As Object
+            Get
+                Dim def As FieldDef = FieldDefs.For(MList).FirstOrDefault(Function(f) String.Equals(f.Name, fieldName, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(f.Title, fieldName, StringComparison.OrdinalIgnoreCase))
+                If def Is Nothing Then Throw New ArgumentException("Value does not fall within the expected range.")
+                Return ValueOf(def.Name)
+            End Get
+            Set(ByVal value As Object)
+                E.SetAttributeValue(fieldName, value)
+            End Set
+        End Property
+
+        ' Dates come back in the web's local time, users as "id;#name".
+        Friend Function ValueOf(ByVal name As String) As Object
+            Dim web As SPWeb = MList.ParentWeb
+            Select Case name.ToLowerInvariant()
+                Case "id"
+                    Return ID
+                Case "created", "modified"
+                    Dim d As DateTime = AttrDate(E, If(name.ToLowerInvariant() = "created", "Created", "Modified"))
+                    If d = DateTime.MinValue Then Return Nothing
+                    Return web.RegionalSettings.TimeZone.UTCToLocalTime(d)
+                Case "author", "editor"
+                    Dim u As SPUser = SPUser.ById(web.SiteElement, AttrInt(E, If(name.ToLowerInvariant() = "author", "Author", "Editor"), AttrInt(E, "Author")), web)
+                    If u Is Nothing Then Return Nothing
+                    Return u.ID.ToString(CultureInfo.InvariantCulture) & ";#" & u.Name
+                Case "title"
+                    If E.Attribute("Title") IsNot Nothing Then Return Attr(E, "Title")
+                    If E.Name.LocalName = "File" Then Return IO.Path.GetFileNameWithoutExtension(Attr(E, "Name"))
+                    Return Nothing
+                Case "linkfilename", "fileleafref", "linkfilenamenomenu"
+                    If E.Name.LocalName = "File" Then Return Attr(E, "Name")
+                    Return ID.ToString(CultureInfo.InvariantCulture) & "_.000"
+                Case "fileref"
+                    Return web.ServerRelativeUrl.TrimEnd("/"c) & "/" & Url
+                Case "file_x0020_size"
+                    If E.Name.LocalName = "File" Then Return AttrLong(E, "Length")
+                    Return Nothing
+                Case "url"
+                    If E.Attribute("URL") IsNot Nothing Then Return Attr(E, "URL")
+                    Return web.Url & "/" & Url
+                Case Else
+                    Dim a As XAttribute = E.Attributes().FirstOrDefault(Function(x) String.Equals(x.Name.LocalName, name, StringComparison.OrdinalIgnoreCase))
+                    If a Is Nothing Then Return Nothing
+                    Return a.Value
+            End Select
+        End Function
+    End Class
+
+    Friend Class FieldDef
+        Public Name As String
+        Public Title As String
+        Public Type As SPFieldType
+        Public Required As Boolean
+        Public Hidden As Boolean
+        Public [ReadOnly] As Boolean
+        Public Description As String = ""
+
+        Public Sub New(ByVal name As String, ByVal title As String, ByVal type As SPFieldType, Optional ByVal ro As Boolean = False, Optional ByVal hidden As Boolean = False, Optional ByVal required As Boolean = False)
+            Me.Name = name : Me.Title = title : Me.Type = type : [ReadOnly] = ro : Me.Hidden = hidden : Me.Required = required
+        End Sub
+    End Class
+
+    ' The fields a list of each template has, plus the <Field> elements of the list.
+    Friend Module FieldDefs
+        Public Function [For](ByVal list As SPList) As List(Of FieldDef)
+            Dim r As New List(Of FieldDef)
+            r.Add(New FieldDef("ID", "ID", SPFieldType.Counter, True))
+            r.Add(New FieldDef("Title", "Title", SPFieldType.Text, False, False, list.BaseType <> SPBaseType.DocumentLibrary))
+            r.Add(New FieldDef("Modified", "Modified", SPFieldType.DateTime, True))
+            r.Add(New FieldDef("Created", "Created", SPFieldType.DateTime, True))
+            r.Add(New FieldDef("Author", "Created By", SPFieldType.User, True))
+            r.Add(New FieldDef("Editor", "Modified By", SPFieldType.User, True))
+            r.Add(New FieldDef("owshiddenversion", "owshiddenversion", SPFieldType.Integer, True, True))
+            r.Add(New FieldDef("_ModerationStatus", "Approval Status", SPFieldType.ModStat, True, True))
+            r.Add(New FieldDef("GUID", "GUID", SPFieldType.Guid, True, True))
+            If list.BaseType = SPBaseType.DocumentLibrary Then
+                r.Add(New FieldDef("FileLeafRef", "Name", SPFieldType.File, False, False, True))
+                r.Add(New FieldDef("FileRef", "URL Path", SPFieldType.Lookup, True, True))
+                r.Add(New FieldDef("LinkFilename", "Name", SPFieldType.Computed, True))
+                r.Add(New FieldDef("File_x0020_Size", "File Size", SPFieldType.Lookup, True, True))
+                r.Add(New FieldDef("CheckedOutTitle", "Checked Out To", SPFieldType.Lookup, True))
+            Else
+                r.Add(New FieldDef("Attachments", "Attachments", SPFieldType.Attachments, False))
+                r.Add(New FieldDef("LinkTitle", "Title", SPFieldType.Computed, True))
+            End If
+            Select Case CInt(list.BaseTemplate)
+                Case 103
+                    r.Add(New FieldDef("URL", "URL", SPFieldType.URL, False, False, True))
+                    r.Add(New FieldDef("Comments", "Notes", SPFieldType.Note))
+                Case 104
+                    r.Add(New FieldDef("Body", "Body", SPFieldType.Note))
+                    r.Add(New FieldDef("Expires", "Expires", SPFieldType.DateTime))
+                Case 105
+                    r.Add(New FieldDef("FirstName", "First Name", SPFieldType.Text))
+                    r.Add(New FieldDef("Email", "E-mail Address", SPFieldType.Text))
+                    r.Add(New FieldDef("Company", "Company", SPFieldType.Text))
+                    r.Add(New FieldDef("WorkPhone", "Business Phone", SPFieldType.Text))
+                Case 106
+                    r.Add(New FieldDef("EventDate", "Begin", SPFieldType.DateTime, False, False, True))
+                    r.Add(New FieldDef("EndDate", "End", SPFieldType.DateTime))
+                    r.Add(New FieldDef("Location", "Location", SPFieldType.Text))
+                    r.Add(New FieldDef("fRecurrence", "Recurrence", SPFieldType.Recurrence))
+                Case 107, 1100
+                    r.Add(New FieldDef("AssignedTo", "Assigned To", SPFieldType.User))
+                    r.Add(New FieldDef("Status", "Status", SPFieldType.Choice))
+                    r.Add(New FieldDef("Priority", "Priority", SPFieldType.Choice))
+                    If CInt(list.BaseTemplate) = 107 Then
+                        r.Add(New FieldDef("PercentComplete", "% Complete", SPFieldType.Number))
+                        r.Add(New FieldDef("DueDate", "Due Date", SPFieldType.DateTime))
+                    Else
+                        r.Add(New FieldDef("Category", "Category", SPFieldType.Choice))
+                        r.Add(New FieldDef("Comment", "Comment", SPFieldType.Note))
+                        r.Add(New FieldDef("IssueID", "Issue ID", SPFieldType.Integer, True))
+                    End If
+                Case 108
+                    r.Add(New FieldDef("Body", "Text", SPFieldType.Note))
+                    r.Add(New FieldDef("ThreadIndex", "Thread Index", SPFieldType.Threading, True, True))
+                    r.Add(New FieldDef("DiscussionTitle", "Subject", SPFieldType.Computed, True))
+                Case 102
+                    r.Add(New FieldDef("DisplayResponse", "View Response", SPFieldType.Computed, True))
+                Case 109
+                    r.Add(New FieldDef("ImageWidth", "Picture Width", SPFieldType.Integer, True))
+                    r.Add(New FieldDef("ImageHeight", "Picture Height", SPFieldType.Integer, True))
+                    r.Add(New FieldDef("ImageCreateDate", "Date Picture Taken", SPFieldType.DateTime))
+            End Select
+            For Each f As XElement In list.E.Elements("Field")
+                Dim d As New FieldDef(Attr(f, "Name", Attr(f, "Title")), Attr(f, "Title", Attr(f, "Name")),
+                    CType([Enum].Parse(GetType(SPFieldType), Attr(f, "Type", "Text"), True), SPFieldType),
+                    AttrBool(f, "ReadOnly"), AttrBool(f, "Hidden"), AttrBool(f, "Required"))
+                d.Description = Attr(f, "Description")
+                r.Add(d)
+            Next
+            Return r
+        End Function
+    End Module
+
+    Public Class SPFieldCollection
+        Implements IEnumerable
+
+        Private ReadOnly MItems As List(Of SPField)
+
+        Friend Sub New(ByVal list As SPList, ByVal defs As List(Of FieldDef))
+            MItems = defs.Select(Function(d) New SPField(list, d)).ToList()
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return MItems.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As SPField
+            Get
+                Return MItems(index)
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal strDisplayName As String) As SPField
+            Get
+                For Each f As SPField In MItems
+                    If String.Equals(f.Title, strDisplayName, StringComparison.OrdinalIgnoreCase) Then Return f
+                Next
+                For Each f As SPField In MItems
+                    If String.Equals(f.InternalName, strDisplayName, StringComparison.OrdinalIgnoreCase) Then Return f
+                Next
+                Throw New ArgumentException("Value does not fall within the expected range.")
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return MItems.GetEnumerator()
+        End Function
+    End Class
+
+    Public Class SPField
+        Private ReadOnly MDef As FieldDef
+        Private ReadOnly MList As SPList
+
+        Friend Sub New(ByVal list As SPList, ByVal d As FieldDef)
+            MList = list
+            MDef = d
+        End Sub
+
+        Public ReadOnly Property Title As String
+            Get
+                Return MDef.Title
+            End Get
+        End Property
+
+        Public ReadOnly Property InternalName As String
+            Get
+                Return MDef.Name
+            End Get
+        End Property
+
+        Public ReadOnly Property Type As SPFieldType
+            Get
+                Return MDef.Type
+            End Get
+        End Property
+
+        Public ReadOnly Property TypeAsString As String
+            Get
+                Return MDef.Type.ToString()
+            End Get
+        End Property
+
+        Public ReadOnly Property Description As String
+            Get
+                Return MDef.Description
+            End Get
+        End Property
+
+        Public ReadOnly Property Required As Boolean
+            Get
+                Return MDef.Required
+            End Get
+        End Property
+
+        Public ReadOnly Property Hidden As Boolean
+            Get
+                Return MDef.Hidden
+            End Get
+        End Property
+
+        Public ReadOnly Property ReadOnlyField As Boolean
+            Get
+                Return MDef.ReadOnly
+            End Get
+        End Property
+
+        Public ReadOnly Property ParentList As SPList
+            Get
+                Return MList
+            End Get
+        End Property
+
+        Public Overrides Function ToString() As String
+            Return Title
+        End Function
+    End Class
+
+    Public Class SPViewCollection
+        Implements IEnumerable
+
+        Private ReadOnly MItems As List(Of SPView)
+
+        Friend Sub New(ByVal items As List(Of SPView))
+            MItems = items
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return MItems.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As SPView
+            Get
+                Return MItems(index)
+            End Get
+        End Property
+
+        Friend ReadOnly Property DefaultView As SPView
+            Get
+                Return MItems.FirstOrDefault(Function(v) v.DefaultView)
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return MItems.GetEnumerator()
+        End Function
+    End Class
+
+    Public Class SPView
+        Private ReadOnly E As XElement
+        Private ReadOnly MList As SPList
+
+        Friend Sub New(ByVal list As SPList, ByVal e As XElement)
+            MList = list
+            Me.E = e
+        End Sub
+
+        Public ReadOnly Property Title As String
+            Get
+                Return Attr(E, "Title")
+            End Get
+        End Property
+
+        Public ReadOnly Property Type As String
+            Get
+                Return Attr(E, "Type", "HTML")
+            End Get
+        End Property
+
+        Public ReadOnly Property DefaultView As Boolean
+            Get
+                Return AttrBool(E, "Default")
+            End Get
+        End Property
+
+        Public ReadOnly Property Hidden As Boolean
+            Get
+                Return AttrBool(E, "Hidden")
+            End Get
+        End Property
+
+        ' Web-relative URL of the view page.
+        Public ReadOnly Property Url As String
+            Get
+                Return MList.FolderUrl & "/" & Attr(E, "Page", Title.Replace(" ", "") & ".aspx")
+            End Get
+        End Property
+    End Class
+
+    Public Class SPListTemplateCollection
+        Implements IEnumerable
+
+        Private ReadOnly MItems As List(Of SPListTemplate)
+
+        Friend Sub New(ByVal items As List(Of SPListTemplate))
+            MItems = items
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return MItems.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As SPListTemplate
+            Get
+                Return MItems(index)
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal strName As String) As SPListTemplate
+            Get
+                For Each t As SPListTemplate In MItems
+                    If String.Equals(t.Name, strName, StringComparison.OrdinalIgnoreCase) Then Return t
+                Next
+                Throw New ArgumentException("Value does not fall within the expected range.")
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return MItems.GetEnumerator()
+        End Function
+    End Class
+
+    Public Class SPListTemplate
+        Private ReadOnly E As XElement
+        Private ReadOnly MCustom As Boolean
+
+        Friend Sub New(ByVal e As XElement, ByVal custom As Boolean)
+            Me.E = e
+            MCustom = custom
+        End Sub
+
+        Public ReadOnly Property Name As String
+            Get
+                Return Attr(E, "Name")
+            End Get
+        End Property
+
+        Public ReadOnly Property InternalName As String
+            Get
+                Return Attr(E, "InternalName", Name)
+            End Get
+        End Property
+
+        Public ReadOnly Property Type As SPListTemplateType
+            Get
+                Return CType(AttrInt(E, "Type", 100), SPListTemplateType)
+            End Get
+        End Property
+
+        Public ReadOnly Property BaseType As SPBaseType
+            Get
+                Return SPList.BaseTypeOf(AttrInt(E, "Type", 100))
+            End Get
+        End Property
+
+        Public ReadOnly Property Description As String
+            Get
+                Return Attr(E, "Description")
+            End Get
+        End Property
+
+        Public ReadOnly Property Hidden As Boolean
+            Get
+                Return AttrBool(E, "Hidden")
+            End Get
+        End Property
+
+        Public ReadOnly Property IsCustomTemplate As Boolean
+            Get
+                Return MCustom
+            End Get
+        End Property
+
+        Public Overrides Function ToString() As String
+            Return Name
+        End Function
+    End Class
+
+    Public Class SPWebTemplateCollection
+        Implements IEnumerable
+
+        Private ReadOnly MItems As List(Of SPWebTemplate)
+
+        Friend Sub New(ByVal items As List(Of SPWebTemplate))
+            MItems = items
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return MItems.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As SPWebTemplate
+            Get
+                Return MItems(index)
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return MItems.GetEnumerator()
+        End Function
+    End Class
+
+    Public Class SPWebTemplate
+        Private ReadOnly E As XElement
+        Private ReadOnly MCustom As Boolean
+
+        Friend Sub New(ByVal e As XElement, ByVal custom As Boolean)
+            Me.E = e
+            MCustom = custom
+        End Sub
+
+        Public ReadOnly Property Name As String
+            Get
+                Return Attr(E, "Name")
+            End Get
+        End Property
+
+        Public ReadOnly Property Title As String
+            Get
+                Return Attr(E, "Title")
+            End Get
+        End Property
+
+        Public ReadOnly Property Description As String
+            Get
+                Return Attr(E, "Description")
+            End Get
+        End Property
+
+        Public ReadOnly Property ID As Integer
+            Get
+                Return AttrInt(E, "ID")
+            End Get
+        End Property
+
+        Public ReadOnly Property IsCustomTemplate As Boolean
+            Get
+                Return MCustom
+            End Get
+        End Property
+    End Class
+
+End Namespace

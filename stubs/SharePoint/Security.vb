@@ -1,0 +1,563 @@
+' Stand-in for the SharePoint security and alert object model (users, site groups/roles,
+' cross-site groups, permissions, rights, alerts), serving the farm file of FarmStore.
+Imports Microsoft.SharePoint.Stub
+Imports Microsoft.SharePoint.Stub.FarmXml
+
+Namespace Microsoft.SharePoint
+
+    <Flags()>
+    Public Enum SPRights
+        EmptyMask = 0
+        ViewListItems = &H1
+        AddListItems = &H2
+        EditListItems = &H4
+        DeleteListItems = &H8
+        CancelCheckout = &H100
+        ManagePersonalViews = &H200
+        ManageListPermissions = &H400
+        ManageLists = &H800
+        ViewFormPages = &H1000
+        ViewPages = &H20000
+        AddAndCustomizePages = &H40000
+        ApplyThemeAndBorder = &H80000
+        ApplyStyleSheets = &H100000
+        ViewUsageData = &H200000
+        CreateSSCSite = &H400000
+        ManageSubwebs = &H800000
+        CreatePersonalGroups = &H1000000
+        ManageRoles = &H2000000
+        BrowseDirectories = &H4000000
+        BrowseUserInfo = &H8000000
+        AddDelPrivateWebParts = &H10000000
+        UpdatePersonalWebParts = &H20000000
+        ManageWeb = &H40000000
+        FullMask = -1
+    End Enum
+
+    Public Enum SPRoleType
+        None = 0
+        Guest = 1
+        Reader = 2
+        Contributor = 3
+        WebDesigner = 4
+        Administrator = 5
+    End Enum
+
+    Public Enum SPEventType
+        All = -1
+        Add = 1
+        Modify = 2
+        Delete = 4
+        Discussion = 4080
+    End Enum
+
+    Public Enum SPAlertFrequency
+        Immediate = 0
+        Daily = 1
+        Weekly = 2
+    End Enum
+
+    Public Enum SPAlertType
+        List = 0
+        Item = 1
+        Custom = 2
+    End Enum
+
+    Public MustInherit Class SPMember
+        Friend ReadOnly E As XElement
+
+        Protected Sub New(ByVal e As XElement)
+            Me.E = e
+        End Sub
+
+        Public ReadOnly Property ID As Integer
+            Get
+                Return AttrInt(E, "ID")
+            End Get
+        End Property
+    End Class
+
+    Public Class SPUser
+        Inherits SPMember
+
+        Private ReadOnly MWeb As SPWeb
+
+        Friend Sub New(ByVal e As XElement, ByVal web As SPWeb)
+            MyBase.New(e)
+            MWeb = web
+        End Sub
+
+        Friend Shared Function ById(ByVal site As XElement, ByVal id As Integer, Optional ByVal web As SPWeb = Nothing) As SPUser
+            For Each u As XElement In site.Elements("User")
+                If AttrInt(u, "ID") = id Then Return New SPUser(u, web)
+            Next
+            Return Nothing
+        End Function
+
+        Public ReadOnly Property LoginName As String
+            Get
+                Return Attr(E, "LoginName")
+            End Get
+        End Property
+
+        Public ReadOnly Property Name As String
+            Get
+                Return Attr(E, "Name")
+            End Get
+        End Property
+
+        Public ReadOnly Property Email As String
+            Get
+                Return Attr(E, "Email")
+            End Get
+        End Property
+
+        Public ReadOnly Property Notes As String
+            Get
+                Return Attr(E, "Notes")
+            End Get
+        End Property
+
+        Public ReadOnly Property IsDomainGroup As Boolean
+            Get
+                Return AttrBool(E, "IsDomainGroup")
+            End Get
+        End Property
+
+        Public ReadOnly Property IsSiteAdmin As Boolean
+            Get
+                Return AttrBool(E, "IsSiteAdmin")
+            End Get
+        End Property
+
+        ' The site groups of the web (the top-level web when none is known) that hold the user.
+        Public ReadOnly Property Roles As SPRoleCollection
+            Get
+                Dim w As SPWeb = MWeb
+                If w Is Nothing Then w = New SPSite(SiteOf(E)).RootWeb
+                Dim myId As Integer = ID
+                Return New SPRoleCollection(w.Roles.Cast(Of SPRole)().Where(Function(r) r.E.Elements("Member").Any(Function(m) AttrInt(m, "User", -1) = myId)).ToList())
+            End Get
+        End Property
+
+        Public ReadOnly Property Groups As SPGroupCollection
+            Get
+                Dim w As SPWeb = MWeb
+                If w Is Nothing Then w = New SPSite(SiteOf(E)).RootWeb
+                Dim myId As Integer = ID
+                Return New SPGroupCollection(w.SiteGroups.Cast(Of SPGroup)().Where(Function(g) g.E.Elements("Member").Any(Function(m) AttrInt(m, "User", -1) = myId)).ToList())
+            End Get
+        End Property
+
+        Public Overrides Function ToString() As String
+            Return LoginName
+        End Function
+    End Class
+
+    Public Class SPUserCollection
+        Implements IEnumerable
+
+        Private ReadOnly MItems As List(Of SPUser)
+
+        Friend Sub New(ByVal items As List(Of SPUser))
+            MItems = items
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return MItems.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As SPUser
+            Get
+                Return MItems(index)
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal loginName As String) As SPUser
+            Get
+                For Each u As SPUser In MItems
+                    If String.Equals(u.LoginName, loginName, StringComparison.OrdinalIgnoreCase) Then Return u
+                Next
+                Throw New SPException("User cannot be found.")
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return MItems.GetEnumerator()
+        End Function
+    End Class
+
+    ' A site group of a web (<Role> in the farm file).
+    Public Class SPRole
+        Inherits SPMember
+
+        Private ReadOnly MWeb As SPWeb
+
+        Friend Sub New(ByVal web As SPWeb, ByVal e As XElement)
+            MyBase.New(e)
+            MWeb = web
+        End Sub
+
+        Public ReadOnly Property Name As String
+            Get
+                Return Attr(E, "Name")
+            End Get
+        End Property
+
+        Public ReadOnly Property Description As String
+            Get
+                Return Attr(E, "Description")
+            End Get
+        End Property
+
+        Public ReadOnly Property Type As SPRoleType
+            Get
+                Return CType([Enum].Parse(GetType(SPRoleType), Attr(E, "Type", "None"), True), SPRoleType)
+            End Get
+        End Property
+
+        Public ReadOnly Property PermissionMask As SPRights
+            Get
+                Return CType(AttrInt(E, "PermissionMask"), SPRights)
+            End Get
+        End Property
+
+        Public ReadOnly Property ParentWeb As SPWeb
+            Get
+                Return MWeb
+            End Get
+        End Property
+
+        Public ReadOnly Property Users As SPUserCollection
+            Get
+                Return New SPUserCollection(E.Elements("Member").Where(Function(m) m.Attribute("User") IsNot Nothing).Select(Function(m) SPUser.ById(MWeb.SiteElement, AttrInt(m, "User"), MWeb)).Where(Function(u) u IsNot Nothing).ToList())
+            End Get
+        End Property
+
+        Public ReadOnly Property Groups As SPGroupCollection
+            Get
+                Return New SPGroupCollection(MWeb.SiteGroups.Cast(Of SPGroup)().Where(Function(g) E.Elements("Member").Any(Function(m) AttrInt(m, "Group", -1) = g.ID)).ToList())
+            End Get
+        End Property
+
+        Public Overrides Function ToString() As String
+            Return Name
+        End Function
+    End Class
+
+    Public Class SPRoleCollection
+        Implements IEnumerable
+
+        Private ReadOnly MItems As List(Of SPRole)
+
+        Friend Sub New(ByVal items As List(Of SPRole))
+            MItems = items
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return MItems.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As SPRole
+            Get
+                Return MItems(index)
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal name As String) As SPRole
+            Get
+                For Each r As SPRole In MItems
+                    If String.Equals(r.Name, name, StringComparison.OrdinalIgnoreCase) Then Return r
+                Next
+                Throw New SPException("Site group cannot be found.")
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return MItems.GetEnumerator()
+        End Function
+    End Class
+
+    ' A cross-site group of the site collection (<Group> in the farm file).
+    Public Class SPGroup
+        Inherits SPMember
+
+        Private ReadOnly MWeb As SPWeb
+
+        Friend Sub New(ByVal web As SPWeb, ByVal e As XElement)
+            MyBase.New(e)
+            MWeb = web
+        End Sub
+
+        Public ReadOnly Property Name As String
+            Get
+                Return Attr(E, "Name")
+            End Get
+        End Property
+
+        Public ReadOnly Property Description As String
+            Get
+                Return Attr(E, "Description")
+            End Get
+        End Property
+
+        ' A user, or another group when the owner attribute names one.
+        Public ReadOnly Property Owner As SPMember
+            Get
+                If E.Attribute("OwnerGroup") IsNot Nothing Then
+                    Return MWeb.SiteGroups.Cast(Of SPGroup)().FirstOrDefault(Function(g) g.ID = AttrInt(E, "OwnerGroup"))
+                End If
+                Return SPUser.ById(MWeb.SiteElement, AttrInt(E, "Owner"), MWeb)
+            End Get
+        End Property
+
+        Public ReadOnly Property ParentWeb As SPWeb
+            Get
+                Return MWeb
+            End Get
+        End Property
+
+        Public ReadOnly Property Users As SPUserCollection
+            Get
+                Return New SPUserCollection(E.Elements("Member").Select(Function(m) SPUser.ById(MWeb.SiteElement, AttrInt(m, "User"), MWeb)).Where(Function(u) u IsNot Nothing).ToList())
+            End Get
+        End Property
+
+        Public Overrides Function ToString() As String
+            Return Name
+        End Function
+    End Class
+
+    Public Class SPGroupCollection
+        Implements IEnumerable
+
+        Private ReadOnly MItems As List(Of SPGroup)
+
+        Friend Sub New(ByVal items As List(Of SPGroup))
+            MItems = items
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return MItems.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As SPGroup
+            Get
+                Return MItems(index)
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return MItems.GetEnumerator()
+        End Function
+    End Class
+
+    Public Class SPPermission
+        Private ReadOnly MMember As SPMember
+        Private ReadOnly MMask As SPRights
+
+        Friend Sub New(ByVal member As SPMember, ByVal mask As SPRights)
+            MMember = member
+            MMask = mask
+        End Sub
+
+        Public ReadOnly Property Member As SPMember
+            Get
+                Return MMember
+            End Get
+        End Property
+
+        Public ReadOnly Property PermissionMask As SPRights
+            Get
+                Return MMask
+            End Get
+        End Property
+    End Class
+
+    ' The permissions of a web or list: one per site group of the web, plus the <Permission>
+    ' elements (User, Role or Group with a Mask) of the web or list.
+    Public Class SPPermissionCollection
+        Implements IEnumerable
+
+        Private ReadOnly MWeb As SPWeb
+        Private ReadOnly MItems As New List(Of SPPermission)
+        Private ReadOnly MInherited As Boolean
+
+        Friend Sub New(ByVal web As SPWeb, ByVal holder As XElement, ByVal inherited As Boolean)
+            MWeb = web
+            MInherited = inherited
+            Dim roles As List(Of SPRole) = web.Roles.Cast(Of SPRole)().ToList()
+            If holder.Name.LocalName = "Web" Then
+                For Each r As SPRole In roles
+                    MItems.Add(New SPPermission(r, r.PermissionMask))
+                Next
+            End If
+            For Each p As XElement In holder.Elements("Permission")
+                Dim m As SPMember = Nothing
+                If p.Attribute("User") IsNot Nothing Then
+                    m = SPUser.ById(web.SiteElement, AttrInt(p, "User"), web)
+                ElseIf p.Attribute("Group") IsNot Nothing Then
+                    m = web.SiteGroups.Cast(Of SPGroup)().FirstOrDefault(Function(g) g.ID = AttrInt(p, "Group"))
+                Else
+                    m = roles.FirstOrDefault(Function(r) String.Equals(r.Name, Attr(p, "Role"), StringComparison.OrdinalIgnoreCase))
+                End If
+                If m Is Nothing Then Continue For
+                Dim mask As SPRights = If(p.Attribute("Mask") Is Nothing AndAlso TypeOf m Is SPRole, DirectCast(m, SPRole).PermissionMask, CType(AttrInt(p, "Mask"), SPRights))
+                MItems.Add(New SPPermission(m, mask))
+            Next
+        End Sub
+
+        Public ReadOnly Property Inherited As Boolean
+            Get
+                Return MInherited
+            End Get
+        End Property
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return MItems.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As SPPermission
+            Get
+                Return MItems(index)
+            End Get
+        End Property
+
+        ' The rights of the account the program runs as: site administrators have all; others the
+        ' union of the entries naming them, their site groups and cross-site groups.
+        Public Function DoesUserHavePermissions(ByVal permissionMask As SPRights) As Boolean
+            Dim u As SPUser = CurrentUser.Find(MWeb.SiteElement, MWeb)
+            If u Is Nothing Then Return False
+            If u.IsSiteAdmin Then Return True
+            Dim groups As List(Of Integer) = u.Groups.Cast(Of SPGroup)().Select(Function(g) g.ID).ToList()
+            Dim have As Integer = 0
+            For Each p As SPPermission In MItems
+                Dim m As SPMember = p.Member
+                Dim applies As Boolean
+                If TypeOf m Is SPUser Then
+                    applies = m.ID = u.ID
+                ElseIf TypeOf m Is SPGroup Then
+                    applies = groups.Contains(m.ID)
+                Else
+                    applies = m.E.Elements("Member").Any(Function(x) AttrInt(x, "User", -1) = u.ID OrElse groups.Contains(AttrInt(x, "Group", -1)))
+                End If
+                If applies Then have = have Or CInt(p.PermissionMask)
+            Next
+            Return (have And CInt(permissionMask)) = CInt(permissionMask)
+        End Function
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return MItems.GetEnumerator()
+        End Function
+    End Class
+
+    ' The account the program runs as, as the site collection knows it: ARKSP_USER if set, else
+    ' the farm file's ProcessAccount, else the Windows-style DOMAIN\user of the process.
+    Friend Module CurrentUser
+        Public Function Login() As String
+            Dim l As String = Environment.GetEnvironmentVariable("ARKSP_USER")
+            If String.IsNullOrEmpty(l) Then l = Attr(FarmStore.Root, "ProcessAccount")
+            If String.IsNullOrEmpty(l) Then l = Environment.UserDomainName & "\" & Environment.UserName
+            Return l
+        End Function
+
+        Public Function FindElement(ByVal site As XElement) As XElement
+            Dim l As String = Login()
+            Return site.Elements("User").FirstOrDefault(Function(u) String.Equals(Attr(u, "LoginName"), l, StringComparison.OrdinalIgnoreCase))
+        End Function
+
+        Public Function Find(ByVal site As XElement, ByVal web As SPWeb) As SPUser
+            Dim e As XElement = FindElement(site)
+            If e Is Nothing Then Return Nothing
+            Return New SPUser(e, web)
+        End Function
+    End Module
+
+    Public Class SPAlert
+        Private ReadOnly MWeb As SPWeb
+        Private ReadOnly E As XElement
+
+        Friend Sub New(ByVal web As SPWeb, ByVal e As XElement)
+            MWeb = web
+            Me.E = e
+        End Sub
+
+        Public ReadOnly Property ID As Guid
+            Get
+                Return AttrGuid(E, "ID")
+            End Get
+        End Property
+
+        Public ReadOnly Property Title As String
+            Get
+                Return Attr(E, "Title")
+            End Get
+        End Property
+
+        Public ReadOnly Property User As SPUser
+            Get
+                Return SPUser.ById(MWeb.SiteElement, AttrInt(E, "User"), MWeb)
+            End Get
+        End Property
+
+        Public ReadOnly Property AlertFrequency As SPAlertFrequency
+            Get
+                Return CType([Enum].Parse(GetType(SPAlertFrequency), Attr(E, "Frequency", "Immediate"), True), SPAlertFrequency)
+            End Get
+        End Property
+
+        Public ReadOnly Property AlertType As SPAlertType
+            Get
+                Return CType([Enum].Parse(GetType(SPAlertType), Attr(E, "Type", "List"), True), SPAlertType)
+            End Get
+        End Property
+
+        Public ReadOnly Property EventType As SPEventType
+            Get
+                Return CType([Enum].Parse(GetType(SPEventType), Attr(E, "EventType", "All"), True), SPEventType)
+            End Get
+        End Property
+
+        Public ReadOnly Property List As SPList
+            Get
+                If Attr(E, "List") = "" Then Return Nothing
+                Return MWeb.Lists(Attr(E, "List"))
+            End Get
+        End Property
+    End Class
+
+    Public Class SPAlertCollection
+        Implements IEnumerable
+
+        Private ReadOnly MItems As List(Of SPAlert)
+
+        Friend Sub New(ByVal items As List(Of SPAlert))
+            MItems = items
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return MItems.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As SPAlert
+            Get
+                Return MItems(index)
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return MItems.GetEnumerator()
+        End Function
+    End Class
+
+End Namespace
