@@ -21,20 +21,20 @@ Partial Public Class SiteArea
     ''' with empty Members when the group has no users. Permissions come from the area security of
     ''' a_web, while group membership is read from web.Roles.
     ''' </summary>
-    Private Sub AreaSiteGroups(ByVal web As SPWeb, ByVal a_web As SPWeb, ByVal A_Ara As Portal.SiteData.Area, ByVal processCount As Integer, ByRef processIndex As Integer)
+    Private Sub AreaSiteGroups(ByVal web As SPWeb, ByVal a_web As SPWeb, ByVal A_Ara As Microsoft.SharePoint.Portal.SiteData.Area, ByVal processCount As Integer, ByRef processIndex As Integer)
         On Error GoTo Err_Handler
         Dim MSPWebCollections As SPWebCollection
         Dim MSPWebCollection As SPWeb
-        Dim LPermissionColl As Portal.Security.PermissionCollection
-        Dim LPermission As Portal.Security.Permission
-        Dim LUser As Portal.Security.User
+        Dim LPermissionColl As Microsoft.SharePoint.Portal.Security.PermissionCollection
+        Dim LPermission As Microsoft.SharePoint.Portal.Security.Permission
+        Dim LUser As Microsoft.SharePoint.Portal.Security.User
 
         Dim GRoleColl As SPRoleCollection
         Dim GRole As SPRole
         Dim RoleCol As SPRoleCollection
         Dim MSPUsers As SPUserCollection
         Dim MSPUser As SPUser
-        Dim LRole As Portal.Security.Role
+        Dim LRole As Microsoft.SharePoint.Portal.Security.Role
         Dim LStrPermissions As String, LEmail As Boolean
         Dim MRs As Object
 
@@ -50,7 +50,7 @@ Partial Public Class SiteArea
         End If
 
 
-        LPermissionColl = Portal.Security.SecurityManager.ManageAreaSecurity(MObj_Ctx, a_web.ID)
+        LPermissionColl = Microsoft.SharePoint.Portal.Security.SecurityManager.ManageAreaSecurity(MObj_Ctx, a_web.ID)
 
         '-- Draw statistics                
         If MBlnScheduleReportType = False Then

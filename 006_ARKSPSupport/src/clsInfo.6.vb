@@ -181,21 +181,21 @@ LocalError:
         Resume Next
     End Function
 
-    Public Shared Function GetArea(ByVal AObj_Global As JalreNo.clsGlobal, ByVal AStr_URL As String) As Portal.SiteData.Area
-        Dim objArea As Portal.SiteData.Area
+    Public Shared Function GetArea(ByVal AObj_Global As JalreNo.clsGlobal, ByVal AStr_URL As String) As Microsoft.SharePoint.Portal.SiteData.Area
+        Dim objArea As Microsoft.SharePoint.Portal.SiteData.Area
         Dim objUri As New Uri(AStr_URL)
         Dim objTopologyManager As New TopologyManager
         Dim objPortalContext As Object
         Dim objWeb As SPWeb = New SPSite(AStr_URL).OpenWeb
         objPortalContext = GetCntxt(AObj_Global, AStr_URL)
         ' The area is looked up by the web's ID within the portal context from GetCntxt.
-        objArea = Portal.SiteData.AreaManager.GetArea(objPortalContext, objWeb.ID)
+        objArea = Microsoft.SharePoint.Portal.SiteData.AreaManager.GetArea(objPortalContext, objWeb.ID)
         Return objArea
     End Function
 
-    Public Shared Function EnumerateAreas(ByVal AObj_Global As JalreNo.clsGlobal, ByVal Area As Portal.SiteData.Area, ByRef strQuery As String) As String
+    Public Shared Function EnumerateAreas(ByVal AObj_Global As JalreNo.clsGlobal, ByVal Area As Microsoft.SharePoint.Portal.SiteData.Area, ByRef strQuery As String) As String
         Dim objSite As SPWeb
-        Dim objArea As Portal.SiteData.Area
+        Dim objArea As Microsoft.SharePoint.Portal.SiteData.Area
         objSite = New SPSite(Area.Web.Url()).OpenWeb
         ' strQuery is ByRef and grows through the recursion. Every term starts with " OR ", so the
         ' caller's starting text must already hold the first condition.
