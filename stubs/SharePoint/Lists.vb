@@ -602,6 +602,7 @@ Namespace Microsoft.SharePoint
         Public Hidden As Boolean
         Public [ReadOnly] As Boolean
         Public Description As String = ""
+        Public Choices As New List(Of String)
 
         Public Sub New(ByVal name As String, ByVal title As String, ByVal type As SPFieldType, Optional ByVal ro As Boolean = False, Optional ByVal hidden As Boolean = False, Optional ByVal required As Boolean = False)
             Me.Name = name : Me.Title = title : Me.Type = type : [ReadOnly] = ro : Me.Hidden = hidden : Me.Required = required
@@ -651,12 +652,15 @@ Namespace Microsoft.SharePoint
                 Case 107, 1100
                     r.Add(New FieldDef("AssignedTo", "Assigned To", SPFieldType.User))
                     r.Add(New FieldDef("Status", "Status", SPFieldType.Choice))
+                    r.Last().Choices.AddRange(If(CInt(list.BaseTemplate) = 107, New String() {"Not Started", "In Progress", "Completed", "Deferred", "Waiting on someone else"}, New String() {"Active", "Resolved", "Closed"}))
                     r.Add(New FieldDef("Priority", "Priority", SPFieldType.Choice))
+                    r.Last().Choices.AddRange(New String() {"(1) High", "(2) Normal", "(3) Low"})
                     If CInt(list.BaseTemplate) = 107 Then
                         r.Add(New FieldDef("PercentComplete", "% Complete", SPFieldType.Number))
                         r.Add(New FieldDef("DueDate", "Due Date", SPFieldType.DateTime))
                     Else
                         r.Add(New FieldDef("Category", "Category", SPFieldType.Choice))
+                        r.Last().Choices.AddRange(New String() {"(1) Category1", "(2) Category2", "(3) Category3"})
                         r.Add(New FieldDef("Comment", "Comment", SPFieldType.Note))
                         r.Add(New FieldDef("IssueID", "Issue ID", SPFieldType.Integer, True))
                     End If
@@ -676,6 +680,7 @@ Namespace Microsoft.SharePoint
                     CType([Enum].Parse(GetType(SPFieldType), Attr(f, "Type", "Text"), True), SPFieldType),
                     AttrBool(f, "ReadOnly"), AttrBool(f, "Hidden"), AttrBool(f, "Required"))
                 d.Description = Attr(f, "Description")
+                d.Choices.AddRange(f.Elements("Choice").Select(Function(c) c.Value))
                 r.Add(d)
             Next
             Return r
@@ -688,7 +693,7 @@ Namespace Microsoft.SharePoint
         Private ReadOnly MItems As List(Of SPField)
 
         Friend Sub New(ByVal list As SPList, ByVal defs As List(Of FieldDef))
-            MItems = defs.Select(Function(d) New SPField(list, d)).ToList()
+            MItems = defs.Select(Function(d) SPField.Create(list, d)).ToList()
         End Sub
 
         Public ReadOnly Property Count As Integer
@@ -721,13 +726,21 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPField
-        Private ReadOnly MDef As FieldDef
+        Friend ReadOnly MDef As FieldDef
         Private ReadOnly MList As SPList
 
         Friend Sub New(ByVal list As SPList, ByVal d As FieldDef)
             MList = list
             MDef = d
         End Sub
+
+        Friend Shared Function Create(ByVal list As SPList, ByVal d As FieldDef) As SPField
+            Select Case d.Type
+                Case SPFieldType.Choice : Return New SPFieldChoice(list, d)
+                Case SPFieldType.MultiChoice : Return New SPFieldMultiChoice(list, d)
+                Case Else : Return New SPField(list, d)
+            End Select
+        End Function
 
         Public ReadOnly Property Title As String
             Get
@@ -786,6 +799,30 @@ Namespace Microsoft.SharePoint
         Public Overrides Function ToString() As String
             Return Title
         End Function
+    End Class
+
+    Public Class SPFieldMultiChoice
+        Inherits SPField
+
+        Friend Sub New(ByVal list As SPList, ByVal d As FieldDef)
+            MyBase.New(list, d)
+        End Sub
+
+        Public ReadOnly Property Choices As System.Collections.Specialized.StringCollection
+            Get
+                Dim c As New System.Collections.Specialized.StringCollection()
+                c.AddRange(MDef.Choices.ToArray())
+                Return c
+            End Get
+        End Property
+    End Class
+
+    Public Class SPFieldChoice
+        Inherits SPFieldMultiChoice
+
+        Friend Sub New(ByVal list As SPList, ByVal d As FieldDef)
+            MyBase.New(list, d)
+        End Sub
     End Class
 
     Public Class SPViewCollection
