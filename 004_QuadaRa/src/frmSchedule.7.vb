@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports VB = Microsoft.VisualBasic
-Imports VSFlex7
+Imports VSFlex7U
 
 Imports ARKSPSupport
 Imports ARKSPExporter
