@@ -297,6 +297,8 @@ Namespace ADODB
                     Return CStr(AValue)
                 Case adInteger, adDouble
                     If TypeOf AValue Is Boolean Then Return If(CBool(AValue), -1, 0)
+                    ' Jet rounds a fraction stored in a Long column (to even, as CInt does).
+                    If AAdoType = adInteger AndAlso Not TypeOf AValue Is Date AndAlso IsNumeric(AValue) Then Return CInt(AValue)
                     If TypeOf AValue Is Decimal Then Return CDbl(AValue)
                     Return AValue
             End Select

@@ -304,6 +304,7 @@ Namespace ADODB
         Friend Sub SetValue(ByVal AColumn As Integer, ByVal AValue As Object)
             Dim LRow As RowData = CurrentRow()
             If MTable Is Nothing Then Throw New InvalidOperationException("Current Recordset does not support updating.")
+            If TypeOf AValue Is Field Then AValue = DirectCast(AValue, Field).Value
             LRow.Values(AColumn) = JetSql.FromDb(JetSql.ToDb(AValue, MTypes(AColumn)), MTypes(AColumn))
             LRow.Dirty.Add(AColumn)
             MPending = LRow
@@ -399,7 +400,6 @@ Namespace ADODB
                 Return New Field(MRs, MRs.ColumnIndex(Index))
             End Get
             Set(ByVal value As Object)
-                If TypeOf value Is Field Then value = DirectCast(value, Field).Value
                 MRs.SetValue(MRs.ColumnIndex(Index), value)
             End Set
         End Property
