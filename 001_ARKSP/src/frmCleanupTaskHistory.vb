@@ -133,7 +133,7 @@ Public Class frmCleanupTaskHistory
                     strTaskName = objRs("TaskName").value.ToString
                     OnProcessStatusUpdate("Cleaning task history... '" + strTaskName + "'")
                     If bByRun Then
-                        strQueryString = "SELECT * FROM tblTaskHistory WHERE [TaskName] = " + Pelvera.Application.Text.Quotes(strTaskName) + " ORDER BY [TaskRunTime] DESC"
+                        strQueryString = "SELECT * FROM tblTaskHistory WHERE [TaskName] = " + GObjGlobal.Quotes(strTaskName) + " ORDER BY [TaskRunTime] DESC"
                         Me.ClearTaskHistory(strTaskName, strQueryString, RetainRecordCount)
                     End If
                     objRs.MoveNext()

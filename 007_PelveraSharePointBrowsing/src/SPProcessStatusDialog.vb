@@ -143,12 +143,11 @@ Public Class SPProcessStatusDialog
         Me.ShowDialog(parent)
     End Sub
 #End Region
-    Protected Overrides Sub OnActivated(ByVal e As System.EventArgs)
-        ' Static in an instance method is kept per dialog, so each dialog starts its thread on its
-        ' first activation only. Later activations, such as focus coming back, do not start it
-        ' again.
+    Protected Overrides Sub OnShown(ByVal e As System.EventArgs)
+        ' Shown, not Activated: Mono raises no Activated without a window manager (Xvfb). Static in
+        ' an instance method is kept per dialog, so each dialog starts its thread once only.
         Static started As Boolean = False
-        MyBase.OnActivated(e)
+        MyBase.OnShown(e)
         Me.Refresh()
         Me.Select()
         If Not started Then
