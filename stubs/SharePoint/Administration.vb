@@ -7,13 +7,14 @@ Imports Microsoft.SharePoint.Utilities
 
 Namespace Microsoft.SharePoint.Administration
 
+    ' Started is the same state as Ready (callers test either name).
     Public Enum SPVirtualServerState
-        Ready = 0
-        NeedExtend = 1
-        RestartRequired = 2
-        NotAdministrable = 3
-        [Error] = 4
-        Started = 5
+        NeedExtend = 0
+        Ready = 1
+        Started = 1
+        [Error] = 2
+        RestartRequired = 3
+        NotAdministrable = 4
     End Enum
 
     Public Class SPGlobalAdmin

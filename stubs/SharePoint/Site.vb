@@ -26,13 +26,16 @@ Namespace Microsoft.SharePoint
 
         Friend ReadOnly E As XElement
         Friend ReadOnly VS As XElement
+        ' Server-relative path of the URL the site was opened with.
+        Private ReadOnly MRequestPath As String
 
         ' An absolute URL anywhere inside a site collection.
         Public Sub New(ByVal requestUrl As String)
             Dim u As Uri = Nothing
             If Not Uri.TryCreate(requestUrl, UriKind.Absolute, u) Then Throw New UriFormatException("Invalid URI: The format of the URI could not be determined.")
             VS = FindVirtualServer(u)
-            If VS IsNot Nothing Then E = FindSite(VS, PathOf(requestUrl))
+            MRequestPath = PathOf(requestUrl)
+            If VS IsNot Nothing Then E = FindSite(VS, MRequestPath)
             If E Is Nothing Then Throw New FileNotFoundException("The site " & requestUrl & " could not be found in the Web application.")
         End Sub
 
@@ -81,8 +84,10 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
+        ' The web at the URL the site was opened with (the deepest web holding it).
         Public Function OpenWeb() As SPWeb
-            Return RootWeb
+            If String.IsNullOrEmpty(MRequestPath) Then Return RootWeb
+            Return New SPWeb(Me, FindWeb(E, MRequestPath))
         End Function
 
         ' A web by its server-relative or site-relative URL.
