@@ -913,7 +913,21 @@ Namespace AxVSFlex7U
                 Case 1 : flags = flags Or TextFormatFlags.VerticalCenter
                 Case 2 : flags = flags Or TextFormatFlags.Bottom
             End Select
-            TextRenderer.DrawText(g, text, CellFont(r, c), textRc, fore, flags)
+            Dim f As Font = CellFont(r, c)
+            TextRenderer.DrawText(g, text, f, textRc, fore, flags)
+            If f.Underline Then
+                ' Drawn by hand: text drawing here does not underline by itself.
+                Dim sz As Size = TextRenderer.MeasureText(g, text, f, textRc.Size, flags)
+                Dim lx As Integer = textRc.Left
+                If hz = 1 Then lx = textRc.Left + (textRc.Width - sz.Width) \ 2
+                If hz = 2 Then lx = textRc.Right - sz.Width
+                Dim ly As Integer = textRc.Top + Math.Min(sz.Height, textRc.Height) - 2
+                If align2 Mod 3 = 1 Then ly = textRc.Top + (textRc.Height + sz.Height) \ 2 - 2
+                If align2 Mod 3 = 2 Then ly = textRc.Bottom - 2
+                Using p As New Pen(fore)
+                    g.DrawLine(p, lx, ly, lx + Math.Min(sz.Width, textRc.Width), ly)
+                End Using
+            End If
             If Focused AndAlso r = MRow AndAlso c = MCol AndAlso Not isFixed Then
                 ControlPaint.DrawFocusRectangle(g, New Rectangle(rc.Left, rc.Top, rc.Width - 1, rc.Height - 1))
             End If
