@@ -189,14 +189,13 @@ ErrHandler:
         For Each logfile As String In folders
             ' This compares full paths without regard to case, so only the current virtual
             ' server's folder is read.
-            If logfile.ToLower = (sharePointLogFilesDirectory & "\" & strVirtualServerID).ToLower Then
+            If logfile.ToLower = Path.Combine(sharePointLogFilesDirectory, strVirtualServerID).ToLower Then
                 Dim subFolders() As String = Directory.GetDirectories(logfile)
                 Dim folderCount As Integer = subFolders.Length
                 For Each folder As String In subFolders
                     Dim strFilePath As String = folder
-                    ' LastIndexOf is zero-based and Mid is one-based, so +2 starts just after the
-                    ' last backslash.
-                    Dim strFolderName As String = Mid(strFilePath, strFilePath.LastIndexOf("\") + 2)
+                    ' The last part of the path, after the directory separator.
+                    Dim strFolderName As String = Path.GetFileName(strFilePath)
                     ' The folder name is expected as year-month-day separated by "-".
                     Dim arrFolderName As String() = Split(strFolderName, "-")
                     Dim intYear As Integer = CInt(arrFolderName(0))

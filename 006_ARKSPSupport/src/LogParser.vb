@@ -66,7 +66,7 @@ Namespace Global.WSSLog
                 ' Only documents inside a list or library: a folder part, and no "_layouts",
                 ' "_vti_bin" and the like.
                 If InStr(LStr_Document, "/") = 0 OrElse LStr_Document.StartsWith("_") Then Continue For
-                If Not InScope(LStr_Web, LStr_Document, LStr_Target, AStr_RootFolderUrl, AI_Type) Then Continue For
+                If Not InScope(LArr_Fields(1).TrimEnd("/"c), LStr_Web, LStr_Document, LStr_Target, AStr_RootFolderUrl, AI_Type) Then Continue For
 
                 LObj_Rs.AddNew()
                 LObj_Rs.Fields("SiteName").Value = AStr_WebUrl
@@ -91,7 +91,7 @@ Namespace Global.WSSLog
             LObj_Cn.Close()
         End Function
 
-        Private Function InScope(ByVal AStr_Web As String, ByVal AStr_Document As String, ByVal AStr_Target As String, ByVal AStr_RootFolderUrl As String, ByVal AI_Type As Integer) As Boolean
+        Private Function InScope(ByVal AStr_Site As String, ByVal AStr_Web As String, ByVal AStr_Document As String, ByVal AStr_Target As String, ByVal AStr_RootFolderUrl As String, ByVal AI_Type As Integer) As Boolean
             Select Case AI_Type
                 Case 1
                     Return String.Equals(AStr_Web, AStr_Target, StringComparison.OrdinalIgnoreCase) _
@@ -99,6 +99,9 @@ Namespace Global.WSSLog
                 Case 2
                     Return String.Equals(AStr_Web, AStr_Target, StringComparison.OrdinalIgnoreCase)
                 Case 3
+                    ' Sub webs only: a site collection below the web (e.g. under "sites/") is not one.
+                    If Not (String.Equals(AStr_Site, AStr_Target, StringComparison.OrdinalIgnoreCase) _
+                        OrElse AStr_Target.StartsWith(AStr_Site & "/", StringComparison.OrdinalIgnoreCase)) Then Return False
                     Return String.Equals(AStr_Web, AStr_Target, StringComparison.OrdinalIgnoreCase) _
                         OrElse AStr_Web.StartsWith(AStr_Target & "/", StringComparison.OrdinalIgnoreCase)
                 Case Else
