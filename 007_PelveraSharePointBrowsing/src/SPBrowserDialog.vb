@@ -150,8 +150,9 @@ Public Class SPBrowserDialog
         Me.cmdCancel.Size = New Size(75, 23)
         Me.cmdCancel.Text = "Cancel"
         Me.cmdCancel.TabIndex = 4
+        ' Sized to the form before the anchored controls go in, so they keep their places.
+        Me.BottomPanel.Size = New Size(596, 38)
         Me.BottomPanel.Dock = DockStyle.Bottom
-        Me.BottomPanel.Height = 38
         Me.BottomPanel.Controls.Add(Me.lblUrl)
         Me.BottomPanel.Controls.Add(Me.txtUrl)
         Me.BottomPanel.Controls.Add(Me.cmdOK)
@@ -353,18 +354,22 @@ Public Class SPBrowserDialog
     End Sub
 
     ''' <summary>
-    ''' A site or web node matches Site, Web or SPWeb: any web. A library node matches List and
-    ''' SPList too, since a document library is a list.
+    ''' A node can be chosen when BrowseFor holds a kind that names it: a site or web node is named
+    ''' by Site, Web and SPWeb (any web), an area by Area and PortalArea, a list by List and SPList,
+    ''' a document library by Library and SPDocumentLibrary, and by List and SPList too, since a
+    ''' library is a list.
     ''' </summary>
     Private Function CanChoose(ByVal node As SPTreeNode) As Boolean
         Dim matchingTypes As SPTreeNodeType = node.Type
         Select Case node.Type
             Case SPTreeNodeType.Site, SPTreeNodeType.Web
-                matchingTypes = SPTreeNodeType.Site Or SPTreeNodeType.Web
+                matchingTypes = SPTreeNodeType.Site Or SPTreeNodeType.Web Or SPTreeNodeType.SPWeb
+            Case SPTreeNodeType.Area
+                matchingTypes = SPTreeNodeType.Area Or SPTreeNodeType.PortalArea
+            Case SPTreeNodeType.List
+                matchingTypes = SPTreeNodeType.List Or SPTreeNodeType.SPList
             Case SPTreeNodeType.Library
-                matchingTypes = SPTreeNodeType.Library Or SPTreeNodeType.List
-            Case SPTreeNodeType.None
-                Return False
+                matchingTypes = SPTreeNodeType.Library Or SPTreeNodeType.SPDocumentLibrary Or SPTreeNodeType.List Or SPTreeNodeType.SPList
         End Select
         Return (Me.BrowseFor And matchingTypes) <> 0
     End Function

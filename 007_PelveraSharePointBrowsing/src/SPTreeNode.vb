@@ -35,7 +35,7 @@ Partial Public Class SPTreeNode
     ''' with VirtualServer, and None gives an empty string.
     ''' </summary>
     Public Function GetTypeAsString() As String
-        Dim typeNameString As String
+        Dim typeNameString As String = Me.Type.ToString()
         Select Case Me.Type
             Case SPTreeNodeType.None
                 Return ""

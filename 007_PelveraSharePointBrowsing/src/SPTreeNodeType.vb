@@ -1,8 +1,8 @@
 Imports System
 ''' <summary>
 ''' Kind of a browse tree node, and (combined with Or) the kinds SPBrowserDialog.BrowseFor lets
-''' the user choose. PortalArea, SPWeb, SPList and SPDocumentLibrary are other names for Area,
-''' Web, List and Library.
+''' the user choose. PortalArea, SPWeb, SPList and SPDocumentLibrary are only asked for: they
+''' choose Area, site or web, List and Library nodes; nodes carry the other kinds.
 ''' </summary>
 <Flags()> _
 Public Enum SPTreeNodeType
@@ -18,8 +18,8 @@ Public Enum SPTreeNodeType
     Folder = 256
     File = 512
     List = 1024
-    PortalArea = Area
-    SPWeb = Web
-    SPList = List
-    SPDocumentLibrary = Library
+    PortalArea = 2048
+    SPWeb = 4096
+    SPList = 8192
+    SPDocumentLibrary = 16384
 End Enum
