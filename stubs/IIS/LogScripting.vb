@@ -78,12 +78,6 @@ Namespace IISLog
             End Get
         End Property
 
-        Public ReadOnly Property URIQuery As Object
-            Get
-                Return Field("cs-uri-query")
-            End Get
-        End Property
-
         Public ReadOnly Property UserName As Object
             Get
                 Return Field("cs-username")
@@ -93,24 +87,6 @@ Namespace IISLog
         Public ReadOnly Property ClientIP As Object
             Get
                 Return Field("c-ip")
-            End Get
-        End Property
-
-        Public ReadOnly Property Method As Object
-            Get
-                Return Field("cs-method")
-            End Get
-        End Property
-
-        Public ReadOnly Property ProtocolStatus As Object
-            Get
-                Return Field("sc-status")
-            End Get
-        End Property
-
-        Public ReadOnly Property BytesSent As Object
-            Get
-                Return Field("sc-bytes")
             End Get
         End Property
 

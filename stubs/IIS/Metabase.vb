@@ -110,7 +110,7 @@ Namespace IISLog.Metabase
             End Get
         End Property
 
-        Public ReadOnly Property ServerComment As String
+        Private ReadOnly Property ServerComment As String
             Get
                 If IsAdminSite() Then Return "SharePoint Central Administration"
                 Return Attr(MSite, "Description")

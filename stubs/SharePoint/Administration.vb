@@ -85,12 +85,6 @@ Namespace Microsoft.SharePoint.Administration
             End Get
         End Property
 
-        Public ReadOnly Property LoggingEnabled As Boolean
-            Get
-                Return AttrBool(FarmStore.Root, "UsageLoggingEnabled", True)
-            End Get
-        End Property
-
         Friend Shared Function FarmPath(ByVal p As String) As String
             Return Path.GetFullPath(Path.Combine(Path.GetDirectoryName(FarmStore.FilePath), p))
         End Function
@@ -278,12 +272,6 @@ Namespace Microsoft.SharePoint.Administration
         Default Public ReadOnly Property Item(ByVal url As String) As SPSite
             Get
                 Return New SPSite(url)
-            End Get
-        End Property
-
-        Public ReadOnly Property Names As String()
-            Get
-                Return MVs.E.Elements("Site").Select(Function(s) SitePath(s)).ToArray()
             End Get
         End Property
 

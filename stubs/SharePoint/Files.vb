@@ -99,13 +99,6 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property ParentListId As Guid
-            Get
-                If MList Is Nothing Then Return Guid.Empty
-                Return AttrGuid(MList, "ID")
-            End Get
-        End Property
-
         Public ReadOnly Property SubFolders As SPFolderCollection
             Get
                 Dim names As New List(Of String)
@@ -368,14 +361,6 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property CheckedOutBy As SPUser
-            Get
-                Dim x As XElement = Need()
-                If x.Attribute("CheckedOutBy") Is Nothing Then Return Nothing
-                Return SPUser.ById(MFolder.Web.SiteElement, AttrInt(x, "CheckedOutBy"), MFolder.Web)
-            End Get
-        End Property
-
         ' The current version number: one more than the earlier versions kept.
         Friend ReadOnly Property VersionNumber As Integer
             Get
@@ -424,13 +409,6 @@ Namespace Microsoft.SharePoint
                 Return Path.Combine(FarmStore.ContentFolder(), rel)
             End Get
         End Property
-
-        ' The bytes kept for the file, or none for a file the farm file only describes.
-        Public Function OpenBinary() As Byte()
-            Need()
-            If File.Exists(ContentPath) Then Return File.ReadAllBytes(ContentPath)
-            Return New Byte() {}
-        End Function
 
         ' Stores the bytes beside the farm file; overwriting keeps the former file as a version when
         ' the list keeps versions.
@@ -546,12 +524,6 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property CheckInComment As String
-            Get
-                Return Attr(E, "Comment")
-            End Get
-        End Property
-
         Public ReadOnly Property Url As String
             Get
                 Return "_vti_history/" & ID.ToString(CultureInfo.InvariantCulture) & "/" & MFile.Url
@@ -611,18 +583,6 @@ Namespace Microsoft.SharePoint.WebPartPages
         Public ReadOnly Property Description As String
             Get
                 Return Attr(E, "Description")
-            End Get
-        End Property
-
-        Public ReadOnly Property ZoneID As String
-            Get
-                Return Attr(E, "Zone")
-            End Get
-        End Property
-
-        Public ReadOnly Property IsVisible As Boolean
-            Get
-                Return Not AttrBool(E, "Hidden")
             End Get
         End Property
 

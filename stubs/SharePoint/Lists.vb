@@ -164,13 +164,10 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public Property Title As String
+        Public ReadOnly Property Title As String
             Get
                 Return Attr(E, "Title")
             End Get
-            Set(ByVal value As String)
-                E.SetAttributeValue("Title", value)
-            End Set
         End Property
 
         Public ReadOnly Property Description As String
@@ -421,18 +418,11 @@ Namespace Microsoft.SharePoint
         Friend Sub New(ByVal index As Integer)
             Me.Index = index
         End Sub
-
-        Public ReadOnly Property PagingInfo As String
-            Get
-                Return "Paged=TRUE&p_ID=" & Index.ToString(CultureInfo.InvariantCulture)
-            End Get
-        End Property
     End Class
 
     Public Class SPQuery
         Public Property Query As String = ""
         Public Property ViewAttributes As String = ""
-        Public Property ViewFields As String = ""
         Public Property RowLimit As UInteger
         Public Property ListItemCollectionPosition As SPListItemCollectionPosition
     End Class
@@ -513,12 +503,6 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property ParentList As SPList
-            Get
-                Return MList
-            End Get
-        End Property
-
         Public ReadOnly Property Title As String
             Get
                 Return CStr(ValueOf("Title"))
@@ -546,15 +530,12 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Default Public Property Item(ByVal fieldName As String) As Object
+        Default Public ReadOnly Property Item(ByVal fieldName As String) As Object
             Get
                 Dim def As FieldDef = FieldDefs.For(MList).FirstOrDefault(Function(f) String.Equals(f.Name, fieldName, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(f.Title, fieldName, StringComparison.OrdinalIgnoreCase))
                 If def Is Nothing Then Throw New ArgumentException("Value does not fall within the expected range.")
                 Return ValueOf(def.Name)
             End Get
-            Set(ByVal value As Object)
-                E.SetAttributeValue(fieldName, value)
-            End Set
         End Property
 
         ' Dates come back in the web's local time, users as "id;#name".
@@ -787,12 +768,6 @@ Namespace Microsoft.SharePoint
         Public ReadOnly Property ReadOnlyField As Boolean
             Get
                 Return MDef.ReadOnly
-            End Get
-        End Property
-
-        Public ReadOnly Property ParentList As SPList
-            Get
-                Return MList
             End Get
         End Property
 

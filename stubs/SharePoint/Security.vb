@@ -112,19 +112,13 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property Notes As String
-            Get
-                Return Attr(E, "Notes")
-            End Get
-        End Property
-
         Public ReadOnly Property IsDomainGroup As Boolean
             Get
                 Return AttrBool(E, "IsDomainGroup")
             End Get
         End Property
 
-        Public ReadOnly Property IsSiteAdmin As Boolean
+        Friend ReadOnly Property IsSiteAdmin As Boolean
             Get
                 Return AttrBool(E, "IsSiteAdmin")
             End Get
@@ -140,7 +134,7 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property Groups As SPGroupCollection
+        Friend ReadOnly Property Groups As SPGroupCollection
             Get
                 Dim w As SPWeb = MWeb
                 If w Is Nothing Then w = New SPSite(SiteOf(E)).RootWeb

@@ -227,12 +227,6 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property Names As String()
-            Get
-                Return MItems.Select(Function(w) w.Name).ToArray()
-            End Get
-        End Property
-
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return MItems.GetEnumerator()
         End Function
@@ -285,13 +279,10 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public Property Title As String
+        Public ReadOnly Property Title As String
             Get
                 Return Attr(E, "Title")
             End Get
-            Set(ByVal value As String)
-                E.SetAttributeValue("Title", value)
-            End Set
         End Property
 
         Public ReadOnly Property Description As String
@@ -370,13 +361,6 @@ Namespace Microsoft.SharePoint
             Get
                 If IsRootWeb Then Return Nothing
                 Return New SPWeb(MSite, E.Parent)
-            End Get
-        End Property
-
-        Public ReadOnly Property ParentWebId As Guid
-            Get
-                If IsRootWeb Then Return Guid.Empty
-                Return AttrGuid(E.Parent, "ID")
             End Get
         End Property
 
@@ -494,12 +478,6 @@ Namespace Microsoft.SharePoint
         Public ReadOnly Property Files As SPFileCollection
             Get
                 Return RootFolder.Files
-            End Get
-        End Property
-
-        Public ReadOnly Property Folders As SPFolderCollection
-            Get
-                Return RootFolder.SubFolders
             End Get
         End Property
 
@@ -658,12 +636,6 @@ Namespace Microsoft.SharePoint
                 Return New SPTimeZone(New XElement("TimeZone", New XAttribute("ID", id), New XAttribute("Bias", 0)))
             End Get
         End Property
-
-        Public ReadOnly Property LocaleId As UInteger
-            Get
-                Return MWeb.Language
-            End Get
-        End Property
     End Class
 
     Public Class SPTimeZone
@@ -688,10 +660,6 @@ Namespace Microsoft.SharePoint
         ' Bias in minutes as in the farm file: local time = UTC - bias.
         Public Function UTCToLocalTime(ByVal [date] As DateTime) As DateTime
             Return [date].AddMinutes(-AttrInt(E, "Bias"))
-        End Function
-
-        Public Function LocalTimeToUTC(ByVal [date] As DateTime) As DateTime
-            Return [date].AddMinutes(AttrInt(E, "Bias"))
         End Function
 
         Public Overrides Function ToString() As String
@@ -735,12 +703,6 @@ Namespace Microsoft.SharePoint
         Friend Shared Function FromLcid(ByVal lcid As Integer) As SPLanguage
             Return New SPLanguage(lcid)
         End Function
-
-        Public ReadOnly Property LCID As Integer
-            Get
-                Return MLcid
-            End Get
-        End Property
 
         Public ReadOnly Property DisplayName As String
             Get
