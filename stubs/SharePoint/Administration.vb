@@ -10,8 +10,8 @@ Namespace Microsoft.SharePoint.Administration
     ' Started is the same state as Ready (callers test either name).
     Public Enum SPVirtualServerState
         NeedExtend = 0
-        Ready = 1
         Started = 1
+        Ready = 1
         [Error] = 2
         RestartRequired = 3
         NotAdministrable = 4

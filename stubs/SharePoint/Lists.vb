@@ -564,6 +564,8 @@ Namespace Microsoft.SharePoint
                 Case "file_x0020_size"
                     If E.Name.LocalName = "File" Then Return AttrLong(E, "Length")
                     Return Nothing
+                Case "displayresponse"
+                    Return "View Response #" & ID.ToString(CultureInfo.InvariantCulture)
                 Case "url"
                     If E.Attribute("URL") IsNot Nothing Then Return Attr(E, "URL")
                     Return web.Url & "/" & Url
