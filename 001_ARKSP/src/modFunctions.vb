@@ -21,7 +21,10 @@ Partial Module modFunctions
     Private Const Name As String = "modFunctions"
 
     Private _canShowDialog As Boolean
-    Public Declare Function LockWindowUpdate Lib "user32" (ByVal hwndLock As Long) As Long
+    ' user32 is not on this platform: LockWindowUpdate only suspended painting, so here it does nothing.
+    Public Function LockWindowUpdate(ByVal hwndLock As Long) As Long
+        Return 0
+    End Function
 
     Private _cleanupDate As DateTime
 
