@@ -583,7 +583,7 @@ Namespace Microsoft.SharePoint
     End Class
 
     ' One line of a usage log file.
-    Public Class UsageHit
+    Friend Class UsageHit
         Public Time As DateTime
         Public SiteUrl As String
         Public WebUrl As String
@@ -596,7 +596,7 @@ Namespace Microsoft.SharePoint
 
     ' Reads the usage log files of a virtual server: LogFilesDirectory\<virtual server id>\
     ' yyyy-MM-dd\*.log, one tab-separated hit a line (see SampleFarm\usage-format.txt).
-    Public Module UsageLog
+    Friend Module UsageLog
         Public Function Hits(ByVal vs As XElement) As List(Of UsageHit)
             Dim result As New List(Of UsageHit)
             Dim root As String = Path.Combine(New SPUsageSettings().LogFilesDirectory, AttrGuid(vs, "Id").ToString())
