@@ -65,6 +65,32 @@ Public Class SupportTests
     End Sub
 
     <Fact>
+    Public Sub SingleSignOnServerSettingsInPortalMode()
+        clsInfo.GB_IsWss = False
+        Dim rows = Collect("SSO", "Single Sign-on Server Settings")
+        Dim value As Func(Of String, String) = Function(p) rows.Single(Function(r) r("Properties") = p)("Values")
+        Assert.Equal(Microsoft.SharePoint.Portal.SingleSignon.Configuration.TicketTimeoutMin.ToString, value("Ticket Time out (in min)"))
+        Assert.Equal(Microsoft.SharePoint.Portal.SingleSignon.Configuration.SQLServer, value("SQL Server"))
+        Assert.Equal(Microsoft.SharePoint.Portal.SingleSignon.Configuration.AdminGroup, value("Single Sign-On - Account Name"))
+    End Sub
+
+    <Fact>
+    Public Sub PortalAudiencesOfThePortalSite()
+        clsInfo.GB_IsWss = False
+        Dim rows = Collect("PORTAL", "Portal Audience")
+        Dim site As Microsoft.SharePoint.Portal.Topology.PortalSite = Nothing
+        For Each site In New Microsoft.SharePoint.Portal.Topology.TopologyManager().PortalSites
+            Exit For
+        Next
+        Dim names As New List(Of String)
+        For Each a As Microsoft.SharePoint.Portal.Audience.Audience In New Microsoft.SharePoint.Portal.Audience.AudienceManager(Microsoft.SharePoint.Portal.PortalApplication.GetContext(site.ID)).Audiences
+            names.Add(a.AudienceName)
+        Next
+        Assert.Equal(names.OrderBy(Function(s) s).ToArray(), Column(rows, "Audience Name").OrderBy(Function(s) s).ToArray())
+        Assert.All(rows, Sub(r) Assert.Equal("Portal", r("Portal Name")))
+    End Sub
+
+    <Fact>
     Public Sub SiteSummaryOfTheConnectedSite()
         Dim web As SPWeb = New SPSite("http://localhost").OpenWeb()
         Dim row = Collect("SITE", "Site Summary", 3, "http://localhost").Single()
