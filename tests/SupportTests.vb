@@ -162,6 +162,18 @@ Public Class SupportTests
         Assert.All(deleted, Sub(r) Assert.StartsWith("/Shared Documents/", r("Item URL")))
     End Sub
 
+    <Fact>
+    Public Sub DeletedItemsStayInTheScopeType()
+        ' sites/projects is another site collection under the root web's path, no sub web of it.
+        Dim subs = Collect("LIST", "Last Deleted Items", 3, "http://localhost")
+        Assert.NotEmpty(subs)
+        Assert.DoesNotContain(subs, Function(r) r("Item URL").StartsWith("/sites/"))
+        MGlobal.Zap(MDb, "tblList_Deleted_Items")
+        Dim vs = Collect("LIST", "Last Deleted Items", 4, "http://localhost/sites/projects")
+        Assert.Contains(vs, Function(r) r("Item URL").StartsWith("/sites/projects/"))
+        Assert.Contains(vs, Function(r) Not r("Item URL").StartsWith("/sites/"))
+    End Sub
+
     Private Shared Function WebsBelow(ByVal AWeb As SPWeb) As Integer
         For Each w As SPWeb In AWeb.Webs
             WebsBelow += 1 + WebsBelow(w)

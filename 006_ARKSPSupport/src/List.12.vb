@@ -149,9 +149,9 @@ ErrHandler:
 
     ''' <summary>
     ''' A deleted document is moved into the SHADOW folder of its library, so a request for
-    ''' ".../SHADOW/name(n).ext" records its deletion. Each such request under this web (or under
-    ''' the connected list's root folder) within the last MI_ListItems days adds one row to
-    ''' tblList_Deleted_Items, once per document URL and file.
+    ''' ".../SHADOW/name(n).ext" records its deletion. Each such request in scope (the connected
+    ''' list's root folder, the web, its sub webs or the virtual server, by type) within the last
+    ''' MI_ListItems days adds one row to tblList_Deleted_Items, once per document URL and file.
     ''' </summary>
     Private Sub ProcessFile(ByVal MObj_VirtualServer As SPVirtualServer, ByVal AStrLogFile As String, ByVal objIIS As Object, ByVal iVirtualServerInstanceId As Integer)
         On Error GoTo Errhandler
@@ -160,8 +160,10 @@ ErrHandler:
         Dim strScope As String
         Dim datDeleted As Date
 
-        ' Server-relative path the document must lie under, e.g. "/sites/a/Shared Documents/".
-        strScope = New Uri(M_Web.Url).AbsolutePath.TrimEnd("/") & "/"
+        ' Server-relative path the document must lie under, e.g. "/sites/a/Shared Documents/";
+        ' the whole virtual server for type 4.
+        strScope = "/"
+        If Not MB_AllSitesInVirtualServer Then strScope = New Uri(M_Web.Url).AbsolutePath.TrimEnd("/") & "/"
         If MB_IsConnectedListOnly Then strScope = strScope & M_RootFolderName & "/"
 
 1:      LogFileName = Mid(AStrLogFile, InStrRev(AStrLogFile, "\") + 1)
@@ -174,7 +176,7 @@ ErrHandler:
 7:              strDocUrl = ShadowToDocUrl(strStem)
                 datDeleted = objIISLog.DateTime.ToLocalTime
 8:              If strDocUrl.ToLower.StartsWith(strScope.ToLower) And DateDiff(DateInterval.Day, datDeleted, Now) < MI_ListItems _
-                        And Not objDict.Exists(strDocUrl) Then
+                        AndAlso Not objDict.Exists(strDocUrl) AndAlso InWebScope(strDocUrl) Then
 9:                  objDict.Add(strDocUrl, LogFileName)
                     MObj_Rs.AddNew()
                     MObj_Rs.Fields("SiteName").Value = MStr_Url
@@ -193,6 +195,21 @@ Errhandler:
         MObj_Global.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description, AStrLogFile)
         Resume Next
     End Sub
+    ''' <summary>
+    ''' Whether the web holding a server-relative document URL is in the report's scope: type 2
+    ''' the connected web itself, type 3 it or a web below it in its site collection; the
+    ''' connected list (1) and the whole virtual server (4) need no look-up.
+    ''' </summary>
+    Private Function InWebScope(ByVal AStrDocUrl As String) As Boolean
+        Dim objSite As SPSite
+        Dim strWebUrl As String
+        If Not (MB_IsListInConnectedSite Or MB_IsListInConnectedSiteAndSubSite) Then Return True
+        objSite = New SPSite(New Uri(New Uri(M_Web.Url), AStrDocUrl).ToString)
+        strWebUrl = objSite.OpenWeb().Url.TrimEnd("/")
+        If MB_IsListInConnectedSite Then Return String.Equals(strWebUrl, M_Web.Url.TrimEnd("/"), StringComparison.OrdinalIgnoreCase)
+        Return String.Equals(objSite.Url.TrimEnd("/"), M_Web.Site.Url.TrimEnd("/"), StringComparison.OrdinalIgnoreCase) _
+            AndAlso (strWebUrl & "/").ToLower.StartsWith(M_Web.Url.TrimEnd("/").ToLower & "/")
+    End Function
 #End Region
 
 End Class
