@@ -153,7 +153,8 @@ Namespace AxVSFlex7U
                     MRows.Add(NewRow())
                 End While
                 If MFixedRows > value Then MFixedRows = value
-                If MRow >= value Then MRow = value - 1
+                ' The cursor is kept on a row (0 when every row goes), as callers read Row right after refilling.
+                MRow = Math.Max(0, Math.Min(MRow, value - 1))
                 LayoutChanged()
             End Set
         End Property
