@@ -514,6 +514,9 @@ Partial Class frmCustomReport
         Me.GrdSelected.Location = CType(resources.GetObject("GrdSelected.Location"), System.Drawing.Point)
         Me.GrdSelected.Name = "GrdSelected"
         Me.GrdSelected.OcxState = CType(resources.GetObject("GrdSelected.OcxState"), System.Windows.Forms.AxHost.State)
+        ' The grid's saved ActiveX state, not available here, held no rows: the code counts rows
+        ' from 0 before the first report type is chosen.
+        Me.GrdSelected.Rows = 0
         Me.GrdSelected.RightToLeft = CType(resources.GetObject("GrdSelected.RightToLeft"), Boolean)
         Me.GrdSelected.Size = CType(resources.GetObject("GrdSelected.Size"), System.Drawing.Size)
         Me.GrdSelected.TabIndex = CType(resources.GetObject("GrdSelected.TabIndex"), Integer)
