@@ -79,6 +79,9 @@ Namespace ADODB
             MRows.Clear()
             MPending = Nothing
             Dim LRowIdAt As Integer = -1
+            ' After ALTER TABLE on another connection, Mono.Data.Sqlite's first run of a statement
+            ' still gives the old column list; stepping any statement first reloads the schema.
+            MCn.ExecuteNonQuery("SELECT 1 FROM sqlite_master LIMIT 0", Nothing)
             Using LCmd As New SqliteCommand(LSql, MCn.Sqlite)
                 Using LReader As SqliteDataReader = LCmd.ExecuteReader()
                     Dim LDeclared As New List(Of Integer)
