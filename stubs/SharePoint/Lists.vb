@@ -383,9 +383,10 @@ Namespace Microsoft.SharePoint
             MyBase.New(web, e)
         End Sub
 
+        ''' <summary>Server-relative, as DefaultViewUrl; the farm file's attribute is web-relative.</summary>
         Public ReadOnly Property DocumentTemplateUrl As String
             Get
-                Return Attr(E, "DocumentTemplateUrl", FolderUrl & "/Forms/template.doc")
+                Return MWeb.ServerRelativeUrl.TrimEnd("/"c) & "/" & TrimSlashes(Attr(E, "DocumentTemplateUrl", FolderUrl & "/Forms/template.doc"))
             End Get
         End Property
     End Class
