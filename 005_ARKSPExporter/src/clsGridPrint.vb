@@ -20,6 +20,7 @@ Namespace Global.ARKSPPreview
         Private MSngWidths() As Single 'their widths on the page
         Private MIRow As Integer 'next grid row to print
         Private MIPage As Integer
+        Private MBlnInPoints As Boolean 'draw in points rather than the default unit
         Private MFntTitle, MFntText, MFntHeader As Font
 
         Public Sub New(ByVal AObjGrid As Object, ByVal AStrTitle As String, Optional ByVal AStrSubTitle As String = "")
@@ -35,8 +36,6 @@ Namespace Global.ARKSPPreview
                     MICols(MICols.Length - 1) = LICol
                 End If
             Next
-            ' Wide reports go across the page.
-            MObjDoc.DefaultPageSettings.Landscape = MICols.Length > 5
         End Sub
 
         Public ReadOnly Property Document() As PrintDocument
@@ -46,15 +45,24 @@ Namespace Global.ARKSPPreview
         End Property
 
         ''' <summary>
-        ''' Shows the pages in the print-preview dialog, whose Print button prints them to the
-        ''' default printer.
+        ''' Shows the pages in the print-preview dialog. Its Print button (the first of its tool
+        ''' bar) prints them to the default printer; without ABlnCanPrint that button is hidden.
         ''' </summary>
-        Public Function ShowPreview(Optional ByVal AObjOwner As IWin32Window = Nothing) As DialogResult
+        Public Function ShowPreview(Optional ByVal AObjOwner As IWin32Window = Nothing, Optional ByVal ABlnCanPrint As Boolean = True) As DialogResult
             Dim LObjDlg As New PrintPreviewDialog
             LObjDlg.Document = MObjDoc
             LObjDlg.Text = "Print Preview - " & MObjDoc.DocumentName
+            ' The whole screen, also where no window manager maximizes windows.
+            LObjDlg.StartPosition = FormStartPosition.Manual
+            LObjDlg.Bounds = Screen.PrimaryScreen.WorkingArea
             LObjDlg.WindowState = FormWindowState.Maximized
             LObjDlg.UseAntiAlias = True
+            If Not ABlnCanPrint Then
+                For Each LObjCtl As Control In LObjDlg.Controls
+                    If TypeOf LObjCtl Is ToolStrip Then CType(LObjCtl, ToolStrip).Items(0).Visible = False
+                    If TypeOf LObjCtl Is ToolBar Then CType(LObjCtl, ToolBar).Buttons(0).Visible = False
+                Next
+            End If
             ShowPreview = LObjDlg.ShowDialog(AObjOwner)
             LObjDlg.Dispose()
         End Function
@@ -79,35 +87,52 @@ Namespace Global.ARKSPPreview
             MIRow = 1
             MIPage = 0
             MSngWidths = Nothing
-            MFntTitle = New Font("Arial", 12, FontStyle.Bold)
-            MFntHeader = New Font("Arial", 8, FontStyle.Bold)
-            MFntText = New Font("Arial", 8)
-        End Sub
-
-        Private Sub MObjDoc_EndPrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles MObjDoc.EndPrint
-            MFntTitle.Dispose()
-            MFntHeader.Dispose()
-            MFntText.Dispose()
+            ' Mono's printer graphics places text in points whatever the page unit, so there
+            ' lines and text meet only when the page unit is the point too (the margins come in
+            ' hundredths of an inch); its preview graphics draws text right only in the default
+            ' unit. Mono previews through the status-dialog controller and prints through the
+            ' standard one; .NET uses the status-dialog controller for both, and either unit.
+            MBlnInPoints = Not (TypeOf MObjDoc.PrintController Is PrintControllerWithStatusDialog Or TypeOf MObjDoc.PrintController Is PreviewPrintController)
+            ' Font sizes in page units (points, or hundredths of an inch), so that text keeps its
+            ' size whatever resolution the graphics claims. They are not disposed after printing:
+            ' Mono's printing still renders a page's text after the EndPrint event.
+            Dim LSngUnitsPerPoint As Single = IIf(MBlnInPoints, 1.0F, 100.0F / 72.0F)
+            MFntTitle = New Font("Arial", 12 * LSngUnitsPerPoint, FontStyle.Bold, GraphicsUnit.World)
+            MFntHeader = New Font("Arial", 8 * LSngUnitsPerPoint, FontStyle.Bold, GraphicsUnit.World)
+            MFntText = New Font("Arial", 8 * LSngUnitsPerPoint, FontStyle.Regular, GraphicsUnit.World)
         End Sub
 
         ''' <summary>
         ''' Widths from the longest text of each shown column (header and up to MaxMeasuredRows
-        ''' rows), no column over a third of the page, then all scaled to fill the page width.
+        ''' rows), no column over a third of the page, then fitted to the page width: a narrower
+        ''' report is widened in proportion; a wider one keeps each column as wide as its
+        ''' longest header word and takes the rest from the columns' longer texts, which wrap.
         ''' </summary>
         Private Sub MeasureColumns(ByVal g As Graphics, ByVal ASngPageWidth As Single)
-            Dim LSngTotal As Single = 0
+            Dim LSngTotal As Single = 0, LSngMinTotal As Single = 0
+            Dim LSngMin(MICols.Length - 1) As Single
             ReDim MSngWidths(MICols.Length - 1)
             For i As Integer = 0 To MICols.Length - 1
-                Dim LSngW As Single = g.MeasureString(CStr(MObjGrid.TextMatrix(0, MICols(i))), MFntHeader).Width
+                Dim LStrHeader As String = CStr(MObjGrid.TextMatrix(0, MICols(i)))
+                Dim LSngW As Single = g.MeasureString(LStrHeader, MFntHeader).Width
                 For LIRow As Integer = 1 To Math.Min(MObjGrid.Rows - 1, MaxMeasuredRows)
                     LSngW = Math.Max(LSngW, g.MeasureString(CStr(MObjGrid.TextMatrix(LIRow, MICols(i))), MFntText).Width)
                 Next
                 MSngWidths(i) = Math.Min(LSngW + 2 * CellPadding, ASngPageWidth / 3)
+                For Each LStrWord As String In LStrHeader.Split(" "c)
+                    LSngMin(i) = Math.Max(LSngMin(i), g.MeasureString(LStrWord, MFntHeader).Width + 2 * CellPadding)
+                Next
+                LSngMin(i) = Math.Min(LSngMin(i), MSngWidths(i))
                 LSngTotal = LSngTotal + MSngWidths(i)
+                LSngMinTotal = LSngMinTotal + LSngMin(i)
             Next
             If LSngTotal <= 0 Then Exit Sub
             For i As Integer = 0 To MICols.Length - 1
-                MSngWidths(i) = MSngWidths(i) * ASngPageWidth / LSngTotal
+                If LSngTotal <= ASngPageWidth Or LSngMinTotal >= ASngPageWidth Or LSngTotal <= LSngMinTotal Then
+                    MSngWidths(i) = MSngWidths(i) * ASngPageWidth / LSngTotal
+                Else
+                    MSngWidths(i) = LSngMin(i) + (MSngWidths(i) - LSngMin(i)) * (ASngPageWidth - LSngMinTotal) / (LSngTotal - LSngMinTotal)
+                End If
             Next
         End Sub
 
@@ -135,7 +160,11 @@ Namespace Global.ARKSPPreview
 
         Private Sub MObjDoc_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles MObjDoc.PrintPage
             Dim g As Graphics = e.Graphics
-            Dim LRect As Rectangle = e.MarginBounds
+            Dim LRect As RectangleF = e.MarginBounds
+            If MBlnInPoints Then
+                g.PageUnit = GraphicsUnit.Point
+                LRect = New RectangleF(LRect.Left * 0.72F, LRect.Top * 0.72F, LRect.Width * 0.72F, LRect.Height * 0.72F)
+            End If
             Dim LSngY As Single = LRect.Top
             Dim LSngBottom As Single = LRect.Bottom - MFntText.GetHeight(g) - CellPadding
             Dim LSngH As Single
@@ -145,10 +174,10 @@ Namespace Global.ARKSPPreview
 
             ' Title, subtitle and a rule.
             g.DrawString(MStrTitle, MFntTitle, Brushes.Black, New RectangleF(LRect.Left, LSngY, LRect.Width, MFntTitle.GetHeight(g) * 2))
-            LSngY = LSngY + g.MeasureString(MStrTitle, MFntTitle, LRect.Width).Height
+            LSngY = LSngY + g.MeasureString(MStrTitle, MFntTitle, CInt(LRect.Width)).Height
             If MStrSubTitle <> "" Then
                 g.DrawString(MStrSubTitle, MFntHeader, Brushes.Black, New RectangleF(LRect.Left, LSngY, LRect.Width, MFntHeader.GetHeight(g) * 2))
-                LSngY = LSngY + g.MeasureString(MStrSubTitle, MFntHeader, LRect.Width).Height
+                LSngY = LSngY + g.MeasureString(MStrSubTitle, MFntHeader, CInt(LRect.Width)).Height
             End If
             LSngY = LSngY + CellPadding
             g.DrawLine(Pens.Black, LRect.Left, LSngY, LRect.Right, LSngY)
