@@ -155,7 +155,7 @@ ErrProc:
         ' attribute value; an out-of-range ID raises an error to the caller because this function
         ' has no handler.
         Dim nChildNode As XmlNode = oNode.ChildNodes(ID)
-        Dim sName As String = nChildNode.Attributes.Item("Name").Value
+        Dim sName As String = nChildNode.Attributes("Name").Value
         Return sName
     End Function
 
