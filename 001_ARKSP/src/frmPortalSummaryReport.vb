@@ -169,10 +169,10 @@ Public Class frmPortalSummaryReport
         ' A date equal to DateTime.MinValue plus one second is shown as "Not applicable", and
         ' DateTime.MinValue itself is shown as "Not compiled".
         If InStr(AStrCol, "[Last Compilation]") > 0 Then
-            AStrCol = Replace(AStrCol, "[Last Compilation]", "iif(Format([Last Compilation], 'yyyyMMddHHmmss')= " & GObjGlobal.Quotes(Format(DateTime.MinValue.AddSeconds(1), "yyyyMMddHHmmss")) & "'Not applicable',iif(Format([Last Compilation], 'yyyyMMddHHmmss')= " & GObjGlobal.Quotes(Format(DateTime.MinValue, "yyyyMMddHHmmss")) & "'Not compiled', [Last Compilation])) as [Last Compilation]")
+            AStrCol = Replace(AStrCol, "[Last Compilation]", "iif(Format([Last Compilation], 'yyyyMMddHHmmss')= " & GObjGlobal.Quotes(Format(DateTime.MinValue.AddSeconds(1), "yyyyMMddHHmmss")) & ",'Not applicable',iif(Format([Last Compilation], 'yyyyMMddHHmmss')= " & GObjGlobal.Quotes(Format(DateTime.MinValue, "yyyyMMddHHmmss")) & ",'Not compiled', [Last Compilation])) as [Last Compilation]")
         End If
         If InStr(AStrCol, "[Last Rule Update]") > 0 Then
-            AStrCol = Replace(AStrCol, "[Last Rule Update]", "iif(Format([Last Rule Update], 'yyyyMMddHHmmss')= " & GObjGlobal.Quotes(Format(DateTime.MinValue.AddSeconds(1), "yyyyMMddHHmmss")) & "'Not applicable',iif(Format([Last Rule Update], 'yyyyMMddHHmmss')= " & GObjGlobal.Quotes(Format(DateTime.MinValue, "yyyyMMddHHmmss")) & "'Not compiled', [Last Rule Update])) as [Last Rule Update]")
+            AStrCol = Replace(AStrCol, "[Last Rule Update]", "iif(Format([Last Rule Update], 'yyyyMMddHHmmss')= " & GObjGlobal.Quotes(Format(DateTime.MinValue.AddSeconds(1), "yyyyMMddHHmmss")) & ",'Not applicable',iif(Format([Last Rule Update], 'yyyyMMddHHmmss')= " & GObjGlobal.Quotes(Format(DateTime.MinValue, "yyyyMMddHHmmss")) & ",'Not compiled', [Last Rule Update])) as [Last Rule Update]")
         End If
         Dim StrFieldName As String
         GroupByField(StrFieldName)
