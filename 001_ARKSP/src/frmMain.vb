@@ -65,8 +65,9 @@ Public Class frmMain
             End If
             If Cancelled Then
                 ClearDB()
+                ' Close ends the ShowDialog that Main is in; a form disposed inside its own Load
+                ' makes that ShowDialog throw (Cannot access a disposed object).
                 Me.Close()
-                Me.Dispose()
                 Exit Sub
             End If
         Else

@@ -53,9 +53,13 @@ Public Class frmAbout
     End Sub
 
     Private Sub CmdUpgrade_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdUpgrade.Click
-        ' Opens whatever address is in Tag, which the designer or LoadEvalDetails sets.
+        ' Opens whatever address is in Tag, which the designer or LoadEvalDetails sets. Where the
+        ' desktop has no handler for it, Process.Start raises; that is logged as Help's is.
+        On Error GoTo ErrHandler
         Process.Start(CmdUpgrade.Tag)
-
+        Exit Sub
+ErrHandler:
+        GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, CmdUpgrade.Tag)
     End Sub
 
     Private Sub CmdLicence_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdLicence.Click
