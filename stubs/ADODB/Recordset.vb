@@ -287,11 +287,16 @@ Namespace ADODB
                 For i As Integer = 0 To MNames.Count - 1
                     If String.Equals(MNames(i), CStr(AIndex), StringComparison.OrdinalIgnoreCase) Then Return i
                 Next
-                Throw New IndexOutOfRangeException("Item cannot be found in the collection corresponding to the requested name or ordinal: " & CStr(AIndex))
+                Throw ItemNotFound(CStr(AIndex))
             End If
             Dim LIndex As Integer = CInt(AIndex)
-            If LIndex < 0 OrElse LIndex >= MNames.Count Then Throw New IndexOutOfRangeException("Item cannot be found in the collection corresponding to the requested name or ordinal: " & LIndex)
+            If LIndex < 0 OrElse LIndex >= MNames.Count Then Throw ItemNotFound(CStr(LIndex))
             Return LIndex
+        End Function
+
+        ' ADO's adErrItemNotFound: the caller's Err.Number reads 3265.
+        Private Shared Function ItemNotFound(ByVal AName As String) As Exception
+            Return New System.Runtime.InteropServices.COMException("Item cannot be found in the collection corresponding to the requested name or ordinal: " & AName, &H800A0CC1)
         End Function
 
         Private Function CurrentRow() As RowData
