@@ -6,8 +6,8 @@ Namespace Global.ARKSPPreview
     ''' Prints or previews a report grid (row 0 the column names, the rows after it the data):
     ''' the report title and subtitle on top of each page, the header row repeated on each page,
     ''' the rows across as many pages as they need and the shown columns scaled to the page width.
-    ''' The grid is read late bound through Rows, Cols, TextMatrix and ColHidden, as the exporter
-    ''' reads it.
+    ''' The grid is read late bound (Rows, Cols, TextMatrix, ColHidden), as the exporter reads
+    ''' it.
     ''' </summary>
     Public Class clsGridPrint
         Private Const MaxMeasuredRows As Integer = 500 'rows measured for the column widths
@@ -37,12 +37,6 @@ Namespace Global.ARKSPPreview
                 End If
             Next
         End Sub
-
-        Public ReadOnly Property Document() As PrintDocument
-            Get
-                Return MObjDoc
-            End Get
-        End Property
 
         ''' <summary>
         ''' Shows the pages in the print-preview dialog. Its Print button (the first of its tool
