@@ -283,6 +283,8 @@ Namespace ADODB
 
         ''' <summary>A value to store in a column of the given ADO type, converted as Jet would.</summary>
         Friend Function ToDb(ByVal AValue As Object, ByVal AAdoType As Integer) As Object
+            ' Nothing arrives as Empty, which a text column takes as a zero-length string (queries match it with = '').
+            If AValue Is Nothing AndAlso (AAdoType = adVarWChar OrElse AAdoType = adLongVarWChar) Then Return ""
             If AValue Is Nothing OrElse TypeOf AValue Is DBNull Then Return DBNull.Value
             Select Case AAdoType
                 Case adDate
