@@ -14,7 +14,8 @@ Partial Public Class frmSchedule
         Dim LStrGroup As String
         Dim LStrCriteria1 As String = ""
 
-        If InStr(AStrCriteria, vbCrLf) > 0 Then
+        ' One condition a line; a single condition has no line break and is a criterion too.
+        If AStrCriteria <> "" Then
             LStrArray = Split(AStrCriteria, vbCrLf)
             For Count = 0 To UBound(LStrArray)
                 Call GetPartsOfCondition(LStrArray(Count), LStrWhere, LStrGroup, LStrField, LStrOperator, LStrValue, LStrBool)
