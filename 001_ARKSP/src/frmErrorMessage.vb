@@ -6,6 +6,7 @@ Public Class frmErrorMessage
         ' Inverted: ticking the box unchecks the menu's alert item.
         MDIform.mnuErrAlert.Checked = Not chkOption.Checked
         CanShowDialog = MDIform.mnuErrAlert.Checked
+        ShowMenuStates()
     End Sub
 
 End Class

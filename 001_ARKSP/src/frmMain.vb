@@ -281,6 +281,7 @@ Public Class frmMain
             Case "Error Alert"
                 mnuErrAlert.Checked = Not mnuErrAlert.Checked
                 CanShowDialog = mnuErrAlert.Checked
+                ShowMenuStates()
             Case "Error Report"
                 Dim reportform As New frmErrorReport
                 reportform.ShowDialog()

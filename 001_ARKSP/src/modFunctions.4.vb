@@ -363,10 +363,37 @@ CatchErr:
 11:     MDIform.toolPrint.Enabled = (dbRows > 1 And blnEnable)
 12:     MDIform.MnuPrint.Enabled = (dbRows > 1 And blnEnable)
 13:     MDIform.mnuWindows.Enabled = intForms > 0
+14:     ShowMenuStates()
         GC.Collect()
         Exit Sub
 CatchErr:
         GObjGlobal.Log_Error(Name, "EnableToolbars", Err.Erl, Err.Number, Err.Description, "")
+    End Sub
+
+    ''' <summary>
+    ''' Under Mono, while a report window is maximized the menu bar shows a copy of the main menu
+    ''' taken when that window first showed (Form.ActiveMenu, not public); the items' current
+    ''' Enabled and Checked states are copied onto it. Where the menu in view is the main menu
+    ''' itself, nothing is done.
+    ''' </summary>
+    Public Sub ShowMenuStates()
+        Dim LObjProp As System.Reflection.PropertyInfo = GetType(Form).GetProperty("ActiveMenu", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance)
+        If LObjProp Is Nothing Then Exit Sub
+        Dim LObjShown As Menu = LObjProp.GetValue(MDIform, Nothing)
+        If LObjShown IsNot Nothing AndAlso LObjShown IsNot MDIform.Menu Then CopyMenuStates(MDIform.Menu, LObjShown)
+    End Sub
+
+    Private Sub CopyMenuStates(ByVal AObjFrom As Menu, ByVal AObjTo As Menu)
+        For Each LObjTo As MenuItem In AObjTo.MenuItems
+            For Each LObjFrom As MenuItem In AObjFrom.MenuItems
+                If LObjFrom.Text = LObjTo.Text Then
+                    LObjTo.Enabled = LObjFrom.Enabled
+                    If LObjTo.MenuItems.Count = 0 Then LObjTo.Checked = LObjFrom.Checked
+                    CopyMenuStates(LObjFrom, LObjTo)
+                    Exit For
+                End If
+            Next
+        Next
     End Sub
 
     Public Sub ShowPanel(ByVal ABlnCanFilter As Boolean, ByVal AblnFiltered As Boolean)
