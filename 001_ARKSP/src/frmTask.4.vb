@@ -130,7 +130,8 @@ Partial Public Class frmTask
                 ' if Once/Daily/Weekly/specific date /monthly
 
                 GTaskInfo.GStrStartDate = lvartemp6.StartDate
-                dtpStartTime.Text = lvartemp6.StartTime
+                ' Set through Value: Mono's picker rejects any text, which left the start time at now.
+                dtpStartTime.Value = Date.Parse(lvartemp6.StartTime)
                 GTaskInfo.GBEndDate = IIf(lvartemp6.EndDate = "", False, True)
                 GTaskInfo.GStrEndDate = lvartemp6.EndDate
                 lvartemp6.GetRepeatTask(GTaskInfo.GLRepeatCnt, GTaskInfo.GLRepeatDur, GTaskInfo.GURepeatFlag)
