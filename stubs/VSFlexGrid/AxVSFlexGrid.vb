@@ -628,8 +628,11 @@ Namespace AxVSFlex7U
                 MCols.Clear()
                 Cols = n
                 Dim head As FlexRow = NewRow()
+                ' A Field object follows the current record, so each is fetched once.
+                Dim flds(n - 1) As Object
                 For i As Integer = 0 To n - 1
-                    head.Cells(i) = CStr(rs.Fields(i).Name)
+                    flds(i) = rs.Fields(i)
+                    head.Cells(i) = CStr(flds(i).Name)
                 Next
                 MRows.Add(head)
                 While MRows.Count < fixedCount
@@ -638,7 +641,11 @@ Namespace AxVSFlex7U
                 Do While Not rs.EOF
                     Dim r As FlexRow = NewRow()
                     For i As Integer = 0 To n - 1
-                        r.Cells(i) = CellText(rs.Fields(i).Value)
+                        If TypeOf flds(i) Is ADODB.Field Then
+                            r.Cells(i) = CellText(DirectCast(flds(i), ADODB.Field).Value)
+                        Else
+                            r.Cells(i) = CellText(flds(i).Value)
+                        End If
                     Next
                     MRows.Add(r)
                     rs.MoveNext()
