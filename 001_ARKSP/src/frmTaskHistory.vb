@@ -425,12 +425,13 @@ ErrHandler:
                 Dim objCon As Object
                 objCon = GObjGlobal.OpenConnection(GStrFilterDBName)
                 If Not objCon Is Nothing Then
+                    ' The run time is read from the grid as a date, so Format gives its stamp (Mono returns the pattern for text).
                     If cmbShowby.SelectedIndex = 0 Then
-                        objCon.Execute("Delete * from tblTaskHistory where TaskName =" & GObjGlobal.Quotes(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 0)) & " And  Format(TaskRunTime, 'yyyyMMddHHmmss') =" & GObjGlobal.Quotes(Format(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 1), "yyyyMMddHHmmss")))
-                        objCon.Execute("Delete * from tblReportDetails where TaskName=" & GObjGlobal.Quotes(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 0)) & " And  Format(StartTime, 'yyyyMMddHHmmss') =" & GObjGlobal.Quotes(Format(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 1), "yyyyMMddHHmmss")))
+                        objCon.Execute("Delete * from tblTaskHistory where TaskName =" & GObjGlobal.Quotes(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 0)) & " And  Format(TaskRunTime, 'yyyyMMddHHmmss') =" & GObjGlobal.Quotes(Format(CDate(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 1)), "yyyyMMddHHmmss")))
+                        objCon.Execute("Delete * from tblReportDetails where TaskName=" & GObjGlobal.Quotes(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 0)) & " And  Format(StartTime, 'yyyyMMddHHmmss') =" & GObjGlobal.Quotes(Format(CDate(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 1)), "yyyyMMddHHmmss")))
                     Else
-                        objCon.Execute("Delete * from tblTaskHistory where TaskName =" & GObjGlobal.Quotes(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 2)) & " And  Format(TaskRunTime, 'yyyyMMddHHmmss') =" & GObjGlobal.Quotes(Format(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 0), "yyyyMMddHHmmss")))
-                        objCon.Execute("Delete * from tblReportDetails where TaskName=" & GObjGlobal.Quotes(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 2)) & " And  Format(StartTime, 'yyyyMMddHHmmss') =" & GObjGlobal.Quotes(Format(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 0), "yyyyMMddHHmmss")))
+                        objCon.Execute("Delete * from tblTaskHistory where TaskName =" & GObjGlobal.Quotes(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 2)) & " And  Format(TaskRunTime, 'yyyyMMddHHmmss') =" & GObjGlobal.Quotes(Format(CDate(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 0)), "yyyyMMddHHmmss")))
+                        objCon.Execute("Delete * from tblReportDetails where TaskName=" & GObjGlobal.Quotes(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 2)) & " And  Format(StartTime, 'yyyyMMddHHmmss') =" & GObjGlobal.Quotes(Format(CDate(grdTaskHistory.TextMatrix(grdTaskHistory.Row, 0)), "yyyyMMddHHmmss")))
                     End If
                     objCon.Close()
                     objCon = Nothing
