@@ -91,9 +91,11 @@ Namespace VSSSCHEDULEMGR
             End Set
         End Property
 
+        ' Each Set...Info makes its kind the schedule's type, as the scheduler's trigger does (a copied task sets no type for these).
         Public Sub SetDaysInterval(ByVal AIntDays As Integer)
             If AIntDays < 1 Then Throw New ArgumentOutOfRangeException("AIntDays", "The day interval must be at least 1.")
             MIntDaysInterval = AIntDays
+            MIntType = 0
         End Sub
 
         Public Sub GetDaysInterval(ByRef ADays As Object)
@@ -107,6 +109,7 @@ Namespace VSSSCHEDULEMGR
             If AIntWeeks < 1 Then Throw New ArgumentOutOfRangeException("AIntWeeks", "The week interval must be at least 1.")
             MIntWeeksInterval = AIntWeeks
             MStrWeekDays = If(AStrDays, "")
+            MIntType = 1
         End Sub
 
         Public Sub GetWeekInfo(ByRef AWeeks As Object, ByRef ADays As Object)
@@ -121,6 +124,7 @@ Namespace VSSSCHEDULEMGR
         Public Sub SetMonthlyDateInfo(ByVal AIntDay As Integer, ByVal AStrMonths As String)
             If AIntDay < 1 Or AIntDay > 31 Then Throw New ArgumentOutOfRangeException("AIntDay", "The day of the month must be 1 to 31.")
             MIntMonthDay = AIntDay
+            MIntType = 2
             MStrMonths = If(AStrMonths, "")
         End Sub
 
@@ -138,6 +142,7 @@ Namespace VSSSCHEDULEMGR
             If AIntDay < 0 Or AIntDay > 6 Then Throw New ArgumentOutOfRangeException("AIntDay", "The day of the week must be 0 to 6.")
             MIntMonthWeek = AIntWeek
             MIntMonthWeekDay = AIntDay
+            MIntType = 3
             MStrMonths = If(AStrMonths, "")
         End Sub
 
