@@ -48,9 +48,10 @@ Inherits System.Windows.Forms.Form
         MBlnCanCollect = True
     End Sub
 
-    Private Sub frmConnect_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    Private Sub frmConnect_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated, MyBase.Shown
         ' Activated fires again whenever the dialog regains focus, for example after a message
-        ' box. The tree is loaded only while it has no root.
+        ' box. The tree is loaded only while it has no root. Shown starts it as well: under Mono
+        ' a window manager without EWMH (or none) never raises Activated.
         If Me.tvTarget.GetNodeCount(False) = 0 Then
             LoadDetails()
             GC.Collect()
