@@ -22,8 +22,8 @@ Module modStartup
             Exit Sub
         End If
 
-        ' Keeps the trailing backslash, so file names are appended directly.
-        GStrAPPPath = Mid(StrCmdLineParam(0), 1, InStrRev(StrCmdLineParam(0), "\"))
+        ' Keeps the trailing separator (a backslash on Windows), so file names are appended directly.
+        GStrAPPPath = Mid(StrCmdLineParam(0), 1, InStrRev(StrCmdLineParam(0), IO.Path.DirectorySeparatorChar))
         GStrSchedulePath = GStrAPPPath & "ARKSP_Global.mdb"
 
         If System.IO.File.Exists(GStrAPPPath & "ARKSP_Data.mdb") = True Then
