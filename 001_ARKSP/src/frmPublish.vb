@@ -196,7 +196,7 @@ Public Class frmPublish
                 Else
                     strGroupName = "Connected virtual server only"
                 End If
-            ElseIf LCase(Objfrm.Name) = "frmsitesareasummaryreport" Then
+            ElseIf LCase(Objfrm.Name) = "frmsitesareasummary" Then
                 ' An MIType with no matching branch leaves strGroupName as Nothing.
                 If Objfrm.MIType = 1 Then
                     strGroupName = "All sites in virtual server"
