@@ -97,6 +97,12 @@ Public Class SPProcessStatusDialog
     End Sub
 #End Region
     Private Sub updatableObject_ProcessStatusUpdate(ByVal sender As Object, ByVal e As ProcessStatusUpdateEventArgs) Handles updatableObject.ProcessStatusUpdate
+        ' Raised on the worker thread: the bar and label are updated on the dialog's own thread, as
+        ' Mono's drawing is not safe across threads (painting from both corrupted its memory).
+        If Me.InvokeRequired Then
+            Me.Invoke(New MethodInvoker(Sub() updatableObject_ProcessStatusUpdate(sender, e)))
+            Return
+        End If
         ' A value outside 0 to 100 leaves the bar where it was.
         If e.PercentageCompleted >= 0 And e.PercentageCompleted <= 100 Then
             Me.StatusProgress.Value = e.PercentageCompleted
