@@ -1,0 +1,407 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Xml.Linq
+Imports Microsoft.SharePoint
+Imports Xunit.Abstractions
+
+''' <summary>
+''' Issue 12: Quick Reports and the five report windows. Each report is picked in frmQuickReports
+''' (tab, scope, URL, Finish) and opened as frmMain.GetAndShowReport opens it: the window by report
+''' key, LoadTabs, Show, the report tab selected, which collects the sample farm (out/SampleFarm)
+''' and fills the grid. No window manager is needed: nothing here waits for Activated.
+''' </summary>
+Public Class ReportTests
+
+    Private Shared ReadOnly ARKSPAssembly As Assembly = GetType(ARKSP.frmMain).Assembly
+    Private ReadOnly MDir As String = Path.Combine(Path.GetTempPath(), "ReportTests", Guid.NewGuid().ToString("N")) & "\"
+    Private ReadOnly MGlobal As JalreNo.clsGlobal
+    Private MMain As ARKSP.frmMain
+    Private ReadOnly MOut As ITestOutputHelper
+    ' The texts of the message boxes closed by AnswerDialogs.
+    Private ReadOnly MMessages As New List(Of String)
+    ' Made on the test's own thread, whose modal loops run its ticks.
+    Private WithEvents MTimer As Timer
+
+    Public Sub New(ByVal AOut As ITestOutputHelper)
+        MOut = AOut
+        Directory.CreateDirectory(MDir)
+        MGlobal = New JalreNo.clsGlobal(MDir & "Log\ARKSPErrorLog.txt", "Tests", True)
+        SetField("modVariables", "GObjGlobal", MGlobal)
+        SetField("modVariables", "GStrAppDir", MDir)
+        SetField("modVariables", "GStrFilterDBName", MDir & "ARKSP_Global.mdb")
+        SetField("modVariables", "GStrDBName", MDir & "ARKSP_Data.mdb")
+        ARKSPSupport.clsInfo.GStr_APPFullName = "Admin Report Kit for SharePoint (ARKSP) v4.5"
+        ARKSPSupport.clsInfo.GStr_APPName = "ARKSP"
+        ARKSPSupport.clsInfo.GStr_APPVersion = "4.5"
+        ' As Init does before the main window: the global database's default tables, a fresh data
+        ' database.
+        ARKSPAssembly.GetType("ARKSP.modDefaultTbls").GetMethod("CreateDefaultTables").Invoke(Nothing, Nothing)
+        Assert.True(ARKSPSupport.clsInfo.CheckAndCreateTable(MGlobal, MDir & "ARKSP_Data.mdb"))
+        ' Error alerts off, as the user's F2 leaves them: a modal alert would wait for a click.
+        Dim cn As Object = MGlobal.OpenConnection(MDir & "ARKSP_Global.mdb")
+        cn.Execute("Update tblOptions Set [Value] = 'False' Where [Option] = 'ShowDialog'")
+        cn.Close()
+    End Sub
+
+    ''' <summary>
+    ''' ARKSP as Main starts it, in WSS or Portal mode: the licence check (an evaluation, kept in
+    ''' the test's own folder), the main window with Initialize and Show. Its Load shows the licence
+    ''' dialog, where Start is clicked, and then Quick Reports, which is cancelled.
+    ''' </summary>
+    Private Sub StartApp(ByVal ABlnIsWss As Boolean)
+        SetField("modVariables", "GBlnIsWSS", ABlnIsWss)
+        ARKSPSupport.clsInfo.GB_IsWss = ABlnIsWss
+        Dim LCwd As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = MDir
+        Try
+            Assert.True(ARKSPAssembly.GetType("ARKSP.modFunctions").GetMethod("CheckEval").Invoke(Nothing, New Object() {False}))
+        Finally
+            Environment.CurrentDirectory = LCwd
+        End Try
+        MTimer = New Timer With {.Interval = 100}
+        MTimer.Start()
+        MMain = New ARKSP.frmMain
+        SetField("modVariables", "MDIform", MMain)
+        MMain.Initialize()
+        MMain.Show()
+        Application.DoEvents()
+        Assert.True(MMain.Visible)
+    End Sub
+
+    ' The main window closes as Exit closes it (its ClearDB clears the test's own databases).
+    Private Sub CloseApp()
+        If MTimer IsNot Nothing Then MTimer.Dispose()
+        If MMain IsNot Nothing Then
+            MMain.Close()
+            MMain.Dispose()
+        End If
+    End Sub
+
+    ' A test's windows live and end on one thread of their own, as a program's do.
+    Private Sub OnUiThread(ByVal ABody As Action)
+        Dim LError As Exception = Nothing
+        Dim t As New Threading.Thread(Sub()
+                                          Try
+                                              ABody()
+                                          Catch ex As Exception
+                                              LError = ex
+                                          Finally
+                                              CloseApp()
+                                          End Try
+                                      End Sub)
+        t.SetApartmentState(Threading.ApartmentState.STA)
+        t.Start()
+        t.Join()
+        If LError IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(LError).Throw()
+    End Sub
+
+    ' Friend modules and Friend controls are reached by reflection.
+    Private Shared Sub SetField(ByVal AModule As String, ByVal AName As String, ByVal AValue As Object)
+        ARKSPAssembly.GetType("ARKSP." & AModule).GetField(AName).SetValue(Nothing, AValue)
+    End Sub
+
+    Private Shared Function GetField(ByVal AModule As String, ByVal AName As String) As Object
+        Return ARKSPAssembly.GetType("ARKSP." & AModule).GetField(AName).GetValue(Nothing)
+    End Function
+
+    Private Shared Function Ctl(ByVal AForm As Form, ByVal AName As String) As Object
+        Return AForm.GetType().GetProperty(AName, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.IgnoreCase).GetValue(AForm, Nothing)
+    End Function
+
+    Private Shared Function Input(ByVal AName As String) As Object
+        Dim LInfo As Object = GetField("modVariables", "GObjInputInfo")
+        Return LInfo.GetType().GetField(AName).GetValue(LInfo)
+    End Function
+
+    ' The dialogs a user answers: the licence dialog's Start, the Quick Reports that the main
+    ' window opens at its start (Cancel), and message boxes, read and closed as with OK.
+    Private Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs) Handles MTimer.Tick
+        MTimer.Stop()
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If TypeOf f Is ARKSP.frmAbout AndAlso f.Visible Then
+                CType(Ctl(f, "cmdStart"), Button).PerformClick()
+            ElseIf TypeOf f Is ARKSP.frmQuickReports AndAlso f.Modal AndAlso f.Visible Then
+                CType(Ctl(f, "cmdCancel"), Button).PerformClick()
+            ElseIf f.GetType().Name.Contains("MessageBox") Then
+                Dim LText As String = ""
+                For Each fi As FieldInfo In f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance)
+                    If fi.FieldType Is GetType(String) Then LText &= CStr(fi.GetValue(f)) & " "
+                Next
+                MMessages.Add(LText)
+                f.Close()
+            End If
+        Next
+        MTimer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Quick Reports as a user goes through it: the tab picked in the report tree, Next where the
+    ''' report has a scope page, the page filled by AScope, Finish. True when Finish accepted it.
+    ''' </summary>
+    Private Function QuickReports(ByVal ACategory As String, ByVal ATab As String, Optional ByVal AScope As Action(Of Form) = Nothing) As Boolean
+        Dim q As New ARKSP.frmQuickReports
+        q.Prepare(False)
+        q.Show()
+        Dim tv As TreeView = Ctl(q, "Tvw_Reports")
+        Dim cat As TreeNode = tv.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = ACategory)
+        tv.SelectedNode = cat.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = ATab)
+        Dim LNext As Button = Ctl(q, "cmdNext")
+        If LNext.Text <> "&Finish" Then LNext.PerformClick()
+        If AScope IsNot Nothing Then AScope(q)
+        LNext.PerformClick()
+        Application.DoEvents()
+        Dim LOk As Boolean = (q.DialogResult = DialogResult.OK)
+        q.Close()
+        q.Dispose()
+        Return LOk
+    End Function
+
+    ''' <summary>
+    ''' What frmMain.GetAndShowReport does once Quick Reports returns OK: the window for the report
+    ''' key, LoadTabs, Show, then the tab selected, which collects it and fills the grid.
+    ''' </summary>
+    Private Function OpenReport() As Object
+        Dim frm As Object = Nothing
+        Select Case CStr(Input("SrcReportName"))
+            Case "SSO" : frm = New ARKSP.frmSso
+            Case "PORTAL" : frm = New ARKSP.frmPortalSummaryReport
+            Case "VIRTUALSERVER" : frm = New ARKSP.frmVirtualServerSummaryReport
+            Case "SITE" : frm = New ARKSP.frmsitesareasummary
+            Case "LIST" : frm = New ARKSP.frmlistdetails
+        End Select
+        Dim LName As String = Replace(Replace(CStr(Input("TabName")), " (Library Only)", ""), " (Site Only)", "")
+        frm.MStrStdRepName = Input("SrcReportName")
+        frm.MStrRepName = Input("ReportName")
+        frm.MBIsCustom = Input("BlnIsCustom")
+        frm.MdiParent = MMain
+        Dim LTab As TabPage = ARKSPAssembly.GetType("ARKSP.modDefaultTbls").GetMethod("LoadTabs").Invoke(Nothing, New Object() {frm, LName})
+        frm.Show()
+        If LTab Is frm.PortalTab.SelectedTab Then frm.PortalTab.SelectedTab = Nothing
+        frm.PortalTab.SelectedTab = LTab
+        Application.DoEvents()
+        Return frm
+    End Function
+
+    ' The grid's rows below the header as column name -> text.
+    Private Shared Function GridRows(ByVal AFrm As Object) As List(Of Dictionary(Of String, String))
+        Dim g As Object = AFrm.vsFlexgrd
+        Dim LRows As New List(Of Dictionary(Of String, String))
+        For r As Integer = 1 To g.Rows - 1
+            Dim d As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+            For c As Integer = 0 To g.Cols - 1
+                d(CStr(g.TextMatrix(0, c))) = CStr(g.TextMatrix(r, c))
+            Next
+            LRows.Add(d)
+        Next
+        Return LRows
+    End Function
+
+    Private Function TableCount(ByVal AFrm As Object) As Integer
+        Dim cn As Object = MGlobal.OpenConnection(MDir & "ARKSP_Data.mdb")
+        Dim rs As Object = MGlobal.OpenQuery("Select Count(*) As N From " & AFrm.MStrTable, cn)
+        Dim n As Integer = CInt(rs("N").Value)
+        rs.Close()
+        cn.Close()
+        Return n
+    End Function
+
+    Private Function Report(ByVal AKey As String, ByVal ACategory As String, ByVal ATab As String, Optional ByVal AScope As Action(Of Form) = Nothing) As List(Of Dictionary(Of String, String))
+        MMessages.Clear()
+        Assert.True(QuickReports(ACategory, ATab, AScope), ATab & ": " & String.Join(" | ", MMessages))
+        Assert.Equal(AKey, Input("SrcReportName"))
+        Dim frm As Object = OpenReport()
+        Dim LRows = GridRows(frm)
+        MOut.WriteLine("{0} / {1}: table {2} ({3} rows), grid {4} rows: {5}", ACategory, ATab, frm.MStrTable, TableCount(frm), LRows.Count,
+                       If(LRows.Count > 0, String.Join("; ", LRows(0).Select(Function(kv) kv.Key & "=" & kv.Value)), ""))
+        Return LRows
+    End Function
+
+    ' Site scope page: connected site and its sub-sites.
+    Private Shared Sub SiteAndSubSites(ByVal q As Form, ByVal AUrl As String)
+        CType(Ctl(q, "optConnectedandSubSites"), RadioButton).Checked = True
+        CType(Ctl(q, "cmbSiteURL"), ComboBox).Text = AUrl
+    End Sub
+
+    ' List scope page: the lists of a site and its sub-sites, of every list type the web offers
+    ' (Get List Types, then the first, "All").
+    Private Shared Sub ListsInSiteAndSubSites(ByVal q As Form, ByVal AUrl As String)
+        CType(Ctl(q, "optAllListsinConnectedandSubSites"), RadioButton).Checked = True
+        CType(Ctl(q, "cmbListURL"), ComboBox).Text = AUrl
+        Dim LTypes As ComboBox = Ctl(q, "cmbListTypes")
+        If LTypes.Enabled Then
+            CType(Ctl(q, "cmdListTypes"), Button).PerformClick()
+            LTypes.SelectedIndex = 0
+        End If
+    End Sub
+
+    Private Shared Sub ConnectedList(ByVal q As Form, ByVal AUrl As String)
+        CType(Ctl(q, "optConnectedListOnly"), RadioButton).Checked = True
+        CType(Ctl(q, "cmbListURL"), ComboBox).Text = AUrl
+    End Sub
+
+    ' Every tab of a report opens with rows: the farm's own, or "No record found" where its table
+    ' is empty.
+    Private Sub AssertFilled(ByVal ATab As String, ByVal ARows As List(Of Dictionary(Of String, String)))
+        Assert.True(ARows.Count > 0, ATab & ": empty grid")
+        Dim frm As Object = MMain.ActiveMdiChild
+        If frm Is Nothing Then frm = MMain.MdiChildren.Last()
+        If TableCount(frm) = 0 Then
+            Assert.Equal("No record found", ARows(0).Values.First())
+        End If
+    End Sub
+
+    Private Shared Function Column(ByVal ARows As List(Of Dictionary(Of String, String)), ByVal AName As String) As String()
+        Return ARows.Select(Function(r) r(AName)).OrderBy(Function(v) v, StringComparer.Ordinal).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub VirtualServerReportShowsTheFarmOnEveryTab()
+        OnUiThread(Sub()
+            StartApp(True)
+            Dim admin As New Administration.SPGlobalAdmin()
+            Dim LNames As New List(Of String)
+            For Each vs As Administration.SPVirtualServer In admin.VirtualServers
+                LNames.Add(vs.Description)
+            Next
+            For Each t As String In Split(ARKSPSupport.clsInfo.GetTabs(False, MGlobal, "VIRTUALSERVER", ""), ";")
+                Dim LRows = Report("VIRTUALSERVER", "Virtual Server", t)
+                AssertFilled(t, LRows)
+                Select Case t
+                    Case "Virtual Server Summary"
+                        Assert.Equal(LNames.OrderBy(Function(n) n, StringComparer.Ordinal).ToArray(), Column(LRows, "Virtual Server"))
+                    Case "Site Collection Summary"
+                        Assert.Contains("http://localhost/sites/projects", Column(LRows, "Site URL"))
+                        Assert.Contains("http://localhost:8081/personal/jsmith", Column(LRows, "Site URL"))
+                End Select
+            Next
+            ' Each Finish closed the report open before: one window is left.
+            Assert.Single(MMain.MdiChildren)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SiteReportShowsTheWebsOfTheSiteAndItsSubSites()
+        OnUiThread(Sub()
+            StartApp(True)
+            Dim LWebs As New List(Of String)
+            Using site As New SPSite("http://localhost")
+                For Each w As SPWeb In site.AllWebs
+                    LWebs.Add(w.Url.TrimEnd("/"c))
+                Next
+            End Using
+            For Each t As String In Split(ARKSPSupport.clsInfo.GetTabs(False, MGlobal, "SITE", ""), ";")
+                Dim LRows = Report("SITE", "Site", t, Sub(q) SiteAndSubSites(q, "http://localhost"))
+                AssertFilled(t, LRows)
+                If t = "Site Summary" Then
+                    Assert.Equal(LWebs.OrderBy(Function(n) n, StringComparer.Ordinal).ToArray(), Column(LRows, "Web URL"))
+                    Assert.Equal("Contoso Team Site", LRows.First(Function(r) r("Web URL") = "http://localhost")("Web Title"))
+                End If
+            Next
+            ' Connected site only: the one web.
+            Dim LOne = Report("SITE", "Site", "Site Summary", Sub(q)
+                                                                CType(Ctl(q, "optConnectedSiteOnly"), RadioButton).Checked = True
+                                                                CType(Ctl(q, "cmbSiteURL"), ComboBox).Text = "http://localhost/it"
+                                                            End Sub)
+            Assert.Equal({"http://localhost/it"}, Column(LOne, "Web URL"))
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ListReportShowsTheListsOfTheSiteAndItsSubSitesAndItsOptions()
+        OnUiThread(Sub()
+            StartApp(True)
+            ' The visible lists of /it and its sub-site /it/helpdesk.
+            Dim LLists As New List(Of String)
+            Dim LTasks As Integer
+            Using site As New SPSite("http://localhost")
+                For Each w As SPWeb In site.AllWebs
+                    If w.Url.TrimEnd("/"c).StartsWith("http://localhost/it") Then
+                        For Each l As SPList In w.Lists
+                            If Not l.Hidden Then LLists.Add(l.Title)
+                        Next
+                    End If
+                    If w.Url.TrimEnd("/"c) = "http://localhost" Then LTasks = w.Lists("Tasks").ItemCount
+                Next
+            End Using
+            For Each t As String In Split(ARKSPSupport.clsInfo.GetTabs(False, MGlobal, "LIST", ""), ";")
+                Dim LRows As List(Of Dictionary(Of String, String))
+                Select Case t
+                    Case "List Templates" : LRows = Report("LIST", "List", t, Sub(q) CType(Ctl(q, "cmbSiteURL"), ComboBox).Text = "http://localhost")
+                    Case "Newly Added Items", "Last Modified Items" : LRows = Report("LIST", "List", t, Sub(q) ConnectedList(q, "http://localhost/Lists/Tasks"))
+                    Case "Version History (Library only)" : LRows = Report("LIST", "List", t, Sub(q) ConnectedList(q, "http://localhost/Shared Documents"))
+                    Case Else : LRows = Report("LIST", "List", t, Sub(q) ListsInSiteAndSubSites(q, "http://localhost/it"))
+                End Select
+                AssertFilled(t, LRows)
+                If t = "List Summary" Then
+                    Assert.Equal(LLists.OrderBy(Function(n) n, StringComparer.Ordinal).ToArray(), Column(LRows, "List Name"))
+                End If
+            Next
+
+            ' Connected list only: the one list, with its items.
+            Dim LOne = Report("LIST", "List", "List Summary", Sub(q) ConnectedList(q, "http://localhost/Lists/Tasks"))
+            Assert.Equal({"Tasks"}, Column(LOne, "List Name"))
+            Assert.Equal(CStr(LTasks), LOne(0)("Number of Items"))
+
+            ' Top N: the lists with the N largest item counts.
+            Report("LIST", "List", "Top List Items", Sub(q) ListsInSiteAndSubSites(q, "http://localhost"))
+            Dim frm As Object = MMain.ActiveMdiChild
+            Dim LAll = GridRows(frm)
+            CType(Ctl(frm, "txtNumrec"), TextBox).Text = "1"
+            CType(Ctl(frm, "cmdGo"), Button).PerformClick()
+            Dim LTop = GridRows(frm)
+            Dim LMax As Integer = LAll.Max(Function(r) CInt(r("Number of Items")))
+            Assert.All(LTop, Sub(r) Assert.Equal(CStr(LMax), r("Number of Items")))
+            Assert.True(LTop.Count < LAll.Count)
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SingleSignOnAndPortalReportsInPortalMode()
+        OnUiThread(Sub()
+            StartApp(False)
+            Dim farm As XElement = XDocument.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SampleFarm", "farm.xml")).Root
+            For Each t As String In Split(ARKSPSupport.clsInfo.GetTabs(False, MGlobal, "SSO", ""), ";")
+                Dim LRows = Report("SSO", "Single Sign-On", t)
+                AssertFilled(t, LRows)
+                If t = "Single Sign-on Application Definitions" Then
+                    Assert.Equal(farm.Descendants("Application").Select(Function(a) a.Attribute("Name").Value).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray(), Column(LRows, "Application Name"))
+                Else
+                    Assert.Equal(farm.Descendants("SingleSignOn").First().Attribute("Server").Value, LRows.First(Function(r) r("Properties") = "Server")("Values"))
+                End If
+            Next
+            For Each t As String In Split(ARKSPSupport.clsInfo.GetTabs(False, MGlobal, "PORTAL", ""), ";")
+                Dim LRows = Report("PORTAL", "Portal", t)
+                AssertFilled(t, LRows)
+                Select Case t
+                    Case "Portal Audience"
+                        Assert.Equal(farm.Descendants("Audience").Select(Function(a) a.Attribute("Name").Value).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray(), Column(LRows, "Audience Name"))
+                    Case "Personal Sites"
+                        Assert.Equal({"http://localhost:8081/personal/jsmith"}, Column(LRows, "Personal Site URL"))
+                End Select
+            Next
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub QuickReportsRefusesUrlsThatNameNoSiteOrList()
+        OnUiThread(Sub()
+            StartApp(True)
+            ' Not an address, no such web, a site where a list is asked for: each is refused with a
+            ' message and no report opens.
+            MMessages.Clear()
+            Assert.False(QuickReports("Site", "Site Summary", Sub(q) SiteAndSubSites(q, "localhost/hr")))
+            Assert.Contains("may not be a valid site URL", String.Join(" ", MMessages))
+            MMessages.Clear()
+            Assert.False(QuickReports("Site", "Site Summary", Sub(q) SiteAndSubSites(q, "http://localhost/nosuchweb")))
+            Assert.NotEmpty(MMessages)
+            MMessages.Clear()
+            Assert.False(QuickReports("List", "List Summary", Sub(q) ConnectedList(q, "http://localhost/hr")))
+            Assert.NotEmpty(MMessages)
+            Assert.Empty(MMain.MdiChildren)
+            ' A saved URL: the accepted one is offered again (tblUrls).
+            Assert.True(QuickReports("Site", "Site Summary", Sub(q) SiteAndSubSites(q, "http://localhost/hr")))
+            Assert.True(MGlobal.HasData("Select * from tblUrls where [ReportName] = 'SITE' And [Path] = 'http://localhost/hr'", MDir & "ARKSP_Global.mdb"))
+                   End Sub)
+    End Sub
+
+End Class
