@@ -48,7 +48,13 @@ Public Class TaskTests
                 If LPair.Value Is Nothing Then
                     If File.Exists(LPair.Key) Then File.Delete(LPair.Key)
                 ElseIf Directory.Exists(Path.GetDirectoryName(LPair.Key)) Then
-                    File.WriteAllBytes(LPair.Key, LPair.Value)
+                    ' Put back whole, so a program reading the file meanwhile never finds it half written.
+                    File.WriteAllBytes(LPair.Key & ".tasktests", LPair.Value)
+                    If File.Exists(LPair.Key) Then
+                        File.Replace(LPair.Key & ".tasktests", LPair.Key, Nothing)
+                    Else
+                        File.Move(LPair.Key & ".tasktests", LPair.Key)
+                    End If
                 End If
             Next
             For Each LDir As String In MNewDirs
