@@ -8,6 +8,7 @@ Imports System.Xml.Linq
 ''' only the chosen columns and rows.
 ''' </summary>
 Public Class ExportTests
+    Implements IDisposable
 
     Private Shared ReadOnly ARKSPAssembly As Assembly = GetType(ARKSP.frmMain).Assembly
     Private ReadOnly MDir As String = Path.Combine(Path.GetTempPath(), "ExportTests", Guid.NewGuid().ToString("N"))
@@ -16,6 +17,13 @@ Public Class ExportTests
     Public Sub New()
         Directory.CreateDirectory(MDir)
         MGlobal = New JalreNo.clsGlobal(Path.Combine(MDir, "ARKSPErrorLog.txt"), "Tests", True)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Directory.Delete(MDir, True)
+        Catch ex As IOException
+        End Try
     End Sub
 
     ' modVariables and modFunctions are Friend modules: their members are reached by reflection.
