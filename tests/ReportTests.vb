@@ -404,4 +404,36 @@ Public Class ReportTests
                    End Sub)
     End Sub
 
+    <Fact>
+    Public Sub PowerReportsScopeRefusesAnAreaForASiteOnlyReport()
+        OnUiThread(Sub()
+                       StartApp(False)
+                       ' A task's Site/Area report as frmTask.cmdSpecifyScopeAndURL_Click opens its scope dialog.
+                       Dim LTask As New ARKSP.frmTask
+                       Dim LScope As New ARKSP.frmSpecifyURL
+                       LScope.MObjFrmTask = LTask
+                       ' The task's row for the report, as ReloadSiteAreaReports fills it.
+                       Dim LRows As Object = Ctl(LTask, "grdSiteUrl")
+                       LRows.Cols = 3
+                       LRows.Rows = 1
+                       LRows.AddItem("Cross-site Groups (Site only)" & vbTab & "Connected site only" & vbTab & "")
+                       LRows.Row = 1
+                       LScope.PrepareForLoad("SITE", "Cross-site Groups (Site only)")
+                       LScope.Show()
+                       CType(Ctl(LScope, "optConnectedSiteOnly"), RadioButton).Checked = True
+                       CType(Ctl(LScope, "txtSiteURL"), TextBox).Text = "http://localhost:8081/Topics/Divisions"
+                       MMessages.Clear()
+                       CType(Ctl(LScope, "cmdAddSite"), Button).PerformClick()
+                       Application.DoEvents()
+                       Assert.Contains("is applicable only for site", String.Join(" ", MMessages))
+                       Assert.Equal(1, Ctl(LScope, "grdSiteScope").Rows)
+                       ' A site is taken.
+                       CType(Ctl(LScope, "txtSiteURL"), TextBox).Text = "http://localhost/hr"
+                       CType(Ctl(LScope, "cmdAddSite"), Button).PerformClick()
+                       Assert.Equal(2, Ctl(LScope, "grdSiteScope").Rows)
+                       LScope.Close()
+                       LTask.Dispose()
+                   End Sub)
+    End Sub
+
 End Class

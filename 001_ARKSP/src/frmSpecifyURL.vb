@@ -121,8 +121,8 @@ Public Class frmSpecifyURL
                 Cursor.Current = Cursors.Default
                 Exit Sub
             ElseIf Not GBlnIsWSS Then
-                If (lblSiteReport.Text = "Cross-site Groups (Site only)" Or lblSiteReport.Text = "Web Pages (Site only)") AndAlso (IsArea(StrSiteUrl) Or IsPortal(StrSiteUrl)) Then
-                    MessageBox.Show(GObjGlobal.Quotes(lblSiteReport.Text) & " is applicable only for site. " & GObjGlobal.Quotes(StrSiteUrl) & " is not a valid site url. Please select or enter a valid site url.", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                If (lblSiteReportName.Text = "Cross-site Groups (Site only)" Or lblSiteReportName.Text = "Web Pages (Site only)") AndAlso (IsArea(StrSiteUrl) Or IsPortal(StrSiteUrl)) Then
+                    MessageBox.Show(GObjGlobal.Quotes(lblSiteReportName.Text) & " is applicable only for site. " & GObjGlobal.Quotes(StrSiteUrl) & " is not a valid site url. Please select or enter a valid site url.", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     ClearStatus()
                     Cursor.Current = Cursors.Default
                     Exit Sub
