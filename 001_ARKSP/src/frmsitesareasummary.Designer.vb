@@ -151,7 +151,7 @@ Partial Class frmsitesareasummary
         'CmbGrpBy
         '
         Me.CmbGrpBy.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.CmbGrpBy.Location = New System.Drawing.Point(331, 36)
+        Me.CmbGrpBy.Location = New System.Drawing.Point(355, 36)
         Me.CmbGrpBy.Name = "CmbGrpBy"
         Me.CmbGrpBy.Size = New System.Drawing.Size(140, 21)
         Me.CmbGrpBy.TabIndex = 7
@@ -160,7 +160,7 @@ Partial Class frmsitesareasummary
         '
         Me.lblGroupBy.AutoSize = True
         Me.lblGroupBy.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.lblGroupBy.Location = New System.Drawing.Point(266, 38)
+        Me.lblGroupBy.Location = New System.Drawing.Point(290, 38)
         Me.lblGroupBy.Name = "lblGroupBy"
         Me.lblGroupBy.Size = New System.Drawing.Size(59, 16)
         Me.lblGroupBy.TabIndex = 0
