@@ -224,7 +224,7 @@ Public Class frmPublish
         End If
 68:     If Trim(MStrURL) = "" Then MStrURL = Environment.MachineName
         '' Change for FP page
-74:     objExport = New ARKSPExporter.clsExporter("Admin Report Kit for SharePoint (ARKSP) v4.5", "4.5", GStrLogPath, MStrURL, strFileName, strTempFolder, strReportFileName, strExportFileFormat, MObjGrid, (Not GVSSEvalType = FENNODEXEvalType.FENNODEXEvalTypeEval), strReportName, "")
+74:     objExport = New ARKSPExporter.clsExporter("Admin Report Kit for SharePoint (ARKSP) v4.5", "4.5", GStrLogPath, MStrURL, strFileName, strTempFolder, strReportFileName, strExportFileFormat, MObjGrid, (Not GVSSEvalType = FENNODEXEvalType.FENNODEXEvalTypeEval), strReportName, strTableName)
         ' Each of open, export and close shows the same message on failure. The upload below runs
         ' in every case.
         If Not objExport.OpenExport(Nothing) Then
