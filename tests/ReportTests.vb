@@ -19,6 +19,8 @@ Public Class ReportTests
     Private ReadOnly MOut As ITestOutputHelper
     ' The texts of the message boxes closed by AnswerDialogs.
     Private ReadOnly MMessages As New List(Of String)
+    ' What a user does in the farm browser (frmConnect) when it opens.
+    Private MBrowse As Action(Of Form)
     ' Made on the test's own thread, whose modal loops run its ticks.
     Private WithEvents MTimer As Timer
 
@@ -120,6 +122,10 @@ Public Class ReportTests
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If TypeOf f Is ARKSP.frmAbout AndAlso f.Visible Then
                 CType(Ctl(f, "cmdStart"), Button).PerformClick()
+            ElseIf TypeOf f Is ARKSP.frmConnect AndAlso f.Visible AndAlso MBrowse IsNot Nothing Then
+                Dim LBrowse As Action(Of Form) = MBrowse
+                MBrowse = Nothing
+                LBrowse(f)
             ElseIf TypeOf f Is ARKSP.frmQuickReports AndAlso f.Modal AndAlso f.Visible Then
                 CType(Ctl(f, "cmdCancel"), Button).PerformClick()
             ElseIf f.GetType().Name.Contains("MessageBox") Then
@@ -431,6 +437,57 @@ Public Class ReportTests
                        CType(Ctl(LScope, "txtSiteURL"), TextBox).Text = "http://localhost/hr"
                        CType(Ctl(LScope, "cmdAddSite"), Button).PerformClick()
                        Assert.Equal(2, Ctl(LScope, "grdSiteScope").Rows)
+                       LScope.Close()
+                       LTask.Dispose()
+                   End Sub)
+    End Sub
+
+    ' A node of the farm browser by the texts on its path below the machine, each expanded on the
+    ' way as a click on its plus sign does.
+    Private Shared Function BrowseTo(ByVal ATree As TreeView, ByVal ParamArray APath() As String) As TreeNode
+        Dim n As TreeNode = ATree.Nodes(0)
+        For Each t As String In APath
+            n.Expand()
+            n = n.Nodes.Cast(Of TreeNode)().First(Function(c) c.Text = t)
+        Next
+        Return n
+    End Function
+
+    <Fact>
+    Public Sub FarmBrowserPicksSeveralSitesAndAreasForATask()
+        OnUiThread(Sub()
+                       StartApp(False)
+                       Dim LTask As New ARKSP.frmTask
+                       Dim LRows As Object = Ctl(LTask, "grdSiteUrl")
+                       LRows.Cols = 3
+                       LRows.Rows = 1
+                       LRows.AddItem("Site Summary" & vbTab & "Connected site only" & vbTab & "")
+                       LRows.Row = 1
+                       Dim LScope As New ARKSP.frmSpecifyURL
+                       LScope.MObjFrmTask = LTask
+                       LScope.PrepareForLoad("SITE", "Site Summary")
+                       LScope.Show()
+                       ' The browser opens on the farm's virtual servers; a web and a portal area are
+                       ' ticked (space bar) and taken with OK.
+                       Dim LServers As String() = Nothing
+                       MBrowse = Sub(c)
+                                     Dim tv As TreeView = Ctl(c, "tvTarget")
+                                     LServers = tv.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
+                                     Dim LKey As MethodInfo = c.GetType().GetMethod("tvTarget_KeyPress", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                     For Each n As TreeNode In {BrowseTo(tv, "Default Web Site [ 80 ]", "Contoso Team Site", "Human Resources"), BrowseTo(tv, "Portal [ 8081 ]", "Contoso Portal", "Topics")}
+                                         tv.SelectedNode = n
+                                         LKey.Invoke(c, New Object() {tv, New KeyPressEventArgs(" "c)})
+                                     Next
+                                     CType(Ctl(c, "cmdOk"), Button).PerformClick()
+                                 End Sub
+                       CType(Ctl(LScope, "cmdBrowseSite"), Button).PerformClick()
+                       Assert.Equal({"Default Web Site [ 80 ]", "Portal [ 8081 ]", "Extranet [ 8082 ] (NeedExtend)"}, LServers)
+                       Dim g As Object = Ctl(LScope, "grdSiteScope")
+                       Dim LUrls As New List(Of String)
+                       For r As Integer = 1 To g.Rows - 1
+                           LUrls.Add(g.TextMatrix(r, 0))
+                       Next
+                       Assert.Equal({"http://localhost/hr", "http://localhost:8081/Topics"}, LUrls.ToArray())
                        LScope.Close()
                        LTask.Dispose()
                    End Sub)
