@@ -134,6 +134,10 @@ Public Class frmreportmenu
         objDbConn = Nothing
 11:
         Tvw_Reports.SelectedNode.Remove()
+        ' Removing the selected node leaves Mono's tree with no selection (or one inside the removed
+        ' report) and Edit, Delete and Copy still enabled; selecting the root runs AfterSelect, which
+        ' disables them.
+        Tvw_Reports.SelectedNode = Tvw_Reports.Nodes(0)
         ' When the first root has no children left, this placeholder appears. AfterSelect
         ' recognises it by its exact text.
         If Tvw_Reports.Nodes(0).GetNodeCount(False) = 0 Then
