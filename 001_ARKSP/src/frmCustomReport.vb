@@ -199,6 +199,10 @@ L0:
         Dim sTabs() As String
         Dim tmpNode As TreeNode
 
+        ' Mono's Clear selects the next tab each time it removes the selected one, running the select
+        ' handlers for every old tab (UpdateGrid then fails on an empty field tree); with no
+        ' selection it removes them quietly, as Windows does.
+        TvFill_Tabs.SelectedNode = Nothing
         TvFill_Tabs.Nodes.Clear()
         TvFill_Fields.Nodes.Clear()
         ' Switching the report type drops all selections.
