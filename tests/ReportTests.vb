@@ -282,7 +282,7 @@ Public Class ReportTests
             Next
             ' Each Finish closed the report open before: one window is left.
             Assert.Single(MMain.MdiChildren)
-                   End Sub)
+        End Sub)
     End Sub
 
     <Fact>
@@ -309,7 +309,7 @@ Public Class ReportTests
                                                                 CType(Ctl(q, "cmbSiteURL"), ComboBox).Text = "http://localhost/it"
                                                             End Sub)
             Assert.Equal({"http://localhost/it"}, Column(LOne, "Web URL"))
-                   End Sub)
+        End Sub)
     End Sub
 
     <Fact>
@@ -358,7 +358,21 @@ Public Class ReportTests
             Dim LMax As Integer = LAll.Max(Function(r) CInt(r("Number of Items")))
             Assert.All(LTop, Sub(r) Assert.Equal(CStr(LMax), r("Number of Items")))
             Assert.True(LTop.Count < LAll.Count)
-                   End Sub)
+
+            ' Last N days: the Tasks items created in the last 7 days (the default), then in the
+            ' last 30, collected again.
+            Dim farm As XElement = XDocument.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SampleFarm", "farm.xml")).Root
+            Dim LTaskItems = farm.Descendants("List").First(Function(l) l.Attribute("Folder")?.Value = "Lists/Tasks").Elements("Item")
+            Dim LNew As Func(Of Integer, String()) = Function(n) LTaskItems.Where(Function(i) DateDiff(DateInterval.Day, CDate(i.Attribute("Created").Value), Now) < n).Select(Function(i) i.Attribute("Title").Value).OrderBy(Function(t) t, StringComparer.Ordinal).ToArray()
+            Report("LIST", "List", "Newly Added Items", Sub(q) ConnectedList(q, "http://localhost/Lists/Tasks"))
+            frm = MMain.ActiveMdiChild
+            Dim LItems = GridRows(frm).Where(Function(r) r("Item URL") <> "No record found").ToList()
+            Assert.Equal(LNew(7), Column(LItems, "Item URL"))
+            CType(Ctl(frm, "txtItems"), TextBox).Text = "30"
+            CType(Ctl(frm, "cmdGoItems"), Button).PerformClick()
+            Assert.Equal(LNew(30), Column(GridRows(frm), "Item URL"))
+            Assert.NotEmpty(LNew(30))
+        End Sub)
     End Sub
 
     <Fact>
@@ -385,7 +399,7 @@ Public Class ReportTests
                         Assert.Equal({"http://localhost:8081/personal/jsmith"}, Column(LRows, "Personal Site URL"))
                 End Select
             Next
-                   End Sub)
+        End Sub)
     End Sub
 
     <Fact>
@@ -407,39 +421,39 @@ Public Class ReportTests
             ' A saved URL: the accepted one is offered again (tblUrls).
             Assert.True(QuickReports("Site", "Site Summary", Sub(q) SiteAndSubSites(q, "http://localhost/hr")))
             Assert.True(MGlobal.HasData("Select * from tblUrls where [ReportName] = 'SITE' And [Path] = 'http://localhost/hr'", MDir & "ARKSP_Global.mdb"))
-                   End Sub)
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub PowerReportsScopeRefusesAnAreaForASiteOnlyReport()
         OnUiThread(Sub()
-                       StartApp(False)
-                       ' A task's Site/Area report as frmTask.cmdSpecifyScopeAndURL_Click opens its scope dialog.
-                       Dim LTask As New ARKSP.frmTask
-                       Dim LScope As New ARKSP.frmSpecifyURL
-                       LScope.MObjFrmTask = LTask
-                       ' The task's row for the report, as ReloadSiteAreaReports fills it.
-                       Dim LRows As Object = Ctl(LTask, "grdSiteUrl")
-                       LRows.Cols = 3
-                       LRows.Rows = 1
-                       LRows.AddItem("Cross-site Groups (Site only)" & vbTab & "Connected site only" & vbTab & "")
-                       LRows.Row = 1
-                       LScope.PrepareForLoad("SITE", "Cross-site Groups (Site only)")
-                       LScope.Show()
-                       CType(Ctl(LScope, "optConnectedSiteOnly"), RadioButton).Checked = True
-                       CType(Ctl(LScope, "txtSiteURL"), TextBox).Text = "http://localhost:8081/Topics/Divisions"
-                       MMessages.Clear()
-                       CType(Ctl(LScope, "cmdAddSite"), Button).PerformClick()
-                       Application.DoEvents()
-                       Assert.Contains("is applicable only for site", String.Join(" ", MMessages))
-                       Assert.Equal(1, Ctl(LScope, "grdSiteScope").Rows)
-                       ' A site is taken.
-                       CType(Ctl(LScope, "txtSiteURL"), TextBox).Text = "http://localhost/hr"
-                       CType(Ctl(LScope, "cmdAddSite"), Button).PerformClick()
-                       Assert.Equal(2, Ctl(LScope, "grdSiteScope").Rows)
-                       LScope.Close()
-                       LTask.Dispose()
-                   End Sub)
+            StartApp(False)
+            ' A task's Site/Area report as frmTask.cmdSpecifyScopeAndURL_Click opens its scope dialog.
+            Dim LTask As New ARKSP.frmTask
+            Dim LScope As New ARKSP.frmSpecifyURL
+            LScope.MObjFrmTask = LTask
+            ' The task's row for the report, as ReloadSiteAreaReports fills it.
+            Dim LRows As Object = Ctl(LTask, "grdSiteUrl")
+            LRows.Cols = 3
+            LRows.Rows = 1
+            LRows.AddItem("Cross-site Groups (Site only)" & vbTab & "Connected site only" & vbTab & "")
+            LRows.Row = 1
+            LScope.PrepareForLoad("SITE", "Cross-site Groups (Site only)")
+            LScope.Show()
+            CType(Ctl(LScope, "optConnectedSiteOnly"), RadioButton).Checked = True
+            CType(Ctl(LScope, "txtSiteURL"), TextBox).Text = "http://localhost:8081/Topics/Divisions"
+            MMessages.Clear()
+            CType(Ctl(LScope, "cmdAddSite"), Button).PerformClick()
+            Application.DoEvents()
+            Assert.Contains("is applicable only for site", String.Join(" ", MMessages))
+            Assert.Equal(1, Ctl(LScope, "grdSiteScope").Rows)
+            ' A site is taken.
+            CType(Ctl(LScope, "txtSiteURL"), TextBox).Text = "http://localhost/hr"
+            CType(Ctl(LScope, "cmdAddSite"), Button).PerformClick()
+            Assert.Equal(2, Ctl(LScope, "grdSiteScope").Rows)
+            LScope.Close()
+            LTask.Dispose()
+        End Sub)
     End Sub
 
     ' A node of the farm browser by the texts on its path below the machine, each expanded on the
@@ -456,41 +470,41 @@ Public Class ReportTests
     <Fact>
     Public Sub FarmBrowserPicksSeveralSitesAndAreasForATask()
         OnUiThread(Sub()
-                       StartApp(False)
-                       Dim LTask As New ARKSP.frmTask
-                       Dim LRows As Object = Ctl(LTask, "grdSiteUrl")
-                       LRows.Cols = 3
-                       LRows.Rows = 1
-                       LRows.AddItem("Site Summary" & vbTab & "Connected site only" & vbTab & "")
-                       LRows.Row = 1
-                       Dim LScope As New ARKSP.frmSpecifyURL
-                       LScope.MObjFrmTask = LTask
-                       LScope.PrepareForLoad("SITE", "Site Summary")
-                       LScope.Show()
-                       ' The browser opens on the farm's virtual servers; a web and a portal area are
-                       ' ticked (space bar) and taken with OK.
-                       Dim LServers As String() = Nothing
-                       MBrowse = Sub(c)
-                                     Dim tv As TreeView = Ctl(c, "tvTarget")
-                                     LServers = tv.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
-                                     Dim LKey As MethodInfo = c.GetType().GetMethod("tvTarget_KeyPress", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                     For Each n As TreeNode In {BrowseTo(tv, "Default Web Site [ 80 ]", "Contoso Team Site", "Human Resources"), BrowseTo(tv, "Portal [ 8081 ]", "Contoso Portal", "Topics")}
-                                         tv.SelectedNode = n
-                                         LKey.Invoke(c, New Object() {tv, New KeyPressEventArgs(" "c)})
-                                     Next
-                                     CType(Ctl(c, "cmdOk"), Button).PerformClick()
-                                 End Sub
-                       CType(Ctl(LScope, "cmdBrowseSite"), Button).PerformClick()
-                       Assert.Equal({"Default Web Site [ 80 ]", "Portal [ 8081 ]", "Extranet [ 8082 ] (NeedExtend)"}, LServers)
-                       Dim g As Object = Ctl(LScope, "grdSiteScope")
-                       Dim LUrls As New List(Of String)
-                       For r As Integer = 1 To g.Rows - 1
-                           LUrls.Add(g.TextMatrix(r, 0))
-                       Next
-                       Assert.Equal({"http://localhost/hr", "http://localhost:8081/Topics"}, LUrls.ToArray())
-                       LScope.Close()
-                       LTask.Dispose()
-                   End Sub)
+            StartApp(False)
+            Dim LTask As New ARKSP.frmTask
+            Dim LRows As Object = Ctl(LTask, "grdSiteUrl")
+            LRows.Cols = 3
+            LRows.Rows = 1
+            LRows.AddItem("Site Summary" & vbTab & "Connected site only" & vbTab & "")
+            LRows.Row = 1
+            Dim LScope As New ARKSP.frmSpecifyURL
+            LScope.MObjFrmTask = LTask
+            LScope.PrepareForLoad("SITE", "Site Summary")
+            LScope.Show()
+            ' The browser opens on the farm's virtual servers; a web and a portal area are
+            ' ticked (space bar) and taken with OK.
+            Dim LServers As String() = Nothing
+            MBrowse = Sub(c)
+                          Dim tv As TreeView = Ctl(c, "tvTarget")
+                          LServers = tv.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
+                          Dim LKey As MethodInfo = c.GetType().GetMethod("tvTarget_KeyPress", BindingFlags.NonPublic Or BindingFlags.Instance)
+                          For Each n As TreeNode In {BrowseTo(tv, "Default Web Site [ 80 ]", "Contoso Team Site", "Human Resources"), BrowseTo(tv, "Portal [ 8081 ]", "Contoso Portal", "Topics")}
+                              tv.SelectedNode = n
+                              LKey.Invoke(c, New Object() {tv, New KeyPressEventArgs(" "c)})
+                          Next
+                          CType(Ctl(c, "cmdOk"), Button).PerformClick()
+                      End Sub
+            CType(Ctl(LScope, "cmdBrowseSite"), Button).PerformClick()
+            Assert.Equal({"Default Web Site [ 80 ]", "Portal [ 8081 ]", "Extranet [ 8082 ] (NeedExtend)"}, LServers)
+            Dim g As Object = Ctl(LScope, "grdSiteScope")
+            Dim LUrls As New List(Of String)
+            For r As Integer = 1 To g.Rows - 1
+                LUrls.Add(g.TextMatrix(r, 0))
+            Next
+            Assert.Equal({"http://localhost/hr", "http://localhost:8081/Topics"}, LUrls.ToArray())
+            LScope.Close()
+            LTask.Dispose()
+        End Sub)
     End Sub
 
 End Class
