@@ -626,7 +626,11 @@ Namespace AxVSFlex7U
                 Dim fixedCount As Integer = Math.Max(MFixedRows, 1)
                 MRows.Clear()
                 MCols.Clear()
-                Cols = n
+                For i As Integer = 0 To n - 1
+                    MCols.Add(New FlexCol)
+                Next
+                MCol = Math.Min(Math.Max(MCol, 0), n - 1)
+                MColSel = Math.Min(MColSel, n - 1)
                 Dim head As FlexRow = NewRow()
                 ' A Field object follows the current record, so each is fetched once.
                 Dim flds(n - 1) As Object
@@ -695,9 +699,12 @@ Namespace AxVSFlex7U
             Return Font
         End Function
 
+        ' Scroll bars follow every change of shape at once, so painting never changes controls.
         Private Sub LayoutChanged()
             MLayoutDirty = True
-            If Not MInInit Then Invalidate()
+            If MInInit Then Return
+            UpdateScrollBars()
+            Invalidate()
         End Sub
 
         Private Function CellArea() As Rectangle
@@ -714,7 +721,7 @@ Namespace AxVSFlex7U
                 totalW += ShownWidth(c)
             Next
             Dim fixedH As Integer = 0
-            For r As Integer = 0 To MFixedRows - 1
+            For r As Integer = 0 To Math.Min(MFixedRows, MRows.Count) - 1
                 fixedH += RowPx(r)
             Next
             Dim bodyH As Integer = 0
@@ -771,15 +778,20 @@ Namespace AxVSFlex7U
         End Sub
 
         Protected Overrides Sub OnResize(ByVal e As EventArgs)
-            MLayoutDirty = True
             MyBase.OnResize(e)
+            LayoutChanged()
+        End Sub
+
+        Protected Overrides Sub OnFontChanged(ByVal e As EventArgs)
+            MyBase.OnFontChanged(e)
+            LayoutChanged()
         End Sub
 
         ' Rows on screen, top to bottom: fixed rows, then body rows from the scroll position.
         Private Function VisibleRows(ByVal area As Rectangle) As List(Of KeyValuePair(Of Integer, Integer))
             Dim list As New List(Of KeyValuePair(Of Integer, Integer))
             Dim y As Integer = area.Top
-            For r As Integer = 0 To MFixedRows - 1
+            For r As Integer = 0 To Math.Min(MFixedRows, MRows.Count) - 1
                 list.Add(New KeyValuePair(Of Integer, Integer)(r, y))
                 y += RowPx(r)
             Next
@@ -812,7 +824,6 @@ Namespace AxVSFlex7U
         End Function
 
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
-            If MLayoutDirty Then UpdateScrollBars()
             Dim g As Graphics = e.Graphics
             Dim area As Rectangle = CellArea()
             g.Clear(BackColor)
@@ -967,7 +978,7 @@ Namespace AxVSFlex7U
         Private Function BorderAt(ByVal x As Integer, ByVal y As Integer) As Integer
             Dim area As Rectangle = CellArea()
             Dim fixedH As Integer = 0
-            For r As Integer = 0 To MFixedRows - 1
+            For r As Integer = 0 To Math.Min(MFixedRows, MRows.Count) - 1
                 fixedH += RowPx(r)
             Next
             If y < area.Top OrElse y >= area.Top + fixedH Then Return -1
