@@ -91,29 +91,11 @@ Namespace Microsoft.SharePoint.Administration
     End Class
 
     Public Class SPVirtualServerCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of SPVirtualServer)
+        Inherits FarmCollection(Of SPVirtualServer)
 
         Friend Sub New(ByVal items As List(Of SPVirtualServer))
-            MItems = items
+            MyBase.New(items)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return MItems.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPVirtualServer
-            Get
-                Return MItems(index)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     Public Class SPVirtualServer
@@ -245,31 +227,16 @@ Namespace Microsoft.SharePoint.Administration
     End Class
 
     Public Class SPSiteCollection
-        Implements IEnumerable
+        Inherits FarmCollection(Of SPSite)
 
         Private ReadOnly MVs As SPVirtualServer
 
         Friend Sub New(ByVal vs As SPVirtualServer)
+            MyBase.New(Function() vs.E.Elements("Site").Select(Function(s) New SPSite(s)).ToList())
             MVs = vs
         End Sub
 
-        Private Function Items() As List(Of SPSite)
-            Return MVs.E.Elements("Site").Select(Function(s) New SPSite(s)).ToList()
-        End Function
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return MVs.E.Elements("Site").Count()
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPSite
-            Get
-                Return Items()(index)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal url As String) As SPSite
+        Default Public Overloads ReadOnly Property Item(ByVal url As String) As SPSite
             Get
                 Return New SPSite(url)
             End Get
@@ -280,36 +247,14 @@ Namespace Microsoft.SharePoint.Administration
                 Return MVs
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Items().GetEnumerator()
-        End Function
     End Class
 
     Public Class SPContentDatabaseCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of SPContentDatabase)
+        Inherits FarmCollection(Of SPContentDatabase)
 
         Friend Sub New(ByVal items As List(Of SPContentDatabase))
-            MItems = items
+            MyBase.New(items)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return MItems.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPContentDatabase
-            Get
-                Return MItems(index)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     Public Enum SPObjectStatus
