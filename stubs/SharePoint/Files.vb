@@ -132,68 +132,33 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPFolderCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of SPFolder)
+        Inherits FarmCollection(Of SPFolder)
 
         Friend Sub New(ByVal items As List(Of SPFolder))
-            MItems = items
+            MyBase.New(items)
         End Sub
 
-        Public ReadOnly Property Count As Integer
+        Default Public Overloads ReadOnly Property Item(ByVal urlOfFolder As String) As SPFolder
             Get
-                Return MItems.Count
+                Return Find(Function(f) String.Equals(f.Name, urlOfFolder, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(f.Url, TrimSlashes(urlOfFolder), StringComparison.OrdinalIgnoreCase))
             End Get
         End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPFolder
-            Get
-                Return MItems(index)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal urlOfFolder As String) As SPFolder
-            Get
-                For Each f As SPFolder In MItems
-                    If String.Equals(f.Name, urlOfFolder, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(f.Url, TrimSlashes(urlOfFolder), StringComparison.OrdinalIgnoreCase) Then Return f
-                Next
-                Throw New ArgumentException("Value does not fall within the expected range.")
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     Public Class SPFileCollection
-        Implements IEnumerable
+        Inherits FarmCollection(Of SPFile)
 
         Private ReadOnly MFolder As SPFolder
 
         Friend Sub New(ByVal folder As SPFolder)
+            MyBase.New(Function()
+                           If folder.Container Is Nothing Then Return New List(Of SPFile)
+                           Return folder.Container.Elements("File").Select(Function(f) New SPFile(folder, Attr(f, "Name"))).ToList()
+                       End Function)
             MFolder = folder
         End Sub
 
-        Private Function Items() As List(Of SPFile)
-            If MFolder.Container Is Nothing Then Return New List(Of SPFile)
-            Return MFolder.Container.Elements("File").Select(Function(f) New SPFile(MFolder, Attr(f, "Name"))).ToList()
-        End Function
-
-        Public ReadOnly Property Count As Integer
-            Get
-                If MFolder.Container Is Nothing Then Return 0
-                Return MFolder.Container.Elements("File").Count()
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPFile
-            Get
-                Return Items()(index)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal urlOfFile As String) As SPFile
+        Default Public Overloads ReadOnly Property Item(ByVal urlOfFile As String) As SPFile
             Get
                 Dim f As SPFile = Locate(urlOfFile)
                 If Not f.Exists Then Throw New ArgumentException("Value does not fall within the expected range.")
@@ -229,10 +194,6 @@ Namespace Microsoft.SharePoint
             If Not f.Exists Then Throw New SPException("The file " & urlOfFile & " does not exist.")
             f.Delete()
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Items().GetEnumerator()
-        End Function
     End Class
 
     Public Class SPFile
@@ -466,29 +427,11 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPFileVersionCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of SPFileVersion)
+        Inherits FarmCollection(Of SPFileVersion)
 
         Friend Sub New(ByVal items As List(Of SPFileVersion))
-            MItems = items
+            MyBase.New(items)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return MItems.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPFileVersion
-            Get
-                Return MItems(index)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     Public Class SPFileVersion
@@ -532,29 +475,11 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPWebPartCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of WebPartPages.WebPart)
+        Inherits FarmCollection(Of WebPartPages.WebPart)
 
         Friend Sub New(ByVal items As List(Of WebPartPages.WebPart))
-            MItems = items
+            MyBase.New(items)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return MItems.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As WebPartPages.WebPart
-            Get
-                Return MItems(index)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
 End Namespace
