@@ -67,14 +67,13 @@ Namespace Microsoft.SharePoint
     End Enum
 
     Public Class SPListCollection
-        Implements IEnumerable
+        Inherits FarmCollection(Of SPList)
 
         Private ReadOnly MWeb As SPWeb
-        Private ReadOnly MItems As List(Of SPList)
 
         Friend Sub New(ByVal web As SPWeb, ByVal items As List(Of SPList))
+            MyBase.New(items)
             MWeb = web
-            MItems = items
             For Each l As SPList In items
                 l.Owner = Me
             Next
@@ -88,39 +87,17 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property Count As Integer
+        Default Public Overloads ReadOnly Property Item(ByVal strListName As String) As SPList
             Get
-                Return MItems.Count
+                Return Find(Function(l) String.Equals(l.Title, strListName, StringComparison.OrdinalIgnoreCase))
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPList
+        Default Public Overloads ReadOnly Property Item(ByVal uniqueID As Guid) As SPList
             Get
-                Return MItems(index)
+                Return Find(Function(l) l.ID = uniqueID, "List does not exist.")
             End Get
         End Property
-
-        Default Public ReadOnly Property Item(ByVal strListName As String) As SPList
-            Get
-                For Each l As SPList In MItems
-                    If String.Equals(l.Title, strListName, StringComparison.OrdinalIgnoreCase) Then Return l
-                Next
-                Throw New ArgumentException("Value does not fall within the expected range.")
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal uniqueID As Guid) As SPList
-            Get
-                For Each l As SPList In MItems
-                    If l.ID = uniqueID Then Return l
-                Next
-                Throw New SPException("List does not exist.")
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     Public Class SPList
@@ -429,29 +406,16 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPListItemCollection
-        Implements IEnumerable
+        Inherits FarmCollection(Of SPListItem)
 
         Private ReadOnly MList As SPList
-        Private ReadOnly MItems As List(Of SPListItem)
         Private ReadOnly MNext As SPListItemCollectionPosition
 
         Friend Sub New(ByVal list As SPList, ByVal items As List(Of SPListItem), ByVal nextPos As SPListItemCollectionPosition)
+            MyBase.New(items)
             MList = list
-            MItems = items
             MNext = nextPos
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return MItems.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPListItem
-            Get
-                Return MItems(index)
-            End Get
-        End Property
 
         Public ReadOnly Property ListItemCollectionPosition As SPListItemCollectionPosition
             Get
@@ -467,13 +431,13 @@ Namespace Microsoft.SharePoint
 
         ' One column per field of the list (by internal name) plus the item's values.
         Public Function GetDataTable() As DataTable
-            If MItems.Count = 0 Then Return Nothing
+            If Count = 0 Then Return Nothing
             Dim dt As New DataTable(MList.Title)
             Dim defs As List(Of FieldDef) = FieldDefs.For(MList)
             For Each f As FieldDef In defs
                 If Not dt.Columns.Contains(f.Name) Then dt.Columns.Add(f.Name, GetType(Object))
             Next
-            For Each it As SPListItem In MItems
+            For Each it As SPListItem In Items()
                 Dim r As DataRow = dt.NewRow()
                 For Each c As DataColumn In dt.Columns
                     Dim v As Object = it.ValueOf(c.ColumnName)
@@ -482,10 +446,6 @@ Namespace Microsoft.SharePoint
                 dt.Rows.Add(r)
             Next
             Return dt
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
         End Function
     End Class
 
@@ -672,41 +632,19 @@ Namespace Microsoft.SharePoint
     End Module
 
     Public Class SPFieldCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of SPField)
+        Inherits FarmCollection(Of SPField)
 
         Friend Sub New(ByVal list As SPList, ByVal defs As List(Of FieldDef))
-            MItems = defs.Select(Function(d) SPField.Create(list, d)).ToList()
+            MyBase.New(defs.Select(Function(d) SPField.Create(list, d)).ToList())
         End Sub
 
-        Public ReadOnly Property Count As Integer
+        ' By title, else by internal name.
+        Default Public Overloads ReadOnly Property Item(ByVal strDisplayName As String) As SPField
             Get
-                Return MItems.Count
+                Return If(Items().FirstOrDefault(Function(f) String.Equals(f.Title, strDisplayName, StringComparison.OrdinalIgnoreCase)),
+                    Find(Function(f) String.Equals(f.InternalName, strDisplayName, StringComparison.OrdinalIgnoreCase)))
             End Get
         End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPField
-            Get
-                Return MItems(index)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal strDisplayName As String) As SPField
-            Get
-                For Each f As SPField In MItems
-                    If String.Equals(f.Title, strDisplayName, StringComparison.OrdinalIgnoreCase) Then Return f
-                Next
-                For Each f As SPField In MItems
-                    If String.Equals(f.InternalName, strDisplayName, StringComparison.OrdinalIgnoreCase) Then Return f
-                Next
-                Throw New ArgumentException("Value does not fall within the expected range.")
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     Public Class SPField
@@ -804,35 +742,17 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPViewCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of SPView)
+        Inherits FarmCollection(Of SPView)
 
         Friend Sub New(ByVal items As List(Of SPView))
-            MItems = items
+            MyBase.New(items)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return MItems.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPView
-            Get
-                Return MItems(index)
-            End Get
-        End Property
 
         Friend ReadOnly Property DefaultView As SPView
             Get
-                Return MItems.FirstOrDefault(Function(v) v.DefaultView)
+                Return Items().FirstOrDefault(Function(v) v.DefaultView)
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     Public Class SPView
@@ -877,38 +797,17 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPListTemplateCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of SPListTemplate)
+        Inherits FarmCollection(Of SPListTemplate)
 
         Friend Sub New(ByVal items As List(Of SPListTemplate))
-            MItems = items
+            MyBase.New(items)
         End Sub
 
-        Public ReadOnly Property Count As Integer
+        Default Public Overloads ReadOnly Property Item(ByVal strName As String) As SPListTemplate
             Get
-                Return MItems.Count
+                Return Find(Function(t) String.Equals(t.Name, strName, StringComparison.OrdinalIgnoreCase))
             End Get
         End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPListTemplate
-            Get
-                Return MItems(index)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal strName As String) As SPListTemplate
-            Get
-                For Each t As SPListTemplate In MItems
-                    If String.Equals(t.Name, strName, StringComparison.OrdinalIgnoreCase) Then Return t
-                Next
-                Throw New ArgumentException("Value does not fall within the expected range.")
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     Public Class SPListTemplate
@@ -968,29 +867,11 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPWebTemplateCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of SPWebTemplate)
+        Inherits FarmCollection(Of SPWebTemplate)
 
         Friend Sub New(ByVal items As List(Of SPWebTemplate))
-            MItems = items
+            MyBase.New(items)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return MItems.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPWebTemplate
-            Get
-                Return MItems(index)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     Public Class SPWebTemplate
