@@ -75,6 +75,11 @@ Namespace Microsoft.SharePoint
                 Return AttrInt(E, "ID")
             End Get
         End Property
+
+        ' A site group or cross-site group that has the user as a <Member>.
+        Friend Function HasUser(ByVal userId As Integer) As Boolean
+            Return E.Elements("Member").Any(Function(m) AttrInt(m, "User", -1) = userId)
+        End Function
     End Class
 
     Public Class SPUser
@@ -124,22 +129,26 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        ' The site groups of the web (the top-level web when none is known) that hold the user.
+        ' The web the user was read through, else the top-level web of the user's site collection.
+        Private ReadOnly Property OwnWeb As SPWeb
+            Get
+                If MWeb IsNot Nothing Then Return MWeb
+                Return New SPSite(SiteOf(E)).RootWeb
+            End Get
+        End Property
+
+        ' The site groups of the web that hold the user.
         Public ReadOnly Property Roles As SPRoleCollection
             Get
-                Dim w As SPWeb = MWeb
-                If w Is Nothing Then w = New SPSite(SiteOf(E)).RootWeb
                 Dim myId As Integer = ID
-                Return New SPRoleCollection(w.Roles.Cast(Of SPRole)().Where(Function(r) r.E.Elements("Member").Any(Function(m) AttrInt(m, "User", -1) = myId)).ToList())
+                Return New SPRoleCollection(OwnWeb.Roles.Cast(Of SPRole)().Where(Function(r) r.HasUser(myId)).ToList())
             End Get
         End Property
 
         Friend ReadOnly Property Groups As SPGroupCollection
             Get
-                Dim w As SPWeb = MWeb
-                If w Is Nothing Then w = New SPSite(SiteOf(E)).RootWeb
                 Dim myId As Integer = ID
-                Return New SPGroupCollection(w.SiteGroups.Cast(Of SPGroup)().Where(Function(g) g.E.Elements("Member").Any(Function(m) AttrInt(m, "User", -1) = myId)).ToList())
+                Return New SPGroupCollection(OwnWeb.SiteGroups.Cast(Of SPGroup)().Where(Function(g) g.HasUser(myId)).ToList())
             End Get
         End Property
 
@@ -149,38 +158,17 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPUserCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of SPUser)
+        Inherits FarmCollection(Of SPUser)
 
         Friend Sub New(ByVal items As List(Of SPUser))
-            MItems = items
+            MyBase.New(items)
         End Sub
 
-        Public ReadOnly Property Count As Integer
+        Default Public Overloads ReadOnly Property Item(ByVal loginName As String) As SPUser
             Get
-                Return MItems.Count
+                Return Find(Function(u) String.Equals(u.LoginName, loginName, StringComparison.OrdinalIgnoreCase), "User cannot be found.")
             End Get
         End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPUser
-            Get
-                Return MItems(index)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal loginName As String) As SPUser
-            Get
-                For Each u As SPUser In MItems
-                    If String.Equals(u.LoginName, loginName, StringComparison.OrdinalIgnoreCase) Then Return u
-                Next
-                Throw New SPException("User cannot be found.")
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     ' A site group of a web (<Role> in the farm file).
@@ -242,38 +230,17 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPRoleCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of SPRole)
+        Inherits FarmCollection(Of SPRole)
 
         Friend Sub New(ByVal items As List(Of SPRole))
-            MItems = items
+            MyBase.New(items)
         End Sub
 
-        Public ReadOnly Property Count As Integer
+        Default Public Overloads ReadOnly Property Item(ByVal name As String) As SPRole
             Get
-                Return MItems.Count
+                Return Find(Function(r) String.Equals(r.Name, name, StringComparison.OrdinalIgnoreCase), "Site group cannot be found.")
             End Get
         End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPRole
-            Get
-                Return MItems(index)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal name As String) As SPRole
-            Get
-                For Each r As SPRole In MItems
-                    If String.Equals(r.Name, name, StringComparison.OrdinalIgnoreCase) Then Return r
-                Next
-                Throw New SPException("Site group cannot be found.")
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     ' A cross-site group of the site collection (<Group> in the farm file).
@@ -303,7 +270,7 @@ Namespace Microsoft.SharePoint
         Public ReadOnly Property Owner As SPMember
             Get
                 If E.Attribute("OwnerGroup") IsNot Nothing Then
-                    Return MWeb.SiteGroups.Cast(Of SPGroup)().FirstOrDefault(Function(g) g.ID = AttrInt(E, "OwnerGroup"))
+                    Return MWeb.SiteGroups.ById(AttrInt(E, "OwnerGroup"))
                 End If
                 Return SPUser.ById(MWeb.SiteElement, AttrInt(E, "Owner"), MWeb)
             End Get
@@ -327,28 +294,14 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPGroupCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of SPGroup)
+        Inherits FarmCollection(Of SPGroup)
 
         Friend Sub New(ByVal items As List(Of SPGroup))
-            MItems = items
+            MyBase.New(items)
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return MItems.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPGroup
-            Get
-                Return MItems(index)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
+        Friend Function ById(ByVal id As Integer) As SPGroup
+            Return Items().FirstOrDefault(Function(g) g.ID = id)
         End Function
     End Class
 
@@ -377,19 +330,19 @@ Namespace Microsoft.SharePoint
     ' The permissions of a web or list: one per site group of the web, plus the <Permission>
     ' elements (User, Role or Group with a Mask) of the web or list.
     Public Class SPPermissionCollection
-        Implements IEnumerable
+        Inherits FarmCollection(Of SPPermission)
 
         Private ReadOnly MWeb As SPWeb
-        Private ReadOnly MItems As New List(Of SPPermission)
         Private ReadOnly MInherited As Boolean
 
         Friend Sub New(ByVal web As SPWeb, ByVal holder As XElement, ByVal inherited As Boolean)
+            MyBase.New(New List(Of SPPermission))
             MWeb = web
             MInherited = inherited
             Dim roles As List(Of SPRole) = web.Roles.Cast(Of SPRole)().ToList()
             If holder.Name.LocalName = "Web" Then
                 For Each r As SPRole In roles
-                    MItems.Add(New SPPermission(r, r.PermissionMask))
+                    Items().Add(New SPPermission(r, r.PermissionMask))
                 Next
             End If
             For Each p As XElement In holder.Elements("Permission")
@@ -397,31 +350,19 @@ Namespace Microsoft.SharePoint
                 If p.Attribute("User") IsNot Nothing Then
                     m = SPUser.ById(web.SiteElement, AttrInt(p, "User"), web)
                 ElseIf p.Attribute("Group") IsNot Nothing Then
-                    m = web.SiteGroups.Cast(Of SPGroup)().FirstOrDefault(Function(g) g.ID = AttrInt(p, "Group"))
+                    m = web.SiteGroups.ById(AttrInt(p, "Group"))
                 Else
                     m = roles.FirstOrDefault(Function(r) String.Equals(r.Name, Attr(p, "Role"), StringComparison.OrdinalIgnoreCase))
                 End If
                 If m Is Nothing Then Continue For
                 Dim mask As SPRights = If(p.Attribute("Mask") Is Nothing AndAlso TypeOf m Is SPRole, DirectCast(m, SPRole).PermissionMask, CType(AttrInt(p, "Mask"), SPRights))
-                MItems.Add(New SPPermission(m, mask))
+                Items().Add(New SPPermission(m, mask))
             Next
         End Sub
 
         Public ReadOnly Property Inherited As Boolean
             Get
                 Return MInherited
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return MItems.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPPermission
-            Get
-                Return MItems(index)
             End Get
         End Property
 
@@ -433,7 +374,7 @@ Namespace Microsoft.SharePoint
             If u.IsSiteAdmin Then Return True
             Dim groups As List(Of Integer) = u.Groups.Cast(Of SPGroup)().Select(Function(g) g.ID).ToList()
             Dim have As Integer = 0
-            For Each p As SPPermission In MItems
+            For Each p As SPPermission In Items()
                 Dim m As SPMember = p.Member
                 Dim applies As Boolean
                 If TypeOf m Is SPUser Then
@@ -446,10 +387,6 @@ Namespace Microsoft.SharePoint
                 If applies Then have = have Or CInt(p.PermissionMask)
             Next
             Return (have And CInt(permissionMask)) = CInt(permissionMask)
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
         End Function
     End Class
 
@@ -529,29 +466,11 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPAlertCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of SPAlert)
+        Inherits FarmCollection(Of SPAlert)
 
         Friend Sub New(ByVal items As List(Of SPAlert))
-            MItems = items
+            MyBase.New(items)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return MItems.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPAlert
-            Get
-                Return MItems(index)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
 End Namespace
