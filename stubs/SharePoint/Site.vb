@@ -198,38 +198,17 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPWebCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of SPWeb)
+        Inherits FarmCollection(Of SPWeb)
 
         Friend Sub New(ByVal items As List(Of SPWeb))
-            MItems = items
+            MyBase.New(items)
         End Sub
 
-        Public ReadOnly Property Count As Integer
+        Default Public Overloads ReadOnly Property Item(ByVal strName As String) As SPWeb
             Get
-                Return MItems.Count
+                Return Find(Function(w) String.Equals(w.Name, strName, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(w.ServerRelativeUrl.Trim("/"c), TrimSlashes(strName), StringComparison.OrdinalIgnoreCase))
             End Get
         End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPWeb
-            Get
-                Return MItems(index)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal strName As String) As SPWeb
-            Get
-                For Each w As SPWeb In MItems
-                    If String.Equals(w.Name, strName, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(w.ServerRelativeUrl.Trim("/"c), TrimSlashes(strName), StringComparison.OrdinalIgnoreCase) Then Return w
-                Next
-                Throw New ArgumentException("Value does not fall within the expected range.")
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     Public Class SPWeb
@@ -668,29 +647,11 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPTimeZoneCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of SPTimeZone)
+        Inherits FarmCollection(Of SPTimeZone)
 
         Friend Sub New(ByVal items As List(Of SPTimeZone))
-            MItems = items
+            MyBase.New(items)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return MItems.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Integer) As SPTimeZone
-            Get
-                Return MItems(index)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     Public Class SPLanguage
