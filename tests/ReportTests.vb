@@ -13,12 +13,12 @@ Imports Xunit.Abstractions
 Public Class ReportTests
 
     Private Shared ReadOnly ARKSPAssembly As Assembly = GetType(ARKSP.frmMain).Assembly
-    Private ReadOnly MDir As String = Path.Combine(Path.GetTempPath(), "ReportTests", Guid.NewGuid().ToString("N")) & "\"
-    Private ReadOnly MGlobal As JalreNo.clsGlobal
-    Private MMain As ARKSP.frmMain
+    Friend ReadOnly MDir As String = Path.Combine(Path.GetTempPath(), "ReportTests", Guid.NewGuid().ToString("N")) & "\"
+    Friend ReadOnly MGlobal As JalreNo.clsGlobal
+    Friend MMain As ARKSP.frmMain
     Private ReadOnly MOut As ITestOutputHelper
     ' The texts of the message boxes closed by AnswerDialogs.
-    Private ReadOnly MMessages As New List(Of String)
+    Friend ReadOnly MMessages As New List(Of String)
     ' What a user does in the farm browser (frmConnect) when it opens.
     Private MBrowse As Action(Of Form)
     ' Made on the test's own thread, whose modal loops run its ticks.
@@ -50,7 +50,7 @@ Public Class ReportTests
     ''' the test's own folder), the main window with Initialize and Show. Its Load shows the licence
     ''' dialog, where Start is clicked, and then Quick Reports, which is cancelled.
     ''' </summary>
-    Private Sub StartApp(ByVal ABlnIsWss As Boolean)
+    Friend Sub StartApp(ByVal ABlnIsWss As Boolean)
         SetField("modVariables", "GBlnIsWSS", ABlnIsWss)
         ARKSPSupport.clsInfo.GB_IsWss = ABlnIsWss
         Dim LCwd As String = Environment.CurrentDirectory
@@ -80,7 +80,7 @@ Public Class ReportTests
     End Sub
 
     ' A test's windows live and end on one thread of their own, as a program's do.
-    Private Sub OnUiThread(ByVal ABody As Action)
+    Friend Sub OnUiThread(ByVal ABody As Action)
         Dim LError As Exception = Nothing
         Dim t As New Threading.Thread(Sub()
                                           Try
@@ -106,7 +106,7 @@ Public Class ReportTests
         Return ARKSPAssembly.GetType("ARKSP." & AModule).GetField(AName).GetValue(Nothing)
     End Function
 
-    Private Shared Function Ctl(ByVal AForm As Form, ByVal AName As String) As Object
+    Friend Shared Function Ctl(ByVal AForm As Form, ByVal AName As String) As Object
         Return AForm.GetType().GetProperty(AName, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.IgnoreCase).GetValue(AForm, Nothing)
     End Function
 
@@ -189,7 +189,7 @@ Public Class ReportTests
     End Function
 
     ' The grid's rows below the header as column name -> text.
-    Private Shared Function GridRows(ByVal AFrm As Object) As List(Of Dictionary(Of String, String))
+    Friend Shared Function GridRows(ByVal AFrm As Object) As List(Of Dictionary(Of String, String))
         Dim g As Object = AFrm.vsFlexgrd
         Dim LRows As New List(Of Dictionary(Of String, String))
         For r As Integer = 1 To g.Rows - 1
@@ -211,7 +211,7 @@ Public Class ReportTests
         Return n
     End Function
 
-    Private Function Report(ByVal AKey As String, ByVal ACategory As String, ByVal ATab As String, Optional ByVal AScope As Action(Of Form) = Nothing) As List(Of Dictionary(Of String, String))
+    Friend Function Report(ByVal AKey As String, ByVal ACategory As String, ByVal ATab As String, Optional ByVal AScope As Action(Of Form) = Nothing) As List(Of Dictionary(Of String, String))
         MMessages.Clear()
         Assert.True(QuickReports(ACategory, ATab, AScope), ATab & ": " & String.Join(" | ", MMessages))
         Assert.Equal(AKey, Input("SrcReportName"))
@@ -256,7 +256,7 @@ Public Class ReportTests
         End If
     End Sub
 
-    Private Shared Function Column(ByVal ARows As List(Of Dictionary(Of String, String)), ByVal AName As String) As String()
+    Friend Shared Function Column(ByVal ARows As List(Of Dictionary(Of String, String)), ByVal AName As String) As String()
         Return ARows.Select(Function(r) r(AName)).OrderBy(Function(v) v, StringComparer.Ordinal).ToArray()
     End Function
 
