@@ -99,21 +99,11 @@ Namespace Microsoft.SharePoint.Portal.Topology
 
     ' Read when enumerated, so creating a TopologyManager does not load the farm file.
     Public Class PortalSiteCollection
-        Implements IEnumerable
+        Inherits FarmCountable(Of PortalSite)
 
-        Private Function Items() As List(Of PortalSite)
-            Return PortalElement().Elements("PortalSite").Select(Function(e) New PortalSite(e)).ToList()
-        End Function
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Items().Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Items().GetEnumerator()
-        End Function
+        Public Sub New()
+            MyBase.New(Function() PortalElement().Elements("PortalSite").Select(Function(e) New PortalSite(e)).ToList())
+        End Sub
     End Class
 
     Public Class PortalSite

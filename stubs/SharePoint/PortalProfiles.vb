@@ -12,6 +12,7 @@
 '     <Audience Id Name Site Description GroupOperation LastCompilation LastRuleUpdate LastError/>
 '   </Audiences>
 ' An audience without Id has no rules (its ID is empty). Dates are UTC.
+Imports Microsoft.SharePoint.Stub
 Imports Microsoft.SharePoint.Stub.FarmXml
 Imports Microsoft.SharePoint.Portal.Alerts
 
@@ -87,17 +88,11 @@ Namespace Microsoft.SharePoint.Portal.UserProfiles
     End Class
 
     Public Class PropertyCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of [Property])
+        Inherits FarmEnumerable(Of [Property])
 
         Friend Sub New(ByVal items As List(Of [Property]))
-            MItems = items
+            MyBase.New(items)
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
 End Namespace
@@ -143,17 +138,11 @@ Namespace Microsoft.SharePoint.Portal.Alerts
     End Class
 
     Public Class AlertCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of Alert)
+        Inherits FarmEnumerable(Of Alert)
 
         Friend Sub New(ByVal items As List(Of Alert))
-            MItems = items
+            MyBase.New(items)
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
 End Namespace
@@ -184,17 +173,11 @@ Namespace Microsoft.SharePoint.Portal.Audience
     End Class
 
     Public Class AudienceCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of Audience)
+        Inherits FarmEnumerable(Of Audience)
 
         Friend Sub New(ByVal items As List(Of Audience))
-            MItems = items
+            MyBase.New(items)
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     Public Class Audience

@@ -4,6 +4,7 @@
 '   <Permission Role Description Rights/>                a portal role (site group)
 ' Rights lists PortalRight names separated by commas. An area with InheritSecurity="true" has the
 ' rights of its parent area.
+Imports Microsoft.SharePoint.Stub
 Imports Microsoft.SharePoint.Stub.FarmXml
 Imports Microsoft.SharePoint.Portal.SiteData
 
@@ -36,23 +37,11 @@ Namespace Microsoft.SharePoint.Portal.Security
     End Class
 
     Public Class PermissionCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of Permission)
+        Inherits FarmCountable(Of Permission)
 
         Friend Sub New(ByVal items As List(Of Permission))
-            MItems = items
+            MyBase.New(items)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return MItems.Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     Public Class Permission

@@ -201,17 +201,11 @@ Namespace Microsoft.SharePoint.Portal.SiteData
     End Class
 
     Public Class AreaCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of Area)
+        Inherits FarmEnumerable(Of Area)
 
         Friend Sub New(ByVal items As List(Of Area))
-            MItems = items
+            MyBase.New(items)
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
     Public Class AreaListing
@@ -247,23 +241,11 @@ Namespace Microsoft.SharePoint.Portal.SiteData
     End Class
 
     Public Class AreaListingCollection
-        Implements IEnumerable
-
-        Private ReadOnly MItems As List(Of AreaListing)
+        Inherits FarmCountable(Of AreaListing)
 
         Friend Sub New(ByVal items As List(Of AreaListing))
-            MItems = items
+            MyBase.New(items)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return MItems.Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return MItems.GetEnumerator()
-        End Function
     End Class
 
 End Namespace

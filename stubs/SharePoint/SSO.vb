@@ -83,17 +83,11 @@ Namespace Microsoft.SharePoint.Portal.SingleSignon
         End Enum
 
         Public Class ApplicationCollection
-            Implements IEnumerable
-
-            Private ReadOnly MItems As List(Of ApplicationInfo)
+            Inherits FarmEnumerable(Of ApplicationInfo)
 
             Public Sub New()
-                MItems = Configuration.Settings().Elements("Application").Select(Function(x) New ApplicationInfo(x)).ToList()
+                MyBase.New(Configuration.Settings().Elements("Application").Select(Function(x) New ApplicationInfo(x)).ToList())
             End Sub
-
-            Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-                Return MItems.GetEnumerator()
-            End Function
         End Class
 
         Public Class ApplicationInfo
@@ -130,18 +124,16 @@ Namespace Microsoft.SharePoint.Portal.SingleSignon
 
         ' The logon fields of one application, in order.
         Public Class ApplicationFieldCollection
-            Implements IEnumerable
-
-            Private ReadOnly MItems As List(Of ApplicationField)
+            Inherits FarmEnumerable(Of ApplicationField)
 
             Public Sub New(ByVal applicationName As String)
-                Dim app As XElement = Configuration.Settings().Elements("Application").FirstOrDefault(Function(x) String.Equals(Attr(x, "Name"), applicationName, StringComparison.OrdinalIgnoreCase))
-                If app Is Nothing Then Throw New ArgumentException("The application definition '" & applicationName & "' does not exist.", "applicationName")
-                MItems = app.Elements("Field").Select(Function(x) New ApplicationField(x)).ToList()
+                MyBase.New(FieldsOf(applicationName))
             End Sub
 
-            Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-                Return MItems.GetEnumerator()
+            Private Shared Function FieldsOf(ByVal applicationName As String) As List(Of ApplicationField)
+                Dim app As XElement = Configuration.Settings().Elements("Application").FirstOrDefault(Function(x) String.Equals(Attr(x, "Name"), applicationName, StringComparison.OrdinalIgnoreCase))
+                If app Is Nothing Then Throw New ArgumentException("The application definition '" & applicationName & "' does not exist.", "applicationName")
+                Return app.Elements("Field").Select(Function(x) New ApplicationField(x)).ToList()
             End Function
         End Class
 
