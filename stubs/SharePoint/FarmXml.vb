@@ -147,13 +147,6 @@ Namespace Microsoft.SharePoint.Stub
             Return e
         End Function
 
-        Public Function WebOf(ByVal e As XElement) As XElement
-            Do While e IsNot Nothing AndAlso e.Name.LocalName <> "Web"
-                e = e.Parent
-            Loop
-            Return e
-        End Function
-
         Public Function NextId(ByVal scope As XElement, ByVal elementName As String) As Integer
             Dim m As Integer = 0
             For Each e As XElement In scope.Descendants(elementName)

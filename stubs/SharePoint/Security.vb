@@ -173,26 +173,11 @@ Namespace Microsoft.SharePoint
 
     ' A site group of a web (<Role> in the farm file).
     Public Class SPRole
-        Inherits SPMember
-
-        Private ReadOnly MWeb As SPWeb
+        Inherits FarmGroup
 
         Friend Sub New(ByVal web As SPWeb, ByVal e As XElement)
-            MyBase.New(e)
-            MWeb = web
+            MyBase.New(web, e)
         End Sub
-
-        Public ReadOnly Property Name As String
-            Get
-                Return Attr(E, "Name")
-            End Get
-        End Property
-
-        Public ReadOnly Property Description As String
-            Get
-                Return Attr(E, "Description")
-            End Get
-        End Property
 
         Public ReadOnly Property Type As SPRoleType
             Get
@@ -203,12 +188,6 @@ Namespace Microsoft.SharePoint
         Public ReadOnly Property PermissionMask As SPRights
             Get
                 Return CType(AttrInt(E, "PermissionMask"), SPRights)
-            End Get
-        End Property
-
-        Public ReadOnly Property ParentWeb As SPWeb
-            Get
-                Return MWeb
             End Get
         End Property
 
@@ -223,10 +202,6 @@ Namespace Microsoft.SharePoint
                 Return New SPGroupCollection(MWeb.SiteGroups.Cast(Of SPGroup)().Where(Function(g) E.Elements("Member").Any(Function(m) AttrInt(m, "Group", -1) = g.ID)).ToList())
             End Get
         End Property
-
-        Public Overrides Function ToString() As String
-            Return Name
-        End Function
     End Class
 
     Public Class SPRoleCollection
@@ -245,26 +220,11 @@ Namespace Microsoft.SharePoint
 
     ' A cross-site group of the site collection (<Group> in the farm file).
     Public Class SPGroup
-        Inherits SPMember
-
-        Private ReadOnly MWeb As SPWeb
+        Inherits FarmGroup
 
         Friend Sub New(ByVal web As SPWeb, ByVal e As XElement)
-            MyBase.New(e)
-            MWeb = web
+            MyBase.New(web, e)
         End Sub
-
-        Public ReadOnly Property Name As String
-            Get
-                Return Attr(E, "Name")
-            End Get
-        End Property
-
-        Public ReadOnly Property Description As String
-            Get
-                Return Attr(E, "Description")
-            End Get
-        End Property
 
         ' A user, or another group when the owner attribute names one.
         Public ReadOnly Property Owner As SPMember
@@ -276,21 +236,11 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property ParentWeb As SPWeb
-            Get
-                Return MWeb
-            End Get
-        End Property
-
         Public ReadOnly Property Users As SPUserCollection
             Get
                 Return New SPUserCollection(E.Elements("Member").Select(Function(m) SPUser.ById(MWeb.SiteElement, AttrInt(m, "User"), MWeb)).Where(Function(u) u IsNot Nothing).ToList())
             End Get
         End Property
-
-        Public Overrides Function ToString() As String
-            Return Name
-        End Function
     End Class
 
     Public Class SPGroupCollection
@@ -471,6 +421,45 @@ Namespace Microsoft.SharePoint
         Friend Sub New(ByVal items As List(Of SPAlert))
             MyBase.New(items)
         End Sub
+    End Class
+
+End Namespace
+
+Namespace Microsoft.SharePoint.Stub
+
+    ' What a site group (SPRole) and a cross-site group (SPGroup) have alike: the web they were
+    ' read through, a name and a description.
+    Public MustInherit Class FarmGroup
+        Inherits SPMember
+
+        Friend ReadOnly MWeb As SPWeb
+
+        Friend Sub New(ByVal web As SPWeb, ByVal e As XElement)
+            MyBase.New(e)
+            MWeb = web
+        End Sub
+
+        Public ReadOnly Property Name As String
+            Get
+                Return Attr(E, "Name")
+            End Get
+        End Property
+
+        Public ReadOnly Property Description As String
+            Get
+                Return Attr(E, "Description")
+            End Get
+        End Property
+
+        Public ReadOnly Property ParentWeb As SPWeb
+            Get
+                Return MWeb
+            End Get
+        End Property
+
+        Public Overrides Function ToString() As String
+            Return Name
+        End Function
     End Class
 
 End Namespace
