@@ -18,7 +18,7 @@ Namespace Microsoft.SharePoint.Administration
     End Enum
 
     Public Class SPGlobalAdmin
-        Implements IDisposable
+        Inherits FarmClosable
 
         Public Sub New()
             ' Loading here makes a missing or broken farm file fail at construction, as a missing
@@ -67,14 +67,6 @@ Namespace Microsoft.SharePoint.Administration
                 Return New SPTimeZoneCollection(FarmStore.Root.Elements("TimeZone").Select(Function(e) New SPTimeZone(e)).ToList())
             End Get
         End Property
-
-        Public Sub Close()
-            FarmStore.Save()
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Close()
-        End Sub
     End Class
 
     Public Class SPUsageSettings

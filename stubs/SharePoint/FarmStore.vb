@@ -52,4 +52,18 @@ Namespace Microsoft.SharePoint.Stub
 
     End Module
 
+    ' An entry point of the object model (SPGlobalAdmin, SPSite, SPWeb): closing or disposing it
+    ' writes the farm file back.
+    Public MustInherit Class FarmClosable
+        Implements IDisposable
+
+        Public Sub Close()
+            FarmStore.Save()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Close()
+        End Sub
+    End Class
+
 End Namespace

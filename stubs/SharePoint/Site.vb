@@ -22,7 +22,7 @@ Namespace Microsoft.SharePoint
     End Enum
 
     Public Class SPSite
-        Implements IDisposable
+        Inherits FarmClosable
 
         Friend ReadOnly E As XElement
         Friend ReadOnly VS As XElement
@@ -187,14 +187,6 @@ Namespace Microsoft.SharePoint
         Public Function GetCustomListTemplates(ByVal web As SPWeb) As SPListTemplateCollection
             Return New SPListTemplateCollection(E.Elements("ListTemplate").Select(Function(t) New SPListTemplate(t, True)).ToList())
         End Function
-
-        Public Sub Close()
-            FarmStore.Save()
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Close()
-        End Sub
     End Class
 
     Public Class SPWebCollection
@@ -212,7 +204,7 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPWeb
-        Implements IDisposable
+        Inherits FarmClosable
 
         Friend ReadOnly E As XElement
         Private ReadOnly MSite As SPSite
@@ -547,14 +539,6 @@ Namespace Microsoft.SharePoint
             dt.AcceptChanges()
             Return dt
         End Function
-
-        Public Sub Close()
-            FarmStore.Save()
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Close()
-        End Sub
 
         Public Overrides Function ToString() As String
             Return Title
