@@ -811,19 +811,11 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPListTemplate
-        Private ReadOnly E As XElement
-        Private ReadOnly MCustom As Boolean
+        Inherits FarmTemplate
 
         Friend Sub New(ByVal e As XElement, ByVal custom As Boolean)
-            Me.E = e
-            MCustom = custom
+            MyBase.New(e, custom)
         End Sub
-
-        Public ReadOnly Property Name As String
-            Get
-                Return Attr(E, "Name")
-            End Get
-        End Property
 
         Public ReadOnly Property InternalName As String
             Get
@@ -843,21 +835,9 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property Description As String
-            Get
-                Return Attr(E, "Description")
-            End Get
-        End Property
-
         Public ReadOnly Property Hidden As Boolean
             Get
                 Return AttrBool(E, "Hidden")
-            End Get
-        End Property
-
-        Public ReadOnly Property IsCustomTemplate As Boolean
-            Get
-                Return MCustom
             End Get
         End Property
 
@@ -875,7 +855,33 @@ Namespace Microsoft.SharePoint
     End Class
 
     Public Class SPWebTemplate
-        Private ReadOnly E As XElement
+        Inherits FarmTemplate
+
+        Friend Sub New(ByVal e As XElement, ByVal custom As Boolean)
+            MyBase.New(e, custom)
+        End Sub
+
+        Public ReadOnly Property Title As String
+            Get
+                Return Attr(E, "Title")
+            End Get
+        End Property
+
+        Public ReadOnly Property ID As Integer
+            Get
+                Return AttrInt(E, "ID")
+            End Get
+        End Property
+    End Class
+
+End Namespace
+
+Namespace Microsoft.SharePoint.Stub
+
+    ' What a list template (SPListTemplate) and a site template (SPWebTemplate) have alike: one of
+    ' the farm's templates, or a custom one saved in a site collection's gallery.
+    Public MustInherit Class FarmTemplate
+        Friend ReadOnly E As XElement
         Private ReadOnly MCustom As Boolean
 
         Friend Sub New(ByVal e As XElement, ByVal custom As Boolean)
@@ -889,21 +895,9 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property Title As String
-            Get
-                Return Attr(E, "Title")
-            End Get
-        End Property
-
         Public ReadOnly Property Description As String
             Get
                 Return Attr(E, "Description")
-            End Get
-        End Property
-
-        Public ReadOnly Property ID As Integer
-            Get
-                Return AttrInt(E, "ID")
             End Get
         End Property
 

@@ -102,13 +102,18 @@ Namespace Microsoft.SharePoint.Portal.SiteData
             End Get
         End Property
 
+        ' The attribute when the area has it, else the value of the area's web (if any).
+        Private Function AttrOrWeb(ByVal name As String, ByVal ofWeb As Func(Of SPWeb, String)) As String
+            If E.Attribute(name) Is Nothing AndAlso HasWeb Then
+                Dim w As SPWeb = Web
+                If w IsNot Nothing Then Return ofWeb(w)
+            End If
+            Return Attr(E, name)
+        End Function
+
         Public ReadOnly Property Title As String
             Get
-                If E.Attribute("Title") Is Nothing AndAlso HasWeb Then
-                    Dim w As SPWeb = Web
-                    If w IsNot Nothing Then Return w.Title
-                End If
-                Return Attr(E, "Title")
+                Return AttrOrWeb("Title", Function(w) w.Title)
             End Get
         End Property
 
@@ -179,11 +184,7 @@ Namespace Microsoft.SharePoint.Portal.SiteData
         ' The area template, else its web's template.
         Public ReadOnly Property AreaTemplate As String
             Get
-                If E.Attribute("Template") Is Nothing AndAlso HasWeb Then
-                    Dim w As SPWeb = Web
-                    If w IsNot Nothing Then Return w.WebTemplate
-                End If
-                Return Attr(E, "Template")
+                Return AttrOrWeb("Template", Function(w) w.WebTemplate)
             End Get
         End Property
 
