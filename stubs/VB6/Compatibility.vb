@@ -50,40 +50,39 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
         End Sub
     End Class
 
-    Public Class GroupBoxArray
+    ''' <summary>A control array of one kind of control.</summary>
+    Public MustInherit Class ControlArray(Of T As Control)
         Inherits BaseControlArray
 
         Public Sub New(ByVal Container As IContainer)
             MyBase.New(Container)
         End Sub
 
-        Public Sub SetIndex(ByVal o As GroupBox, ByVal Index As Short)
+        Public Sub SetIndex(ByVal o As T, ByVal Index As Short)
             SetItem(o, Index)
         End Sub
 
-        Default Public ReadOnly Property Item(ByVal Index As Short) As GroupBox
+        Default Public ReadOnly Property Item(ByVal Index As Short) As T
             Get
-                Return DirectCast(GetItem(Index), GroupBox)
+                Return DirectCast(GetItem(Index), T)
             End Get
         End Property
     End Class
 
-    Public Class CheckBoxArray
-        Inherits BaseControlArray
+    Public Class GroupBoxArray
+        Inherits ControlArray(Of GroupBox)
 
         Public Sub New(ByVal Container As IContainer)
             MyBase.New(Container)
         End Sub
+    End Class
 
-        Public Sub SetIndex(ByVal o As CheckBox, ByVal Index As Short)
-            SetItem(o, Index)
+    Public Class CheckBoxArray
+        Inherits ControlArray(Of CheckBox)
+
+        Public Sub New(ByVal Container As IContainer)
+            MyBase.New(Container)
         End Sub
-
-        Default Public ReadOnly Property Item(ByVal Index As Short) As CheckBox
-            Get
-                Return DirectCast(GetItem(Index), CheckBox)
-            End Get
-        End Property
     End Class
 
     Public Module Support
