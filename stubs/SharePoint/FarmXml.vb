@@ -14,6 +14,11 @@ Namespace Microsoft.SharePoint.Stub
             Return a.Value
         End Function
 
+        ' The first child element of that name whose attribute has the value, ignoring case.
+        Public Function ElementWith(ByVal parent As XElement, ByVal name As String, ByVal attrName As String, ByVal value As String) As XElement
+            Return parent.Elements(name).FirstOrDefault(Function(x) String.Equals(Attr(x, attrName), value, StringComparison.OrdinalIgnoreCase))
+        End Function
+
         Public Function AttrInt(ByVal e As XElement, ByVal name As String, Optional ByVal def As Integer = 0) As Integer
             Dim s As String = Attr(e, name)
             Dim v As Integer
@@ -129,10 +134,7 @@ Namespace Microsoft.SharePoint.Stub
             Dim rest As String = TrimSlashes(path.Substring(Math.Min(path.Length, SitePath(site).Length)))
             Do While rest <> ""
                 Dim seg As String = rest.Split("/"c)(0)
-                Dim nextWeb As XElement = Nothing
-                For Each w As XElement In web.Elements("Web")
-                    If String.Equals(Attr(w, "Name"), seg, StringComparison.OrdinalIgnoreCase) Then nextWeb = w : Exit For
-                Next
+                Dim nextWeb As XElement = ElementWith(web, "Web", "Name", seg)
                 If nextWeb Is Nothing Then Exit Do
                 web = nextWeb
                 rest = TrimSlashes(rest.Substring(seg.Length))

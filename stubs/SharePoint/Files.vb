@@ -36,7 +36,7 @@ Namespace Microsoft.SharePoint
                             c = Nothing
                             Exit For
                         End If
-                        c = c.Elements("Folder").FirstOrDefault(Function(f) String.Equals(Attr(f, "Name"), seg, StringComparison.OrdinalIgnoreCase))
+                        c = ElementWith(c, "Folder", "Name", seg)
                     Next
                     If MVirtual AndAlso Not MUrl.Equals(lf & "/Forms", StringComparison.OrdinalIgnoreCase) Then MVirtual = False
                     MContainer = c
@@ -226,7 +226,7 @@ Namespace Microsoft.SharePoint
         Friend ReadOnly Property E As XElement
             Get
                 If MFolder.Container Is Nothing Then Return Nothing
-                Return MFolder.Container.Elements("File").FirstOrDefault(Function(f) String.Equals(Attr(f, "Name"), MName, StringComparison.OrdinalIgnoreCase))
+                Return ElementWith(MFolder.Container, "File", "Name", MName)
             End Get
         End Property
 

@@ -56,13 +56,12 @@ Namespace Microsoft.SharePoint.Portal.UserProfiles
         Default Public ReadOnly Property Item(ByVal propertyName As String) As Object
             Get
                 Dim defs As XElement = E.Parent
-                If Not defs.Elements("Property").Any(Function(p) String.Equals(Attr(p, "Name"), propertyName, StringComparison.OrdinalIgnoreCase)) Then
+                If ElementWith(defs, "Property", "Name", propertyName) Is Nothing Then
                     Throw New ArgumentException("The user profile property '" & propertyName & "' does not exist.", "propertyName")
                 End If
-                For Each v As XElement In E.Elements("Value")
-                    If String.Equals(Attr(v, "Name"), propertyName, StringComparison.OrdinalIgnoreCase) Then Return v.Value
-                Next
-                Return Nothing
+                Dim v As XElement = ElementWith(E, "Value", "Name", propertyName)
+                If v Is Nothing Then Return Nothing
+                Return v.Value
             End Get
         End Property
 

@@ -131,7 +131,7 @@ Namespace Microsoft.SharePoint.Portal.SingleSignon
             End Sub
 
             Private Shared Function FieldsOf(ByVal applicationName As String) As List(Of ApplicationField)
-                Dim app As XElement = Configuration.Settings().Elements("Application").FirstOrDefault(Function(x) String.Equals(Attr(x, "Name"), applicationName, StringComparison.OrdinalIgnoreCase))
+                Dim app As XElement = ElementWith(Configuration.Settings(), "Application", "Name", applicationName)
                 If app Is Nothing Then Throw New ArgumentException("The application definition '" & applicationName & "' does not exist.", "applicationName")
                 Return app.Elements("Field").Select(Function(x) New ApplicationField(x)).ToList()
             End Function

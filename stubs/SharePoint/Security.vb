@@ -351,8 +351,7 @@ Namespace Microsoft.SharePoint
         End Function
 
         Public Function FindElement(ByVal site As XElement) As XElement
-            Dim l As String = Login()
-            Return site.Elements("User").FirstOrDefault(Function(u) String.Equals(Attr(u, "LoginName"), l, StringComparison.OrdinalIgnoreCase))
+            Return ElementWith(site, "User", "LoginName", Login())
         End Function
 
         Public Function Find(ByVal site As XElement, ByVal web As SPWeb) As SPUser
