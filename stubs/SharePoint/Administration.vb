@@ -111,7 +111,7 @@ Namespace Microsoft.SharePoint.Administration
 
         Public ReadOnly Property State As SPVirtualServerState
             Get
-                Return CType([Enum].Parse(GetType(SPVirtualServerState), Attr(E, "State", "Ready"), True), SPVirtualServerState)
+                Return AttrEnum(Of SPVirtualServerState)(E, "State", "Ready")
             End Get
         End Property
 
@@ -276,7 +276,7 @@ Namespace Microsoft.SharePoint.Administration
 
         Public ReadOnly Property Status As SPObjectStatus
             Get
-                Return CType([Enum].Parse(GetType(SPObjectStatus), Attr(E, "Status", "Online"), True), SPObjectStatus)
+                Return AttrEnum(Of SPObjectStatus)(E, "Status", "Online")
             End Get
         End Property
 

@@ -47,6 +47,11 @@ Namespace Microsoft.SharePoint.Stub
             Return DateTime.MinValue
         End Function
 
+        ' A value of the enumeration T written by its name (case ignored).
+        Public Function AttrEnum(Of T)(ByVal e As XElement, ByVal name As String, Optional ByVal def As String = "") As T
+            Return DirectCast([Enum].Parse(GetType(T), Attr(e, name, def), True), T)
+        End Function
+
         Public Function AttrGuid(ByVal e As XElement, ByVal name As String) As Guid
             Dim s As String = Attr(e, name)
             If s = "" Then Return Guid.Empty

@@ -318,7 +318,7 @@ Namespace Microsoft.SharePoint
 
         Public ReadOnly Property CheckOutStatus As SPCheckOutStatus
             Get
-                Return CType([Enum].Parse(GetType(SPCheckOutStatus), Attr(Need(), "CheckOutStatus", "None"), True), SPCheckOutStatus)
+                Return AttrEnum(Of SPCheckOutStatus)(Need(), "CheckOutStatus", "None")
             End Get
         End Property
 
@@ -513,7 +513,7 @@ Namespace Microsoft.SharePoint.WebPartPages
 
         Public ReadOnly Property Storage As Storage
             Get
-                Return CType([Enum].Parse(GetType(Storage), Attr(E, "Storage", "Shared"), True), Storage)
+                Return AttrEnum(Of Storage)(E, "Storage", "Shared")
             End Get
         End Property
     End Class

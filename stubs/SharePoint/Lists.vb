@@ -129,7 +129,7 @@ Namespace Microsoft.SharePoint
                 Case Else
                     ' Custom templates name their base type in the farm's template list.
                     For Each t As XElement In FarmStore.Root.Elements("ListTemplate")
-                        If AttrInt(t, "Type") = template AndAlso Attr(t, "BaseType") <> "" Then Return CType([Enum].Parse(GetType(SPBaseType), Attr(t, "BaseType"), True), SPBaseType)
+                        If AttrInt(t, "Type") = template AndAlso Attr(t, "BaseType") <> "" Then Return AttrEnum(Of SPBaseType)(t, "BaseType")
                     Next
                     Return SPBaseType.GenericList
             End Select
@@ -621,7 +621,7 @@ Namespace Microsoft.SharePoint
             End Select
             For Each f As XElement In list.E.Elements("Field")
                 Dim d As New FieldDef(Attr(f, "Name", Attr(f, "Title")), Attr(f, "Title", Attr(f, "Name")),
-                    CType([Enum].Parse(GetType(SPFieldType), Attr(f, "Type", "Text"), True), SPFieldType),
+                    AttrEnum(Of SPFieldType)(f, "Type", "Text"),
                     AttrBool(f, "ReadOnly"), AttrBool(f, "Hidden"), AttrBool(f, "Required"))
                 d.Description = Attr(f, "Description")
                 d.Choices.AddRange(f.Elements("Choice").Select(Function(c) c.Value))

@@ -236,7 +236,7 @@ Namespace Microsoft.SharePoint.Portal.SiteData
 
         Public ReadOnly Property Status As ListingStatus
             Get
-                Return CType([Enum].Parse(GetType(ListingStatus), Attr(E, "Status", "Pending"), True), ListingStatus)
+                Return AttrEnum(Of ListingStatus)(E, "Status", "Pending")
             End Get
         End Property
     End Class

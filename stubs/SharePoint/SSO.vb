@@ -111,7 +111,7 @@ Namespace Microsoft.SharePoint.Portal.SingleSignon
 
             Public ReadOnly Property Type As ApplicationType
                 Get
-                    Return CType([Enum].Parse(GetType(ApplicationType), Attr(E, "Type", "Individual"), True), ApplicationType)
+                    Return AttrEnum(Of ApplicationType)(E, "Type", "Individual")
                 End Get
             End Property
 

@@ -181,7 +181,7 @@ Namespace Microsoft.SharePoint
 
         Public ReadOnly Property Type As SPRoleType
             Get
-                Return CType([Enum].Parse(GetType(SPRoleType), Attr(E, "Type", "None"), True), SPRoleType)
+                Return AttrEnum(Of SPRoleType)(E, "Type", "None")
             End Get
         End Property
 
@@ -390,19 +390,19 @@ Namespace Microsoft.SharePoint
 
         Public ReadOnly Property AlertFrequency As SPAlertFrequency
             Get
-                Return CType([Enum].Parse(GetType(SPAlertFrequency), Attr(E, "Frequency", "Immediate"), True), SPAlertFrequency)
+                Return AttrEnum(Of SPAlertFrequency)(E, "Frequency", "Immediate")
             End Get
         End Property
 
         Public ReadOnly Property AlertType As SPAlertType
             Get
-                Return CType([Enum].Parse(GetType(SPAlertType), Attr(E, "Type", "List"), True), SPAlertType)
+                Return AttrEnum(Of SPAlertType)(E, "Type", "List")
             End Get
         End Property
 
         Public ReadOnly Property EventType As SPEventType
             Get
-                Return CType([Enum].Parse(GetType(SPEventType), Attr(E, "EventType", "All"), True), SPEventType)
+                Return AttrEnum(Of SPEventType)(E, "EventType", "All")
             End Get
         End Property
 
