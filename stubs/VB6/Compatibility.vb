@@ -142,28 +142,18 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
                 End While
                 Select Case lc
                     Case "d"c
-                        Select Case run
-                            Case 1 : sb.Append(d.Day)
-                            Case 2 : sb.Append(d.Day.ToString("00"))
-                            Case 3 : sb.Append(ci.DateTimeFormat.GetAbbreviatedDayName(d.DayOfWeek))
-                            Case Else : sb.Append(ci.DateTimeFormat.GetDayName(d.DayOfWeek))
-                        End Select
+                        sb.Append(NumberOrName(run, d.Day, ci.DateTimeFormat.GetAbbreviatedDayName(d.DayOfWeek), ci.DateTimeFormat.GetDayName(d.DayOfWeek)))
                         lastWasHour = False
                     Case "m"c
                         Dim isMinute As Boolean = run <= 2 AndAlso (lastWasHour OrElse NextIsSecond(style, i + run))
                         If isMinute Then
-                            sb.Append(If(run = 1, d.Minute.ToString(), d.Minute.ToString("00")))
+                            sb.Append(Digits(run, d.Minute))
                         Else
-                            Select Case run
-                                Case 1 : sb.Append(d.Month)
-                                Case 2 : sb.Append(d.Month.ToString("00"))
-                                Case 3 : sb.Append(ci.DateTimeFormat.GetAbbreviatedMonthName(d.Month))
-                                Case Else : sb.Append(ci.DateTimeFormat.GetMonthName(d.Month))
-                            End Select
+                            sb.Append(NumberOrName(run, d.Month, ci.DateTimeFormat.GetAbbreviatedMonthName(d.Month), ci.DateTimeFormat.GetMonthName(d.Month)))
                         End If
                         lastWasHour = False
                     Case "n"c
-                        sb.Append(If(run = 1, d.Minute.ToString(), d.Minute.ToString("00")))
+                        sb.Append(Digits(run, d.Minute))
                         lastWasHour = False
                     Case "y"c
                         Select Case run
@@ -178,10 +168,10 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
                             h = h Mod 12
                             If h = 0 Then h = 12
                         End If
-                        sb.Append(If(run = 1, h.ToString(), h.ToString("00")))
+                        sb.Append(Digits(run, h))
                         lastWasHour = True
                     Case "s"c
-                        sb.Append(If(run = 1, d.Second.ToString(), d.Second.ToString("00")))
+                        sb.Append(Digits(run, d.Second))
                         lastWasHour = False
                     Case "a"c
                         If String.Compare(style, i, "am/pm", 0, 5, True) = 0 Then
@@ -213,6 +203,20 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
                 i += run
             End While
             Return sb.ToString()
+        End Function
+
+        ' One code letter gives the number as it is, two give it with two digits.
+        Private Function Digits(ByVal run As Integer, ByVal v As Integer) As String
+            Return If(run = 1, v.ToString(), v.ToString("00"))
+        End Function
+
+        ' d/dd/ddd/dddd and m/mm/mmm/mmmm: the number, then the abbreviated and the full name.
+        Private Function NumberOrName(ByVal run As Integer, ByVal v As Integer, ByVal abbreviated As String, ByVal full As String) As String
+            Select Case run
+                Case 1, 2 : Return Digits(run, v)
+                Case 3 : Return abbreviated
+                Case Else : Return full
+            End Select
         End Function
 
         ' Whether the next date code after position p (skipping separators) is seconds.
