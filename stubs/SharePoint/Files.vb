@@ -305,14 +305,14 @@ Namespace Microsoft.SharePoint
 
         Public ReadOnly Property Author As SPUser
             Get
-                Return SPUser.ById(MFolder.Web.SiteElement, AttrInt(Need(), "Author"), MFolder.Web)
+                Return MFolder.Web.UserById(AttrInt(Need(), "Author"))
             End Get
         End Property
 
         Public ReadOnly Property ModifiedBy As SPUser
             Get
                 Dim x As XElement = Need()
-                Return SPUser.ById(MFolder.Web.SiteElement, AttrInt(x, "Editor", AttrInt(x, "Author")), MFolder.Web)
+                Return MFolder.Web.UserById(AttrInt(x, "Editor", AttrInt(x, "Author")))
             End Get
         End Property
 
@@ -463,7 +463,7 @@ Namespace Microsoft.SharePoint
 
         Public ReadOnly Property CreatedBy As SPUser
             Get
-                Return SPUser.ById(MFile.ParentFolder.Web.SiteElement, AttrInt(E, "CreatedBy"), MFile.ParentFolder.Web)
+                Return MFile.ParentFolder.Web.UserById(AttrInt(E, "CreatedBy"))
             End Get
         End Property
 

@@ -199,7 +199,7 @@ Namespace Microsoft.SharePoint
 
         Public ReadOnly Property Author As SPUser
             Get
-                Return SPUser.ById(MWeb.SiteElement, AttrInt(E, "Author", AttrInt(MWeb.SiteElement, "Owner")), MWeb)
+                Return MWeb.UserById(AttrInt(E, "Author", AttrInt(MWeb.SiteElement, "Owner")))
             End Get
         End Property
 
@@ -510,7 +510,7 @@ Namespace Microsoft.SharePoint
                     If d = DateTime.MinValue Then Return Nothing
                     Return web.RegionalSettings.TimeZone.UTCToLocalTime(d)
                 Case "author", "editor"
-                    Dim u As SPUser = SPUser.ById(web.SiteElement, AttrInt(E, If(name.ToLowerInvariant() = "author", "Author", "Editor"), AttrInt(E, "Author")), web)
+                    Dim u As SPUser = web.UserById(AttrInt(E, If(name.ToLowerInvariant() = "author", "Author", "Editor"), AttrInt(E, "Author")))
                     If u Is Nothing Then Return Nothing
                     Return u.ID.ToString(CultureInfo.InvariantCulture) & ";#" & u.Name
                 Case "title"

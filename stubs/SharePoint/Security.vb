@@ -193,7 +193,7 @@ Namespace Microsoft.SharePoint
 
         Public ReadOnly Property Users As SPUserCollection
             Get
-                Return New SPUserCollection(E.Elements("Member").Where(Function(m) m.Attribute("User") IsNot Nothing).Select(Function(m) SPUser.ById(MWeb.SiteElement, AttrInt(m, "User"), MWeb)).Where(Function(u) u IsNot Nothing).ToList())
+                Return New SPUserCollection(E.Elements("Member").Where(Function(m) m.Attribute("User") IsNot Nothing).Select(Function(m) MWeb.UserById(AttrInt(m, "User"))).Where(Function(u) u IsNot Nothing).ToList())
             End Get
         End Property
 
@@ -232,13 +232,13 @@ Namespace Microsoft.SharePoint
                 If E.Attribute("OwnerGroup") IsNot Nothing Then
                     Return MWeb.SiteGroups.ById(AttrInt(E, "OwnerGroup"))
                 End If
-                Return SPUser.ById(MWeb.SiteElement, AttrInt(E, "Owner"), MWeb)
+                Return MWeb.UserById(AttrInt(E, "Owner"))
             End Get
         End Property
 
         Public ReadOnly Property Users As SPUserCollection
             Get
-                Return New SPUserCollection(E.Elements("Member").Select(Function(m) SPUser.ById(MWeb.SiteElement, AttrInt(m, "User"), MWeb)).Where(Function(u) u IsNot Nothing).ToList())
+                Return New SPUserCollection(E.Elements("Member").Select(Function(m) MWeb.UserById(AttrInt(m, "User"))).Where(Function(u) u IsNot Nothing).ToList())
             End Get
         End Property
     End Class
@@ -298,7 +298,7 @@ Namespace Microsoft.SharePoint
             For Each p As XElement In holder.Elements("Permission")
                 Dim m As SPMember = Nothing
                 If p.Attribute("User") IsNot Nothing Then
-                    m = SPUser.ById(web.SiteElement, AttrInt(p, "User"), web)
+                    m = web.UserById(AttrInt(p, "User"))
                 ElseIf p.Attribute("Group") IsNot Nothing Then
                     m = web.SiteGroups.ById(AttrInt(p, "Group"))
                 Else
@@ -384,7 +384,7 @@ Namespace Microsoft.SharePoint
 
         Public ReadOnly Property User As SPUser
             Get
-                Return SPUser.ById(MWeb.SiteElement, AttrInt(E, "User"), MWeb)
+                Return MWeb.UserById(AttrInt(E, "User"))
             End Get
         End Property
 

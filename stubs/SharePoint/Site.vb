@@ -226,6 +226,11 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
+        ' A user of the site collection by ID, as read through this web; Nothing when there is none.
+        Friend Function UserById(ByVal id As Integer) As SPUser
+            Return SPUser.ById(MSite.E, id, Me)
+        End Function
+
         Public ReadOnly Property ID As Guid
             Get
                 Return AttrGuid(E, "ID")
@@ -397,7 +402,7 @@ Namespace Microsoft.SharePoint
                         If id >= 0 AndAlso Not ids.Contains(id) Then ids.Add(id)
                     Next
                 Next
-                Return New SPUserCollection(ids.Select(Function(i) SPUser.ById(MSite.E, i, Me)).Where(Function(u) u IsNot Nothing).ToList())
+                Return New SPUserCollection(ids.Select(Function(i) UserById(i)).Where(Function(u) u IsNot Nothing).ToList())
             End Get
         End Property
 
