@@ -150,20 +150,6 @@ Err_:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
     End Function
 
-    ''' <summary>
-    ''' "[A], [B], [a]" gives "[A], [B]": each column once, first place kept, case ignored.
-    ''' </summary>
-    Private Function DistinctColumns(ByVal AStrCols As String) As String
-        Dim StrResult As String = ""
-        For Each StrCol As String In Split(AStrCols, ",")
-            StrCol = Trim(StrCol)
-            If StrCol <> "" AndAlso InStr(LCase(", " & StrResult & ","), LCase(", " & StrCol & ",")) = 0 Then
-                StrResult = IIf(StrResult = "", StrCol, StrResult & ", " & StrCol)
-            End If
-        Next
-        Return StrResult
-    End Function
-
     Public Sub GetInfo()
         On Error GoTo Err_
 
@@ -189,10 +175,10 @@ Err_:
             If CanShowDialog Then ObjError.ShowDialog()
         End If
         For Each StrName As String In Split(StrPermErrors, ",")
-            If StrName <> "" Then StoreError(StrName, clsInfo.GetURLFromDescription(GObjGlobal, StrName), "Ensure " & GObjGlobal.Quotes(Environment.UserDomainName & "\" & Environment.UserName) & " has the following rights at virtual server level:" & vbNewLine & "    " & VirtualServerPermCheck(PortalTab.SelectedTab.Text))
+            If StrName <> "" Then StoreReportError(Me, StrName, clsInfo.GetURLFromDescription(GObjGlobal, StrName), "Ensure " & GObjGlobal.Quotes(Environment.UserDomainName & "\" & Environment.UserName) & " has the following rights at virtual server level:" & vbNewLine & "    " & VirtualServerPermCheck(PortalTab.SelectedTab.Text), False)
         Next
         For Each StrUrl As String In Split(StrInvalidWebs, ",")
-            If StrUrl <> "" Then StoreError(clsInfo.GetDescriptionFromURL(GObjGlobal, StrUrl), StrUrl, "Ensure site template is applied properly.")
+            If StrUrl <> "" Then StoreReportError(Me, clsInfo.GetDescriptionFromURL(GObjGlobal, StrUrl), StrUrl, "Ensure site template is applied properly.", False)
         Next
 
         If ObjError.DialogResult = DialogResult.OK Then
@@ -209,39 +195,6 @@ Err_:
 Err_:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
         Resume Next
-    End Sub
-
-    ''' <summary>
-    ''' Adds one row to tblErrorReport for this report and tab unless the URL is already there.
-    ''' </summary>
-    Private Sub StoreError(ByVal AStrName As String, ByVal AStrUrl As String, ByVal AStrSolution As String)
-        On Error GoTo Err_
-        Dim ObjConn = GObjGlobal.OpenConnection(GStrFilterDBName)
-        If ObjConn Is Nothing Then Exit Sub
-        Dim ObjRec = GObjGlobal.OpenQuery("Select * from tblErrorReport", ObjConn)
-        If ObjRec IsNot Nothing AndAlso ObjRec.State = 1 Then
-            Dim BlnExists As Boolean = False
-            While Not ObjRec.Eof And Not BlnExists
-                BlnExists = ObjRec.Fields("ReportCategory").value = MStrRepName And ObjRec.Fields("ReportName").value = PortalTab.SelectedTab.Text And ObjRec.Fields("URL").value = AStrUrl
-                ObjRec.MoveNext()
-            End While
-            If Not BlnExists Then
-                ObjRec.AddNew()
-                ObjRec.Fields("ReportCategory").value = MStrRepName
-                ObjRec.Fields("ReportName").value = PortalTab.SelectedTab.Text
-                ObjRec.Fields("Name").value = AStrName
-                ObjRec.Fields("URL").value = AStrUrl
-                ObjRec.Fields("Solution").value = AStrSolution
-                ObjRec.Fields("RefURL").value = Path
-                ObjRec.Fields("Type").value = MIType
-                ObjRec.Update()
-            End If
-            ObjRec.Close()
-        End If
-        ObjConn.Close()
-        Exit Sub
-Err_:
-        GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AStrUrl)
     End Sub
 
 End Class

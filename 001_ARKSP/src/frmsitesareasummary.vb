@@ -163,20 +163,6 @@ Err_:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
     End Function
 
-    ''' <summary>
-    ''' "[A], [B], [a]" gives "[A], [B]": each column once, first place kept, case ignored.
-    ''' </summary>
-    Private Function DistinctColumns(ByVal AStrCols As String) As String
-        Dim StrResult As String = ""
-        For Each StrCol As String In Split(AStrCols, ",")
-            StrCol = Trim(StrCol)
-            If StrCol <> "" AndAlso InStr(LCase(", " & StrResult & ","), LCase(", " & StrCol & ",")) = 0 Then
-                StrResult = IIf(StrResult = "", StrCol, StrResult & ", " & StrCol)
-            End If
-        Next
-        Return StrResult
-    End Function
-
     Public Sub GetInfo()
         On Error GoTo Err_
 
@@ -202,10 +188,10 @@ Err_:
             If CanShowDialog Then ObjError.ShowDialog()
         End If
         For Each StrUrl As String In Split(StrPermErrors, ",")
-            If StrUrl <> "" Then StoreError(StrUrl, "Ensure " & GObjGlobal.Quotes(Environment.UserDomainName & "\" & Environment.UserName) & " has the following rights at virtual server level:" & vbNewLine & "    " & SitePermCheck(PortalTab.SelectedTab.Text))
+            If StrUrl <> "" Then StoreReportError(Me, WebTitle(StrUrl), StrUrl, "Ensure " & GObjGlobal.Quotes(Environment.UserDomainName & "\" & Environment.UserName) & " has the following rights at virtual server level:" & vbNewLine & "    " & SitePermCheck(PortalTab.SelectedTab.Text), True)
         Next
         For Each StrUrl As String In Split(StrInvalidWebs, ",")
-            If StrUrl <> "" Then StoreError(StrUrl, "Ensure site template is applied properly.")
+            If StrUrl <> "" Then StoreReportError(Me, WebTitle(StrUrl), StrUrl, "Ensure site template is applied properly.", True)
         Next
 
         If ObjError.DialogResult = DialogResult.OK Then
@@ -222,40 +208,6 @@ Err_:
 Err_:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
         Resume Next
-    End Sub
-
-    ''' <summary>
-    ''' Adds one row to tblErrorReport for this report, tab, URL and scope (what frmErrorReport and
-    ''' frmMain.RefreshData select on) unless the web is already there.
-    ''' </summary>
-    Private Sub StoreError(ByVal AStrUrl As String, ByVal AStrSolution As String)
-        On Error GoTo Err_
-        Dim ObjConn = GObjGlobal.OpenConnection(GStrFilterDBName)
-        If ObjConn Is Nothing Then Exit Sub
-        Dim ObjRec = GObjGlobal.OpenQuery("Select * from tblErrorReport", ObjConn)
-        If ObjRec IsNot Nothing AndAlso ObjRec.State = 1 Then
-            Dim BlnExists As Boolean = False
-            While Not ObjRec.Eof And Not BlnExists
-                BlnExists = ObjRec.Fields("ReportCategory").value = MStrRepName And ObjRec.Fields("ReportName").value = PortalTab.SelectedTab.Text And ObjRec.Fields("URL").value = AStrUrl And ObjRec.Fields("RefURL").value = Path
-                ObjRec.MoveNext()
-            End While
-            If Not BlnExists Then
-                ObjRec.AddNew()
-                ObjRec.Fields("ReportCategory").value = MStrRepName
-                ObjRec.Fields("ReportName").value = PortalTab.SelectedTab.Text
-                ObjRec.Fields("Name").value = WebTitle(AStrUrl)
-                ObjRec.Fields("URL").value = AStrUrl
-                ObjRec.Fields("Solution").value = AStrSolution
-                ObjRec.Fields("RefURL").value = Path
-                ObjRec.Fields("Type").value = MIType
-                ObjRec.Update()
-            End If
-            ObjRec.Close()
-        End If
-        ObjConn.Close()
-        Exit Sub
-Err_:
-        GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AStrUrl)
     End Sub
 
     ''' <summary>

@@ -450,4 +450,55 @@ CatchErr:
         Call ShowPanel(Objfrm.BlnCanFilter, Objfrm.blnFiltered)
         Objfrm.Cursor.Current = Cursors.Default
     End Sub
+
+    ''' <summary>
+    ''' "[A], [B], [a]" gives "[A], [B]": each column once, first place kept, case ignored.
+    ''' </summary>
+    Public Function DistinctColumns(ByVal AStrCols As String) As String
+        Dim StrResult As String = ""
+        For Each StrCol As String In Split(AStrCols, ",")
+            StrCol = Trim(StrCol)
+            If StrCol <> "" AndAlso InStr(LCase(", " & StrResult & ","), LCase(", " & StrCol & ",")) = 0 Then
+                StrResult = IIf(StrResult = "", StrCol, StrResult & ", " & StrCol)
+            End If
+        Next
+        Return StrResult
+    End Function
+
+    ''' <summary>
+    ''' Adds one row to tblErrorReport for the report window AObjForm (its report, selected tab,
+    ''' Path as RefURL and MIType as Type) unless a row for the same report, tab and URL is there
+    ''' already; with ABlnByRefURL only a row with the same RefURL counts.
+    ''' </summary>
+    Public Sub StoreReportError(ByVal AObjForm As Object, ByVal AStrName As String, ByVal AStrUrl As String, ByVal AStrSolution As String, ByVal ABlnByRefURL As Boolean)
+        On Error GoTo Err_
+        Dim StrTab As String = AObjForm.PortalTab.SelectedTab.Text
+        Dim ObjConn = GObjGlobal.OpenConnection(GStrFilterDBName)
+        If ObjConn Is Nothing Then Exit Sub
+        Dim ObjRec = GObjGlobal.OpenQuery("Select * from tblErrorReport", ObjConn)
+        If ObjRec IsNot Nothing AndAlso ObjRec.State = 1 Then
+            Dim BlnExists As Boolean = False
+            While Not ObjRec.Eof And Not BlnExists
+                BlnExists = ObjRec.Fields("ReportCategory").value = AObjForm.MStrRepName And ObjRec.Fields("ReportName").value = StrTab And ObjRec.Fields("URL").value = AStrUrl _
+                    And (Not ABlnByRefURL OrElse ObjRec.Fields("RefURL").value = AObjForm.Path)
+                ObjRec.MoveNext()
+            End While
+            If Not BlnExists Then
+                ObjRec.AddNew()
+                ObjRec.Fields("ReportCategory").value = AObjForm.MStrRepName
+                ObjRec.Fields("ReportName").value = StrTab
+                ObjRec.Fields("Name").value = AStrName
+                ObjRec.Fields("URL").value = AStrUrl
+                ObjRec.Fields("Solution").value = AStrSolution
+                ObjRec.Fields("RefURL").value = AObjForm.Path
+                ObjRec.Fields("Type").value = AObjForm.MIType
+                ObjRec.Update()
+            End If
+            ObjRec.Close()
+        End If
+        ObjConn.Close()
+        Exit Sub
+Err_:
+        GObjGlobal.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AStrUrl)
+    End Sub
 End Module
