@@ -9,28 +9,16 @@ Imports VSFlex7U
 
 Namespace AxVSFlex7U
 
+    ' The handlers read neither event's arguments: the row and column of a resize, which the
+    ' callers also pass when they call their handlers, are not kept.
     Public Class _IVSFlexGridEvents_AfterUserResizeEvent
         Inherits EventArgs
-        Public row As Integer
-        Public col As Integer
         Public Sub New(ByVal row As Integer, ByVal col As Integer)
-            Me.row = row
-            Me.col = col
         End Sub
     End Class
 
     Public Class _IVSFlexGridEvents_MouseMoveEvent
         Inherits EventArgs
-        Public button As Short
-        Public shift As Short
-        Public x As Single
-        Public y As Single
-        Public Sub New(ByVal button As Short, ByVal shift As Short, ByVal x As Single, ByVal y As Single)
-            Me.button = button
-            Me.shift = shift
-            Me.x = x
-            Me.y = y
-        End Sub
     End Class
 
     ''' <summary>
@@ -1035,15 +1023,7 @@ Namespace AxVSFlex7U
             MMouseRow = r
             MMouseCol = c
             MyBase.OnMouseMove(e)
-            Dim button As Short = 0
-            If (e.Button And MouseButtons.Left) = MouseButtons.Left Then button = button Or 1S
-            If (e.Button And MouseButtons.Right) = MouseButtons.Right Then button = button Or 2S
-            If (e.Button And MouseButtons.Middle) = MouseButtons.Middle Then button = button Or 4S
-            Dim shift As Short = 0
-            If (ModifierKeys And Keys.Shift) = Keys.Shift Then shift = shift Or 1S
-            If (ModifierKeys And Keys.Control) = Keys.Control Then shift = shift Or 2S
-            If (ModifierKeys And Keys.Alt) = Keys.Alt Then shift = shift Or 4S
-            RaiseEvent MouseMoveEvent(Me, New _IVSFlexGridEvents_MouseMoveEvent(button, shift, e.X * TwipsPerPixel, e.Y * TwipsPerPixel))
+            RaiseEvent MouseMoveEvent(Me, New _IVSFlexGridEvents_MouseMoveEvent)
         End Sub
 
         Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
