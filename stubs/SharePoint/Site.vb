@@ -11,13 +11,9 @@ Namespace Microsoft.SharePoint
     Public Enum SPUsageReportType
         url = 0
         user = 1
-        browser = 2
-        os = 3
-        refUrl = 4
     End Enum
 
     Public Enum SPUsagePeriodType
-        day = 0
         lastMonth = 1
     End Enum
 
@@ -138,9 +134,6 @@ Namespace Microsoft.SharePoint
 
         Public Structure UsageInfo
             Public Storage As Long
-            Public Hits As Long
-            Public Visits As Long
-            Public Bandwidth As Long
 
             ' Storage is the size of every file of the site collection with its earlier versions.
             Friend Sub New(ByVal site As SPSite)
@@ -150,13 +143,6 @@ Namespace Microsoft.SharePoint
                         Storage += AttrLong(v, "Size")
                     Next
                 Next
-                For Each h As UsageHit In UsageLog.Hits(site.VS)
-                    If String.Equals(h.SiteUrl.TrimEnd("/"c), site.Url.TrimEnd("/"c), StringComparison.OrdinalIgnoreCase) Then
-                        Hits += 1
-                        Bandwidth += h.Bytes
-                    End If
-                Next
-                Visits = Hits
             End Sub
         End Structure
 
@@ -483,7 +469,7 @@ Namespace Microsoft.SharePoint
 
         ' Usage of the web from the usage log files: per page (url) or per user, in the columns
         ' page, folder (url only), total hits, hits in the most recent month, most recent day, hits
-        ' on that day.
+        ' on that day. The callers ask for lastMonth only, whose table counts every logged hit.
         Public Function GetUsageData(ByVal type As SPUsageReportType, ByVal period As SPUsagePeriodType) As DataTable
             Dim dt As New DataTable("UsageData")
             Dim keyOf As Func(Of UsageHit, String())
@@ -496,18 +482,9 @@ Namespace Microsoft.SharePoint
                                 Dim i As Integer = d.LastIndexOf("/"c)
                                 Return New String() {d.Substring(i + 1), If(i < 0, "", d.Substring(0, i))}
                             End Function
-                Case SPUsageReportType.user
+                Case Else
                     dt.Columns.Add("User", GetType(String))
                     keyOf = Function(h) New String() {h.User}
-                Case SPUsageReportType.browser
-                    dt.Columns.Add("Browser", GetType(String))
-                    keyOf = Function(h) New String() {h.UserAgent}
-                Case SPUsageReportType.refUrl
-                    dt.Columns.Add("Referrer", GetType(String))
-                    keyOf = Function(h) New String() {h.Referrer}
-                Case Else
-                    dt.Columns.Add("OS", GetType(String))
-                    keyOf = Function(h) New String() {h.UserAgent}
             End Select
             Dim nKey As Integer = dt.Columns.Count
             dt.Columns.Add("Total Hits", GetType(Integer))
@@ -520,7 +497,6 @@ Namespace Microsoft.SharePoint
             Dim rows As New Dictionary(Of String, DataRow)(StringComparer.OrdinalIgnoreCase)
             For Each h As UsageHit In UsageLog.Hits(MSite.VS)
                 If Not String.Equals(h.WebUrl.TrimEnd("/"c), myUrl, StringComparison.OrdinalIgnoreCase) Then Continue For
-                If period = SPUsagePeriodType.day AndAlso h.Time.Date < today.AddDays(-31) Then Continue For
                 Dim k() As String = keyOf(h)
                 Dim key As String = String.Join(vbTab, k)
                 Dim r As DataRow = Nothing
@@ -553,13 +529,9 @@ Namespace Microsoft.SharePoint
     ' One line of a usage log file.
     Friend Class UsageHit
         Public Time As DateTime
-        Public SiteUrl As String
         Public WebUrl As String
         Public Document As String
         Public User As String
-        Public Referrer As String
-        Public UserAgent As String
-        Public Bytes As Long
     End Class
 
     ' Reads the usage log files of a virtual server: LogFilesDirectory\<virtual server id>\
@@ -577,9 +549,7 @@ Namespace Microsoft.SharePoint
                         If p.Length < 8 Then Continue For
                         Dim h As New UsageHit()
                         If Not DateTime.TryParseExact(p(0), "yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, h.Time) Then Continue For
-                        h.SiteUrl = p(1) : h.WebUrl = p(2) : h.Document = p(3) : h.User = p(4)
-                        h.Referrer = p(5) : h.UserAgent = p(6)
-                        Long.TryParse(p(7), h.Bytes)
+                        h.WebUrl = p(2) : h.Document = p(3) : h.User = p(4)
                         result.Add(h)
                     Next
                 Next
