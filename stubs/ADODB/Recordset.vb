@@ -2,7 +2,7 @@
 ' Jet 4.0 provider, kept in SQLite. A recordset reads all its rows when opened. One opened on
 ' "SELECT ... FROM <one table> [WHERE ...] [ORDER BY ...]" remembers the table and each row's rowid,
 ' so AddNew/Update and field writes go back to that table. Readers such as a bound grid walk it with
-' Fields.Count, Fields(i).Name, MoveFirst, EOF, Fields(i).Value and MoveNext.
+' Fields.Count, Fields(i).Name, EOF, Fields(i).Value and MoveNext.
 Imports System.Globalization
 Imports System.Reflection
 Imports System.Runtime.InteropServices
@@ -163,25 +163,12 @@ Namespace ADODB
             End Get
         End Property
 
-        Public ReadOnly Property BOF As Boolean
-            Get
-                CheckOpen()
-                Return MPos < 0 OrElse MView.Count = 0
-            End Get
-        End Property
-
         Public ReadOnly Property RecordCount As Integer
             Get
                 CheckOpen()
                 Return MView.Count
             End Get
         End Property
-
-        Public Sub MoveFirst()
-            CheckOpen()
-            Update()
-            MPos = 0
-        End Sub
 
         Public Sub MoveNext()
             CheckOpen()
