@@ -232,15 +232,9 @@ ErrHandler:
         Resume Next
     End Sub
 
-    ' The caller never disposes this dialog. Under Mono the finalizer of an undisposed form runs
-    ' Form.Dispose on the finalizer thread, where leaving its owner lays the owner out with fonts
-    ' perhaps already finalized, and GDI+ fails, which ends the program. So on closing, the message
-    ' boxes this dialog owned let go of it, and the dialog itself is left out of finalization.
+    ' The caller never disposes this dialog (see ReleaseOwnedForms).
     Private Sub frmExportOptions_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
-        For Each f As Form In Me.OwnedForms
-            f.Owner = Nothing
-        Next
-        GC.SuppressFinalize(Me)
+        ReleaseOwnedForms(Me)
     End Sub
 
     Private Sub cmdBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBrowse.Click

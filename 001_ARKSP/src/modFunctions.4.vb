@@ -383,6 +383,19 @@ CatchErr:
         If LObjShown IsNot Nothing AndAlso LObjShown IsNot MDIform.Menu Then CopyMenuStates(MDIform.Menu, LObjShown)
     End Sub
 
+    ''' <summary>
+    ''' For a dialog its caller never disposes, on closing. Under Mono the finalizer of an
+    ''' undisposed form runs Form.Dispose on the finalizer thread, where leaving its owner lays the
+    ''' owner out with fonts perhaps already finalized, and GDI+ fails, which ends the program. So
+    ''' the message boxes the dialog owned let go of it, and the dialog is left out of finalization.
+    ''' </summary>
+    Public Sub ReleaseOwnedForms(ByVal AObjForm As Form)
+        For Each f As Form In AObjForm.OwnedForms
+            f.Owner = Nothing
+        Next
+        GC.SuppressFinalize(AObjForm)
+    End Sub
+
     Private Sub CopyMenuStates(ByVal AObjFrom As Menu, ByVal AObjTo As Menu)
         For Each LObjTo As MenuItem In AObjTo.MenuItems
             For Each LObjFrom As MenuItem In AObjFrom.MenuItems
