@@ -7,8 +7,6 @@ Namespace IISLog
 
     Public Enum IOMode
         ForReading = 1
-        ForWriting = 2
-        ForAppending = 8
     End Enum
 
     Public Class LogScriptingClass
@@ -21,7 +19,6 @@ Namespace IISLog
         ' FileName is one log file. Only the W3C extended format is read; the other formats
         ' raise an error, as a missing logging module does.
         Public Sub OpenLogFile(ByVal FileName As String, Optional ByVal IOMode As IOMode = IOMode.ForReading, Optional ByVal ServiceName As String = "", Optional ByVal ServiceInstance As Integer = 0, Optional ByVal OutputLogFileFormat As String = "")
-            If IOMode <> IOMode.ForReading Then Throw New NotSupportedException("Only reading of log files is supported.")
             If OutputLogFileFormat <> "" AndAlso Not OutputLogFileFormat.StartsWith("W3C", StringComparison.OrdinalIgnoreCase) Then
                 Throw New NotSupportedException("The log file format '" & OutputLogFileFormat & "' cannot be read.")
             End If
