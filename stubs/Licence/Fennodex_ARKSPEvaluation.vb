@@ -25,19 +25,16 @@ Namespace FennodexARKSPLic
         Public Property ProductLongName As String = ""
         Public Property ProductShortName As String = ""
         Public Property ProductVersion As String = ""
-        Public Property CopyrightString As String = ""
-        Public Property ProductTitle As String = ""
 
         Public Sub SetAppPath(ByVal AStrPath As String)
             MStrAppPath = AStrPath
         End Sub
 
+        ' The copyright and title would show in the server's registration dialog; there is none here.
         Public Sub SetCopyrightString(ByVal AStrCopyright As String)
-            CopyrightString = AStrCopyright
         End Sub
 
         Public Sub SetProductTitle(ByVal AStrTitle As String)
-            ProductTitle = AStrTitle
         End Sub
 
         ''' <summary>
