@@ -259,13 +259,7 @@ Namespace VSSSCHEDULEMGR
         ''' The days named in the week text; the start date's day when it names none.
         ''' </summary>
         Private Function WeekDays() As List(Of DayOfWeek)
-            Dim LColDays As New List(Of DayOfWeek)
-            For Each LStrPart As String In MStrWeekDays.Split("|"c)
-                For Each LObjCulture As CultureInfo In {CultureInfo.CurrentCulture, CultureInfo.InvariantCulture}
-                    Dim LIntDay As Integer = Array.FindIndex(LObjCulture.DateTimeFormat.DayNames, Function(AStrName) String.Equals(AStrName, LStrPart.Trim, StringComparison.OrdinalIgnoreCase))
-                    If LIntDay >= 0 AndAlso Not LColDays.Contains(CType(LIntDay, DayOfWeek)) Then LColDays.Add(CType(LIntDay, DayOfWeek))
-                Next
-            Next
+            Dim LColDays As List(Of DayOfWeek) = NamedIndexes(MStrWeekDays, Function(AObjFormat) AObjFormat.DayNames).Cast(Of DayOfWeek).ToList
             If LColDays.Count = 0 Then LColDays.Add(MDtStartDate.DayOfWeek)
             Return LColDays
         End Function
@@ -274,15 +268,21 @@ Namespace VSSSCHEDULEMGR
         ''' The months (1 to 12) named in the month text; all twelve when it names none.
         ''' </summary>
         Private Function Months() As List(Of Integer)
-            Dim LColMonths As New List(Of Integer)
-            For Each LStrPart As String In MStrMonths.Split("|"c)
-                For Each LObjCulture As CultureInfo In {CultureInfo.CurrentCulture, CultureInfo.InvariantCulture}
-                    Dim LIntMonth As Integer = Array.FindIndex(LObjCulture.DateTimeFormat.MonthNames, Function(AStrName) AStrName <> "" AndAlso String.Equals(AStrName, LStrPart.Trim, StringComparison.OrdinalIgnoreCase)) + 1
-                    If LIntMonth > 0 AndAlso Not LColMonths.Contains(LIntMonth) Then LColMonths.Add(LIntMonth)
-                Next
-            Next
+            Dim LColMonths As List(Of Integer) = NamedIndexes(MStrMonths, Function(AObjFormat) AObjFormat.MonthNames).Select(Function(AIntMonth) AIntMonth + 1).ToList
             If LColMonths.Count = 0 Then LColMonths.AddRange(Enumerable.Range(1, 12))
             Return LColMonths
+        End Function
+
+        ' The indexes, once each, of the "|"-separated names in the current or invariant culture's names.
+        Private Shared Function NamedIndexes(ByVal AStrText As String, ByVal AFnNames As Func(Of DateTimeFormatInfo, String())) As List(Of Integer)
+            Dim LColIndexes As New List(Of Integer)
+            For Each LStrPart As String In AStrText.Split("|"c)
+                For Each LObjCulture As CultureInfo In {CultureInfo.CurrentCulture, CultureInfo.InvariantCulture}
+                    Dim LIntIndex As Integer = Array.FindIndex(AFnNames(LObjCulture.DateTimeFormat), Function(AStrName) AStrName <> "" AndAlso String.Equals(AStrName, LStrPart.Trim, StringComparison.OrdinalIgnoreCase))
+                    If LIntIndex >= 0 AndAlso Not LColIndexes.Contains(LIntIndex) Then LColIndexes.Add(LIntIndex)
+                Next
+            Next
+            Return LColIndexes
         End Function
 
         ''' <summary>
