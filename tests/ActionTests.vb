@@ -46,8 +46,8 @@ Public Class ActionTests
     ' Site report, Site Summary of the connected site only.
     Private Function SiteSummary(ByVal AUrl As String) As Object
         R.Report("SITE", "Site", "Site Summary", Sub(q)
-                                                      CType(ReportTests.Ctl(q, "optConnectedSiteOnly"), RadioButton).Checked = True
-                                                      CType(ReportTests.Ctl(q, "cmbSiteURL"), ComboBox).Text = AUrl
+                                                      CType(Ctl(q, "optConnectedSiteOnly"), RadioButton).Checked = True
+                                                      CType(Ctl(q, "cmbSiteURL"), ComboBox).Text = AUrl
                                                   End Sub)
         Return R.MMain.MdiChildren.Last()
     End Function
@@ -82,10 +82,10 @@ Public Class ActionTests
                     p.MStrURL = frm.Path
                     p.MObjGrid = frm.vsFlexgrd
                     p.Show()
-                    CType(ReportTests.Ctl(p, "txtExportTo"), TextBox).Text = "http://localhost/Shared Documents"
-                    CType(ReportTests.Ctl(p, "optDontOverwrite"), RadioButton).Checked = True
+                    CType(Ctl(p, "txtExportTo"), TextBox).Text = "http://localhost/Shared Documents"
+                    CType(Ctl(p, "optDontOverwrite"), RadioButton).Checked = True
                     R.MMessages.Clear()
-                    CType(ReportTests.Ctl(p, "cmdPublish"), Button).PerformClick()
+                    CType(Ctl(p, "cmdPublish"), Button).PerformClick()
                     Application.DoEvents()
                     If LTry = 1 Then
                         Assert.Contains("Published successfully", String.Join(" ", R.MMessages))
@@ -182,14 +182,14 @@ Public Class ActionTests
             Assert.NotEmpty(LNames)
             Dim er As New ARKSP.frmErrorReport
             er.Show()
-            Dim g As Object = ReportTests.Ctl(er, "grdErrorReports")
+            Dim g As Object = Ctl(er, "grdErrorReports")
             Assert.Equal(LNames.Count + 1, g.Rows)
             Assert.Equal(LNames.ToArray(), Enumerable.Range(1, LNames.Count).Select(Function(i) CStr(g.TextMatrix(i, 2))).ToArray())
             er.Close()
             ' F2 turns the alert on and off in tblOptions (the constructor left it off).
             For Each LOn As String In {"True", "False"}
                 R.MMain.ToolBar_Click("Error Alert")
-                Assert.Equal(LOn = "True", CType(ReportTests.Ctl(R.MMain, "mnuErrAlert"), MenuItem).Checked)
+                Assert.Equal(LOn = "True", CType(Ctl(R.MMain, "mnuErrAlert"), MenuItem).Checked)
                 Assert.True(R.MGlobal.HasData("Select * from tblOptions where [Option] = 'ShowDialog' and [Value] = '" & LOn & "'", R.MDir & "ARKSP_Global.mdb"))
             Next
         End Sub)

@@ -8,15 +8,9 @@ Imports System.Reflection
 ''' </summary>
 Public Class CustomReportTests
 
-    Private Shared ReadOnly ARKSPAssembly As Assembly = GetType(ARKSP.frmMain).Assembly
-    Private ReadOnly MDir As String = Path.Combine(Path.GetTempPath(), "CustomReportTests", Guid.NewGuid().ToString("N"))
+    Private ReadOnly MDir As String = NewTempDir("CustomReportTests")
     Private ReadOnly MGlobal As JalreNo.clsGlobal
     Private ReadOnly MDb As String
-
-    ' modVariables and modDefaultTbls are Friend modules: their members are reached by reflection.
-    Private Shared Sub SetGlobal(ByVal AName As String, ByVal AValue As Object)
-        ARKSPAssembly.GetType("ARKSP.modVariables").GetField(AName).SetValue(Nothing, AValue)
-    End Sub
 
     Private Shared Function Find(Of T As Control)(ByVal AForm As Form, ByVal AName As String) As T
         Return DirectCast(AForm.Controls.Find(AName, True).Single(), T)
@@ -50,15 +44,11 @@ Public Class CustomReportTests
 
     ' A fresh global database with the program's own default tables (CreateDefaultTables).
     Public Sub New()
-        Directory.CreateDirectory(MDir)
-        MGlobal = New JalreNo.clsGlobal(Path.Combine(MDir, "ARKSPErrorLog.txt"), "Tests", True)
-        MDb = MDir & "\ARKSP_Global.mdb"
-        SetGlobal("GObjGlobal", MGlobal)
-        SetGlobal("GStrFilterDBName", MDb)
         SetGlobal("GBlnIsWSS", True)
         ARKSPSupport.clsInfo.GB_IsWss = True
         SetGlobal("MDIform", New ARKSP.frmMain)
-        ARKSPAssembly.GetType("ARKSP.modDefaultTbls").GetMethod("CreateDefaultTables").Invoke(Nothing, Nothing)
+        MGlobal = UseGlobalDb(MDir)
+        MDb = MDir & "\ARKSP_Global.mdb"
         Assert.True(File.Exists(Path.Combine(MDir, "ARKSP_Global.mdb")))
     End Sub
 

@@ -8,8 +8,7 @@ Public Class DataStoreTests
 
     ' A new database in a new folder, named with a backslash as the programs build their paths.
     Private Shared Function NewDatabase(ByRef AGlobal As JalreNo.clsGlobal, ByVal AName As String) As String
-        Dim LDir As String = Path.Combine(Path.GetTempPath(), "DataStoreTests", Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(LDir)
+        Dim LDir As String = NewTempDir("DataStoreTests")
         AGlobal = New JalreNo.clsGlobal(Path.Combine(LDir, "Log", "ARKSPErrorLog.txt"), "Tests", True)
         Dim LDb As String = LDir & "\" & AName
         Assert.True(AGlobal.CreateMDB(LDb))

@@ -10,12 +10,10 @@ Imports System.Xml.Linq
 Public Class ExportTests
     Implements IDisposable
 
-    Private Shared ReadOnly ARKSPAssembly As Assembly = GetType(ARKSP.frmMain).Assembly
-    Private ReadOnly MDir As String = Path.Combine(Path.GetTempPath(), "ExportTests", Guid.NewGuid().ToString("N"))
+    Private ReadOnly MDir As String = NewTempDir("ExportTests")
     Private ReadOnly MGlobal As JalreNo.clsGlobal
 
     Public Sub New()
-        Directory.CreateDirectory(MDir)
         MGlobal = New JalreNo.clsGlobal(Path.Combine(MDir, "ARKSPErrorLog.txt"), "Tests", True)
     End Sub
 
@@ -25,15 +23,6 @@ Public Class ExportTests
         Catch ex As IOException
         End Try
     End Sub
-
-    ' modVariables and modFunctions are Friend modules: their members are reached by reflection.
-    Private Shared Sub SetGlobal(ByVal AName As String, ByVal AValue As Object)
-        ARKSPAssembly.GetType("ARKSP.modVariables").GetField(AName).SetValue(Nothing, AValue)
-    End Sub
-
-    Private Shared Function Invoke(ByVal AModule As String, ByVal AName As String, ParamArray AArgs() As Object) As Object
-        Return ARKSPAssembly.GetType("ARKSP." & AModule).GetMethod(AName).Invoke(Nothing, AArgs)
-    End Function
 
     ' The data database with the Site Summary table of twelve webs, w01 to w12.
     Private Function NewDataDB() As String
@@ -60,7 +49,7 @@ Public Class ExportTests
         NewDataDB()
         Dim frm As New ARKSP.frmsitesareasummary
         SetGlobal("Objfrm", frm)
-        Invoke("modFunctions", "FillGrid", frm.vsFlexgrd, "SELECT [Web URL], [Web Title] FROM tblSite_Summary")
+        CallModule("modFunctions", "FillGrid", frm.vsFlexgrd, "SELECT [Web URL], [Web Title] FROM tblSite_Summary")
         Assert.Equal(13, frm.vsFlexgrd.Rows)
 
         ' As frmExportOptions calls it in an evaluation: the licensed flag False, then criteria,
@@ -143,7 +132,7 @@ Public Class ExportTests
         Next
         GetType(ARKSP.frmCustomize).GetMethod("StoreDetails", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dlg, Nothing)
 
-        Invoke("modFunctions", "BuildQuery")
+        CallModule("modFunctions", "BuildQuery")
         Assert.True(frm.blnFiltered)
         With frm.vsFlexgrd
             Assert.Equal(2, .Cols)

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 
 ''' <summary>
 ''' Issue 6: a report's rows reach the grid through ARKSP's FillGrid (ADODB query bound to the grid,
@@ -7,17 +6,9 @@ Imports System.Reflection
 ''' </summary>
 Public Class GridTests
 
-    Private Shared ReadOnly ARKSPAssembly As Assembly = GetType(ARKSP.frmMain).Assembly
-
-    ' modVariables and modFunctions are Friend modules: their members are reached by reflection.
-    Private Shared Sub SetGlobal(ByVal AName As String, ByVal AValue As Object)
-        ARKSPAssembly.GetType("ARKSP.modVariables").GetField(AName).SetValue(Nothing, AValue)
-    End Sub
-
     <Fact>
     Public Sub FillGridRowsExportAsCsvInSortedOrder()
-        Dim LDir As String = Path.Combine(Path.GetTempPath(), "GridTests", Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(LDir)
+        Dim LDir As String = NewTempDir("GridTests")
         Dim g As New JalreNo.clsGlobal(Path.Combine(LDir, "ARKSPErrorLog.txt"), "Tests", True)
         Dim db As String = LDir & "\ARKSP_Data.mdb"
         Assert.True(g.CreateMDB(db))
@@ -33,7 +24,7 @@ Public Class GridTests
         SetGlobal("GStrDBName", db)
         SetGlobal("MDIform", New ARKSP.frmMain)
         SetGlobal("Objfrm", frm)
-        ARKSPAssembly.GetType("ARKSP.modFunctions").GetMethod("FillGrid").Invoke(Nothing, New Object() {frm.vsFlexgrd, "SELECT [Display Name], [Number of Users] FROM tblPortal_Users"})
+        CallModule("modFunctions", "FillGrid", frm.vsFlexgrd, "SELECT [Display Name], [Number of Users] FROM tblPortal_Users")
 
         ' InitSort sorts by the first column, as text without regard to case.
         Dim exporter As New ARKSPExporter.clsExporter("ARKSP", "1.0", Path.Combine(LDir, "ARKSPErrorLog.txt"), "http://portal", "Portal", LDir, "Users", "CSV", frm.vsFlexgrd, True, "Users")

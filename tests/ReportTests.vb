@@ -12,8 +12,7 @@ Imports Xunit.Abstractions
 ''' </summary>
 Public Class ReportTests
 
-    Private Shared ReadOnly ARKSPAssembly As Assembly = GetType(ARKSP.frmMain).Assembly
-    Friend ReadOnly MDir As String = Path.Combine(Path.GetTempPath(), "ReportTests", Guid.NewGuid().ToString("N")) & "\"
+    Friend ReadOnly MDir As String = NewTempDir("ReportTests") & "\"
     Friend ReadOnly MGlobal As JalreNo.clsGlobal
     Friend MMain As ARKSP.frmMain
     Private ReadOnly MOut As ITestOutputHelper
@@ -26,18 +25,14 @@ Public Class ReportTests
 
     Public Sub New(ByVal AOut As ITestOutputHelper)
         MOut = AOut
-        Directory.CreateDirectory(MDir)
-        MGlobal = New JalreNo.clsGlobal(MDir & "Log\ARKSPErrorLog.txt", "Tests", True)
-        SetField("modVariables", "GObjGlobal", MGlobal)
-        SetField("modVariables", "GStrAppDir", MDir)
-        SetField("modVariables", "GStrFilterDBName", MDir & "ARKSP_Global.mdb")
-        SetField("modVariables", "GStrDBName", MDir & "ARKSP_Data.mdb")
+        SetGlobal("GStrAppDir", MDir)
+        SetGlobal("GStrDBName", MDir & "ARKSP_Data.mdb")
         ARKSPSupport.clsInfo.GStr_APPFullName = "Admin Report Kit for SharePoint (ARKSP) v4.5"
         ARKSPSupport.clsInfo.GStr_APPName = "ARKSP"
         ARKSPSupport.clsInfo.GStr_APPVersion = "4.5"
         ' As Init does before the main window: the global database's default tables, a fresh data
         ' database.
-        ARKSPAssembly.GetType("ARKSP.modDefaultTbls").GetMethod("CreateDefaultTables").Invoke(Nothing, Nothing)
+        MGlobal = UseGlobalDb(MDir.TrimEnd("\"c))
         Assert.True(ARKSPSupport.clsInfo.CheckAndCreateTable(MGlobal, MDir & "ARKSP_Data.mdb"))
         ' Error alerts off, as the user's F2 leaves them: a modal alert would wait for a click.
         Dim cn As Object = MGlobal.OpenConnection(MDir & "ARKSP_Global.mdb")
@@ -51,19 +46,19 @@ Public Class ReportTests
     ''' dialog, where Start is clicked, and then Quick Reports, which is cancelled.
     ''' </summary>
     Friend Sub StartApp(ByVal ABlnIsWss As Boolean)
-        SetField("modVariables", "GBlnIsWSS", ABlnIsWss)
+        SetGlobal("GBlnIsWSS", ABlnIsWss)
         ARKSPSupport.clsInfo.GB_IsWss = ABlnIsWss
         Dim LCwd As String = Environment.CurrentDirectory
         Environment.CurrentDirectory = MDir
         Try
-            Assert.True(ARKSPAssembly.GetType("ARKSP.modFunctions").GetMethod("CheckEval").Invoke(Nothing, New Object() {False}))
+            Assert.True(CallModule("modFunctions", "CheckEval", False))
         Finally
             Environment.CurrentDirectory = LCwd
         End Try
         MTimer = New Timer With {.Interval = 100}
         MTimer.Start()
         MMain = New ARKSP.frmMain
-        SetField("modVariables", "MDIform", MMain)
+        SetGlobal("MDIform", MMain)
         MMain.Initialize()
         MMain.Show()
         Application.DoEvents()
@@ -97,21 +92,8 @@ Public Class ReportTests
         If LError IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(LError).Throw()
     End Sub
 
-    ' Friend modules and Friend controls are reached by reflection.
-    Private Shared Sub SetField(ByVal AModule As String, ByVal AName As String, ByVal AValue As Object)
-        ARKSPAssembly.GetType("ARKSP." & AModule).GetField(AName).SetValue(Nothing, AValue)
-    End Sub
-
-    Private Shared Function GetField(ByVal AModule As String, ByVal AName As String) As Object
-        Return ARKSPAssembly.GetType("ARKSP." & AModule).GetField(AName).GetValue(Nothing)
-    End Function
-
-    Friend Shared Function Ctl(ByVal AForm As Form, ByVal AName As String) As Object
-        Return AForm.GetType().GetProperty(AName, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.IgnoreCase).GetValue(AForm, Nothing)
-    End Function
-
     Private Shared Function Input(ByVal AName As String) As Object
-        Dim LInfo As Object = GetField("modVariables", "GObjInputInfo")
+        Dim LInfo As Object = GetGlobal("GObjInputInfo")
         Return LInfo.GetType().GetField(AName).GetValue(LInfo)
     End Function
 
@@ -180,7 +162,7 @@ Public Class ReportTests
         frm.MStrRepName = Input("ReportName")
         frm.MBIsCustom = Input("BlnIsCustom")
         frm.MdiParent = MMain
-        Dim LTab As TabPage = ARKSPAssembly.GetType("ARKSP.modDefaultTbls").GetMethod("LoadTabs").Invoke(Nothing, New Object() {frm, LName})
+        Dim LTab As TabPage = CallModule("modDefaultTbls", "LoadTabs", frm, LName)
         frm.Show()
         If LTab Is frm.PortalTab.SelectedTab Then frm.PortalTab.SelectedTab = Nothing
         frm.PortalTab.SelectedTab = LTab

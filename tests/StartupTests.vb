@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 
 ''' <summary>
 ''' Issue 9: what ARKSP's start rests on, through its own code: the licence check (CheckEval), the
@@ -8,34 +7,14 @@ Imports System.Reflection
 ''' </summary>
 Public Class StartupTests
 
-    Private Shared ReadOnly ARKSPAssembly As Assembly = GetType(ARKSP.frmMain).Assembly
-
-    ' modVariables, modFunctions and modDefaultTbls are Friend modules: reached by reflection.
-    Private Shared Sub SetGlobal(ByVal AName As String, ByVal AValue As Object)
-        ARKSPAssembly.GetType("ARKSP.modVariables").GetField(AName).SetValue(Nothing, AValue)
-    End Sub
-
-    Private Shared Function GetGlobal(ByVal AName As String) As Object
-        Return ARKSPAssembly.GetType("ARKSP.modVariables").GetField(AName).GetValue(Nothing)
-    End Function
-
     Private Shared Function CheckEval(ByVal ABlnRegister As Boolean) As Boolean
-        Return ARKSPAssembly.GetType("ARKSP.modFunctions").GetMethod("CheckEval").Invoke(Nothing, New Object() {ABlnRegister})
-    End Function
-
-    ' A new program folder; paths are built as Main builds them, with backslashes.
-    Private Shared Function NewAppDir(ByRef AGlobal As JalreNo.clsGlobal) As String
-        Dim LDir As String = Path.Combine(Path.GetTempPath(), "StartupTests", Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(LDir)
-        AGlobal = New JalreNo.clsGlobal(LDir & "\Log\ARKSPErrorLog.txt", "Tests", True)
-        SetGlobal("GObjGlobal", AGlobal)
-        Return LDir & "\"
+        Return CallModule("modFunctions", "CheckEval", ABlnRegister)
     End Function
 
     <Fact>
     Public Sub CheckEvalGivesTheEvaluationAndRegistrationIsRefused()
-        Dim g As JalreNo.clsGlobal = Nothing
-        Dim LDir As String = NewAppDir(g)
+        Dim LDir As String = NewTempDir("StartupTests") & "\"
+        SetGlobal("GObjGlobal", New JalreNo.clsGlobal(LDir & "Log\ARKSPErrorLog.txt", "Tests", True))
         Dim LCwd As String = Environment.CurrentDirectory
         ' CheckEval hands the licence component the current folder, where it keeps its first run.
         Environment.CurrentDirectory = LDir
@@ -65,12 +44,10 @@ Public Class StartupTests
 
     <Fact>
     Public Sub DefaultTablesAndAFreshDataDatabase()
-        Dim g As JalreNo.clsGlobal = Nothing
-        Dim LDir As String = NewAppDir(g)
+        Dim LDir As String = NewTempDir("StartupTests")
+        Dim g As JalreNo.clsGlobal = UseGlobalDb(LDir)
+        LDir &= "\"
         Dim LGlobalDb As String = LDir & "ARKSP_Global.mdb"
-        SetGlobal("GStrFilterDBName", LGlobalDb)
-
-        ARKSPAssembly.GetType("ARKSP.modDefaultTbls").GetMethod("CreateDefaultTables").Invoke(Nothing, Nothing)
         Dim cn As Object = g.OpenConnection(LGlobalDb)
         Dim rs As Object = g.OpenQuery("Select * from tblOptions where Option = 'ShowDialog'", cn)
         Assert.Equal("True", rs("Value").Value)
@@ -83,7 +60,7 @@ Public Class StartupTests
         cn.Execute("Update tblOptions Set [Value] = 'False' Where [Option] = 'ShowDialog'")
         cn.Close()
         ' An existing global database is kept with its settings.
-        ARKSPAssembly.GetType("ARKSP.modDefaultTbls").GetMethod("CreateDefaultTables").Invoke(Nothing, Nothing)
+        CallModule("modDefaultTbls", "CreateDefaultTables")
         Assert.True(g.HasData("Select * from tblOptions where Option = 'ShowDialog' and Value = 'False'", LGlobalDb))
 
         ' The data database is made anew at every start: a row left from the last run is gone.
@@ -100,11 +77,10 @@ Public Class StartupTests
 
     <Fact>
     Public Sub ClearDBDeletesTheDataAndEmptiesFiltersAndErrors()
-        Dim g As JalreNo.clsGlobal = Nothing
-        Dim LDir As String = NewAppDir(g)
-        SetGlobal("GStrFilterDBName", LDir & "ARKSP_Global.mdb")
+        Dim LDir As String = NewTempDir("StartupTests")
+        Dim g As JalreNo.clsGlobal = UseGlobalDb(LDir)
+        LDir &= "\"
         SetGlobal("GStrDBName", LDir & "ARKSP_Data.mdb")
-        ARKSPAssembly.GetType("ARKSP.modDefaultTbls").GetMethod("CreateDefaultTables").Invoke(Nothing, Nothing)
         Assert.True(ARKSPSupport.clsInfo.CheckAndCreateTable(g, LDir & "ARKSP_Data.mdb"))
         Dim cn As Object = g.OpenConnection(LDir & "ARKSP_Global.mdb")
         cn.Execute("Insert into tblFilter ([ReportName], [Path]) Values ('Virtual Server.Site Collection Summary', 'http://localhost')")

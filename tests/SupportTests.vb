@@ -12,8 +12,7 @@ Public Class SupportTests
     Private ReadOnly MDb As String
 
     Public Sub New()
-        Dim LDir As String = Path.Combine(Path.GetTempPath(), "SupportTests", Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(LDir)
+        Dim LDir As String = NewTempDir("SupportTests")
         clsInfo.GB_IsWss = True
         MGlobal = New JalreNo.clsGlobal(Path.Combine(LDir, "Log", "ARKSPErrorLog.txt"), "Tests", True)
         MDb = LDir & "\ARKSP_Data.mdb"

@@ -8,21 +8,7 @@ Imports System.Reflection
 ''' </summary>
 Public Class TaskTests
 
-    Private Shared ReadOnly ARKSPAssembly As Assembly = GetType(ARKSP.frmMain).Assembly
     Private Shared ReadOnly OutDir As String = AppDomain.CurrentDomain.BaseDirectory
-
-    ' modVariables is a Friend module, and the wizard's controls are Friend: reached by reflection.
-    Private Shared Sub SetGlobal(ByVal AName As String, ByVal AValue As Object)
-        ARKSPAssembly.GetType("ARKSP.modVariables").GetField(AName).SetValue(Nothing, AValue)
-    End Sub
-
-    Private Shared Function GetGlobal(ByVal AName As String) As Object
-        Return ARKSPAssembly.GetType("ARKSP.modVariables").GetField(AName).GetValue(Nothing)
-    End Function
-
-    Private Shared Function Ctl(ByVal AForm As Object, ByVal AName As String) As Object
-        Return AForm.GetType().GetProperty(AName, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(AForm)
-    End Function
 
     ''' <summary>
     ''' Keeps files and folders of the program folder as they were: files listed are put back (or
@@ -62,21 +48,6 @@ Public Class TaskTests
             Next
         End Sub
     End Class
-
-    Private Shared Function NewTempDir(ByVal AName As String) As String
-        Dim LDir As String = Path.Combine(Path.GetTempPath(), "TaskTests", AName & "_" & Guid.NewGuid().ToString("N").Substring(0, 8))
-        Directory.CreateDirectory(LDir)
-        Return LDir
-    End Function
-
-    ' A global database with the default tables, as ARKSP makes it at start.
-    Private Shared Function UseGlobals(ByVal ADir As String) As JalreNo.clsGlobal
-        Dim g As New JalreNo.clsGlobal(ADir & "\Log\ARKSPErrorLog.txt", "Tests", True)
-        SetGlobal("GObjGlobal", g)
-        SetGlobal("GStrFilterDBName", ADir & "\ARKSP_Global.mdb")
-        ARKSPAssembly.GetType("ARKSP.modDefaultTbls").GetMethod("CreateDefaultTables").Invoke(Nothing, Nothing)
-        Return g
-    End Function
 
     ''' <summary>
     ''' Fills step 8 of the wizard as a user does and lets the wizard register the task with the
@@ -133,8 +104,8 @@ Public Class TaskTests
 
     <Fact>
     Public Sub WeeklyTaskSavedByTheWizardLoadsBackWithItsSchedule()
-        Dim LDir As String = NewTempDir("Weekly")
-        UseGlobals(LDir)
+        Dim LDir As String = NewTempDir("TaskTests")
+        UseGlobalDb(LDir)
         Dim name As String = "TaskTests Weekly " & Path.GetFileName(LDir)
         Using New OutGuard({"ScheduledTasks.xml"}, {})
             SaveSchedule(name, "Weekly", Sub(f)
@@ -179,8 +150,8 @@ Public Class TaskTests
     <InlineData("At Logon", 6, "At Logon", -1)>
     <InlineData("When idle", 7, "When idle", 4)>
     Public Sub ScheduleTypesSaveAndLoadBack(ByVal AStrType As String, ByVal AIntStored As Integer, ByVal AStrLoaded As String, ByVal AIntGroup As Integer)
-        Dim LDir As String = NewTempDir("Type")
-        UseGlobals(LDir)
+        Dim LDir As String = NewTempDir("TaskTests")
+        UseGlobalDb(LDir)
         Dim name As String = "TaskTests Type " & Path.GetFileName(LDir)
         Using New OutGuard({"ScheduledTasks.xml"}, {})
             SaveSchedule(name, AStrType, Sub(f)
@@ -217,7 +188,7 @@ Public Class TaskTests
     ''' </summary>
     <Fact>
     Public Sub QuadaRaRunsATaskToItsExportFilesAndHistory()
-        Dim LDir As String = NewTempDir("Run")
+        Dim LDir As String = NewTempDir("TaskTests")
         Dim name As String = "TaskTests Run " & Path.GetFileName(LDir)
         Dim LExport As String = Path.Combine(LDir, "Export")
         Dim LGlobalDb As String = Path.Combine(OutDir, "ARKSP_Global.mdb")
@@ -228,7 +199,7 @@ Public Class TaskTests
             Dim g As New JalreNo.clsGlobal(LDir & "\ARKSPErrorLog.txt", "Tests", True)
             SetGlobal("GObjGlobal", g)
             SetGlobal("GStrFilterDBName", LGlobalDb)
-            If Not File.Exists(LGlobalDb) Then ARKSPAssembly.GetType("ARKSP.modDefaultTbls").GetMethod("CreateDefaultTables").Invoke(Nothing, Nothing)
+            If Not File.Exists(LGlobalDb) Then CallModule("modDefaultTbls", "CreateDefaultTables")
             Dim cn As Object = g.OpenConnection(LGlobalDb)
             Try
                 ' Rows as the wizard's Finish writes them (frmTask.7).
@@ -306,13 +277,12 @@ Public Class TaskTests
     ''' </summary>
     <Fact>
     Public Sub BrasaRioUninstallClearsTasksFoldersAndDatabases()
-        Dim LDir As String = NewTempDir("Uninstall")
+        Dim LDir As String = NewTempDir("TaskTests")
         For Each f As String In Directory.GetFiles(OutDir)
             If f.EndsWith(".dll") OrElse f.EndsWith(".exe") OrElse f.EndsWith(".config") Then File.Copy(f, Path.Combine(LDir, Path.GetFileName(f)))
         Next
         Dim name As String = "TaskTests Uninstall " & Path.GetFileName(LDir)
-        UseGlobals(LDir)
-        Dim g As JalreNo.clsGlobal = GetGlobal("GObjGlobal")
+        Dim g As JalreNo.clsGlobal = UseGlobalDb(LDir)
         Dim rs As Object = g.OpenQuery("Select * from tblSchedule", g.OpenConnection(LDir & "\ARKSP_Global.mdb"))
         rs.AddNew()
         rs("TaskName").Value = name
