@@ -1,4 +1,3 @@
-Imports System
 Imports System.IO
 Namespace Global.Pelvera.Application.Logging
     ''' <summary>

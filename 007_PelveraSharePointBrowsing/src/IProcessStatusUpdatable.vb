@@ -1,4 +1,3 @@
-Imports System
 ''' <summary>
 ''' An object whose long-running work reports its progress through ProcessStatusUpdate, e.g. to
 ''' SPProcessStatusDialog or to a form that shows its own status label and progress bar.

@@ -1,4 +1,3 @@
-Imports System
 ''' <summary>
 ''' Status text and percentage of one progress update. Without a percentage it is -1, a value
 ''' outside 0 to 100, so the status dialog leaves its progress bar where it was.

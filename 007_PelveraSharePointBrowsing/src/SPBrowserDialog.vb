@@ -1,6 +1,3 @@
-Imports System
-Imports System.Collections
-Imports System.Windows.Forms
 Imports Microsoft.SharePoint
 Imports Microsoft.SharePoint.Administration
 Imports Pelvera.Application.Logging

@@ -1,4 +1,3 @@
-Imports System
 Partial Public Class SPTreeNode
     ''' <summary>
     ''' A node with no Guid and no url, such as the search node.

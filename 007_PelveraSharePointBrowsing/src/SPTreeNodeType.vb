@@ -1,4 +1,3 @@
-Imports System
 ''' <summary>
 ''' Kind of a browse tree node, and (combined with Or) the kinds SPBrowserDialog.BrowseFor lets
 ''' the user choose. PortalArea, SPWeb, SPList and SPDocumentLibrary are only asked for: they
