@@ -3,9 +3,9 @@ Imports System.Reflection
 Imports System.Xml.Linq
 
 ''' <summary>
-''' Issue 13: a report grid filled by FillGrid leaves through clsExporter as HTML, XML, CSV or MDB
-''' (at most 10 rows in an evaluation), and frmCustomize's stored filter re-queries the grid with
-''' only the chosen columns and rows.
+''' Issues 6 and 13: a report grid filled by FillGrid (query bound to the grid, InitSort) leaves
+''' through clsExporter as HTML, XML, CSV or MDB (at most 10 rows in an evaluation), and
+''' frmCustomize's stored filter re-queries the grid with only the chosen columns and rows.
 ''' </summary>
 Public Class ExportTests
     Implements IDisposable
@@ -24,20 +24,26 @@ Public Class ExportTests
         End Try
     End Sub
 
-    ' The data database with the Site Summary table of twelve webs, w01 to w12.
+    ' The data database with the Site Summary table of twelve webs, w01 to w12, written in reverse
+    ' and one in capitals (W05): FillGrid's InitSort sorts by the first column, as text without
+    ' regard to case.
     Private Function NewDataDB() As String
         Dim db As String = MDir & "\ARKSP_Data.mdb"
         Assert.True(MGlobal.CreateMDB(db))
         Dim cn As Object = MGlobal.OpenConnection(db)
         cn.Execute("Create Table tblSite_Summary ([Web URL] Text(255), [Web Title] Text(255), [Author] Text(255), [Sub Webs] Long)")
         For i As Integer = 12 To 1 Step -1
-            cn.Execute(String.Format("Insert Into tblSite_Summary Values ('http://localhost/w{0:00}', 'Web {0}', 'CONTOSO\u{0}', {0})", i))
+            cn.Execute(String.Format("Insert Into tblSite_Summary Values ('{1}', 'Web {0}', 'CONTOSO\u{0}', {0})", i, WebUrl(i)))
         Next
         cn.Close()
         SetGlobal("GObjGlobal", MGlobal)
         SetGlobal("GStrDBName", db)
         SetGlobal("MDIform", New ARKSP.frmMain)
         Return db
+    End Function
+
+    Private Shared Function WebUrl(ByVal AIndex As Integer) As String
+        Return String.Format(If(AIndex = 5, "http://localhost/W{0:00}", "http://localhost/w{0:00}"), AIndex)
     End Function
 
     <Theory>
@@ -94,7 +100,7 @@ Public Class ExportTests
                 rs.Close()
                 cn.Close()
         End Select
-        Assert.Equal(Enumerable.Range(1, 10).Select(Function(i) String.Format("http://localhost/w{0:00}", i)).ToArray(), urls.ToArray())
+        Assert.Equal(Enumerable.Range(1, 10).Select(AddressOf WebUrl).ToArray(), urls.ToArray())
         frm.Dispose()
     End Sub
 
