@@ -510,12 +510,6 @@ Namespace Microsoft.SharePoint.WebPartPages
                 Return Attr(E, "Description")
             End Get
         End Property
-
-        Public ReadOnly Property Storage As Storage
-            Get
-                Return AttrEnum(Of Storage)(E, "Storage", "Shared")
-            End Get
-        End Property
     End Class
 
 End Namespace

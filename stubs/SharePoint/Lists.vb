@@ -829,12 +829,6 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property BaseType As SPBaseType
-            Get
-                Return SPList.BaseTypeOf(AttrInt(E, "Type", 100))
-            End Get
-        End Property
-
         Public ReadOnly Property Hidden As Boolean
             Get
                 Return AttrBool(E, "Hidden")

@@ -196,12 +196,6 @@ Namespace Microsoft.SharePoint
                 Return New SPUserCollection(E.Elements("Member").Where(Function(m) m.Attribute("User") IsNot Nothing).Select(Function(m) MWeb.UserById(AttrInt(m, "User"))).Where(Function(u) u IsNot Nothing).ToList())
             End Get
         End Property
-
-        Public ReadOnly Property Groups As SPGroupCollection
-            Get
-                Return New SPGroupCollection(MWeb.SiteGroups.Cast(Of SPGroup)().Where(Function(g) E.Elements("Member").Any(Function(m) AttrInt(m, "Group", -1) = g.ID)).ToList())
-            End Get
-        End Property
     End Class
 
     Public Class SPRoleCollection

@@ -62,12 +62,6 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property ServerRelativeUrl As String
-            Get
-                Return "/" & SitePath(E)
-            End Get
-        End Property
-
         Public ReadOnly Property VirtualServer As SPVirtualServer
             Get
                 Return New SPVirtualServer(VS)
@@ -389,13 +383,6 @@ Namespace Microsoft.SharePoint
                     Next
                 Next
                 Return New SPUserCollection(ids.Select(Function(i) UserById(i)).Where(Function(u) u IsNot Nothing).ToList())
-            End Get
-        End Property
-
-        ' Every user known to the site collection.
-        Public ReadOnly Property SiteUsers As SPUserCollection
-            Get
-                Return New SPUserCollection(MSite.E.Elements("User").Select(Function(u) New SPUser(u, Me)).ToList())
             End Get
         End Property
 
