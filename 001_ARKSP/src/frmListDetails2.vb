@@ -372,9 +372,6 @@ Partial Public Class frmlistdetails
         ' space left under the top-docked panel.
         VSFlexGrd.Dock = DockStyle.Fill
         VSFlexGrd.BringToFront()
-        ' The tab control is hidden, so showing the form gives it no window handle, and without one
-        ' the selection of the report tab in frmMain.GetAndShowReport raises no SelectedIndexChanged.
-        Dim LHandle As IntPtr = PortalTab.Handle
 
         txtURL.Text = Path
         ' Scope flags are checked in this order and only the first true one counts. The tag set

@@ -23,9 +23,6 @@ Public Class frmPortalSummaryReport
         Panel_Input.Dock = DockStyle.Top
         vsFlexgrd.Dock = DockStyle.Fill
         vsFlexgrd.BringToFront()
-        ' The tab control is hidden, so showing the form gives it no window handle, and without one
-        ' the selection of the report tab in frmMain.GetAndShowReport raises no SelectedIndexChanged.
-        Dim LHandle As IntPtr = PortalTab.Handle
 
     End Sub
 

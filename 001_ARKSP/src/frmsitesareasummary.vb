@@ -54,9 +54,6 @@ Partial Public Class frmsitesareasummary
         Panel_Input.Dock = DockStyle.Top
         vsFlexgrd.Dock = DockStyle.Fill
         vsFlexgrd.BringToFront()
-        ' The tab control is hidden, so showing the form gives it no window handle, and without one
-        ' the selection of the report tab in frmMain.GetAndShowReport raises no SelectedIndexChanged.
-        Dim LHandle As IntPtr = PortalTab.Handle
     End Sub
 
     Private Sub frmsitesareasummary_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed

@@ -278,6 +278,10 @@ LErr:
         ' before looking up fields.
         ANewTab = New TabPage(VB.Replace(VB.Replace(AStrTabName, " (Site only)", ""), " (Library only)", ""))
         AFrm.PortalTab.TabPages.Add(ANewTab)
+        ' The tab control is hidden, so showing the window gives it no window handle, and without
+        ' one the selection of the report tab in frmMain.GetAndShowReport raises no
+        ' SelectedIndexChanged; it gets one here.
+        Dim LHandle As IntPtr = AFrm.PortalTab.Handle
         AFrm.PortalTab.SelectedTab = Nothing
         AFrm.Refresh()
         GC.Collect()
