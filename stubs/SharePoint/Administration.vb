@@ -228,12 +228,6 @@ Namespace Microsoft.SharePoint.Administration
             MVs = vs
         End Sub
 
-        Default Public Overloads ReadOnly Property Item(ByVal url As String) As SPSite
-            Get
-                Return New SPSite(url)
-            End Get
-        End Property
-
         Public ReadOnly Property VirtualServer As SPVirtualServer
             Get
                 Return MVs

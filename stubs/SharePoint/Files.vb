@@ -137,12 +137,6 @@ Namespace Microsoft.SharePoint
         Friend Sub New(ByVal items As List(Of SPFolder))
             MyBase.New(items)
         End Sub
-
-        Default Public Overloads ReadOnly Property Item(ByVal urlOfFolder As String) As SPFolder
-            Get
-                Return Find(Function(f) String.Equals(f.Name, urlOfFolder, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(f.Url, TrimSlashes(urlOfFolder), StringComparison.OrdinalIgnoreCase))
-            End Get
-        End Property
     End Class
 
     Public Class SPFileCollection
@@ -157,14 +151,6 @@ Namespace Microsoft.SharePoint
                        End Function)
             MFolder = folder
         End Sub
-
-        Default Public Overloads ReadOnly Property Item(ByVal urlOfFile As String) As SPFile
-            Get
-                Dim f As SPFile = Locate(urlOfFile)
-                If Not f.Exists Then Throw New ArgumentException("Value does not fall within the expected range.")
-                Return f
-            End Get
-        End Property
 
         ' A plain name is taken in this folder, anything with a slash from the web.
         Private Function Locate(ByVal urlOfFile As String) As SPFile
@@ -348,13 +334,6 @@ Namespace Microsoft.SharePoint
             Get
                 Dim x As XElement = Need()
                 Return New SPFileVersionCollection(x.Elements("Version").Select(Function(v) New SPFileVersion(Me, v)).ToList())
-            End Get
-        End Property
-
-        Public ReadOnly Property Item As SPListItem
-            Get
-                If MFolder.ListElement Is Nothing Then Throw New SPException("The file is not in a list.")
-                Return New SPListItem(SPList.Create(MFolder.Web, MFolder.ListElement), Need())
             End Get
         End Property
 

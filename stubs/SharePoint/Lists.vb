@@ -423,12 +423,6 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property List As SPList
-            Get
-                Return MList
-            End Get
-        End Property
-
         ' One column per field of the list (by internal name) plus the item's values.
         Public Function GetDataTable() As DataTable
             If Count = 0 Then Return Nothing
@@ -802,12 +796,6 @@ Namespace Microsoft.SharePoint
         Friend Sub New(ByVal items As List(Of SPListTemplate))
             MyBase.New(items)
         End Sub
-
-        Default Public Overloads ReadOnly Property Item(ByVal strName As String) As SPListTemplate
-            Get
-                Return Find(Function(t) String.Equals(t.Name, strName, StringComparison.OrdinalIgnoreCase))
-            End Get
-        End Property
     End Class
 
     Public Class SPListTemplate

@@ -163,12 +163,6 @@ Namespace Microsoft.SharePoint
         Friend Sub New(ByVal items As List(Of SPUser))
             MyBase.New(items)
         End Sub
-
-        Default Public Overloads ReadOnly Property Item(ByVal loginName As String) As SPUser
-            Get
-                Return Find(Function(u) String.Equals(u.LoginName, loginName, StringComparison.OrdinalIgnoreCase), "User cannot be found.")
-            End Get
-        End Property
     End Class
 
     ' A site group of a web (<Role> in the farm file).
@@ -204,12 +198,6 @@ Namespace Microsoft.SharePoint
         Friend Sub New(ByVal items As List(Of SPRole))
             MyBase.New(items)
         End Sub
-
-        Default Public Overloads ReadOnly Property Item(ByVal name As String) As SPRole
-            Get
-                Return Find(Function(r) String.Equals(r.Name, name, StringComparison.OrdinalIgnoreCase), "Site group cannot be found.")
-            End Get
-        End Property
     End Class
 
     ' A cross-site group of the site collection (<Group> in the farm file).
@@ -397,13 +385,6 @@ Namespace Microsoft.SharePoint
         Public ReadOnly Property EventType As SPEventType
             Get
                 Return AttrEnum(Of SPEventType)(E, "EventType", "All")
-            End Get
-        End Property
-
-        Public ReadOnly Property List As SPList
-            Get
-                If Attr(E, "List") = "" Then Return Nothing
-                Return MWeb.Lists(Attr(E, "List"))
             End Get
         End Property
     End Class

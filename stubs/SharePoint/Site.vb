@@ -175,12 +175,6 @@ Namespace Microsoft.SharePoint
         Friend Sub New(ByVal items As List(Of SPWeb))
             MyBase.New(items)
         End Sub
-
-        Default Public Overloads ReadOnly Property Item(ByVal strName As String) As SPWeb
-            Get
-                Return Find(Function(w) String.Equals(w.Name, strName, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(w.ServerRelativeUrl.Trim("/"c), TrimSlashes(strName), StringComparison.OrdinalIgnoreCase))
-            End Get
-        End Property
     End Class
 
     Public Class SPWeb
