@@ -36,8 +36,9 @@ Namespace Global.WSSLog
 
             Parse = 1
             If Not File.Exists(AStr_File) Then Return -1
-            If New FileInfo(AStr_File).Length > MaxFileSize Then Return -2
-            If New FileInfo(AStr_File).Length = 0 Then Return -3
+            Dim LLng_Size As Long = New FileInfo(AStr_File).Length
+            If LLng_Size > MaxFileSize Then Return -2
+            If LLng_Size = 0 Then Return -3
             Try
                 LArr_Lines = File.ReadAllLines(AStr_File)
             Catch ex As Exception
