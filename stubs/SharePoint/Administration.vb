@@ -221,18 +221,9 @@ Namespace Microsoft.SharePoint.Administration
     Public Class SPSiteCollection
         Inherits FarmCollection(Of SPSite)
 
-        Private ReadOnly MVs As SPVirtualServer
-
         Friend Sub New(ByVal vs As SPVirtualServer)
             MyBase.New(Function() vs.E.Elements("Site").Select(Function(s) New SPSite(s)).ToList())
-            MVs = vs
         End Sub
-
-        Public ReadOnly Property VirtualServer As SPVirtualServer
-            Get
-                Return MVs
-            End Get
-        End Property
     End Class
 
     Public Class SPContentDatabaseCollection

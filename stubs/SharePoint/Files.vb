@@ -445,12 +445,6 @@ Namespace Microsoft.SharePoint
                 Return MFile.ParentFolder.Web.UserById(AttrInt(E, "CreatedBy"))
             End Get
         End Property
-
-        Public ReadOnly Property Url As String
-            Get
-                Return "_vti_history/" & ID.ToString(CultureInfo.InvariantCulture) & "/" & MFile.Url
-            End Get
-        End Property
     End Class
 
     Public Class SPWebPartCollection
@@ -481,12 +475,6 @@ Namespace Microsoft.SharePoint.WebPartPages
         Public ReadOnly Property Title As String
             Get
                 Return Attr(E, "Title")
-            End Get
-        End Property
-
-        Public ReadOnly Property Description As String
-            Get
-                Return Attr(E, "Description")
             End Get
         End Property
     End Class

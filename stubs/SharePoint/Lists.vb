@@ -197,12 +197,6 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property Author As SPUser
-            Get
-                Return MWeb.UserById(AttrInt(E, "Author", AttrInt(MWeb.SiteElement, "Owner")))
-            End Get
-        End Property
-
         Public ReadOnly Property LastItemModifiedDate As DateTime
             Get
                 Dim d As DateTime = Created
@@ -455,18 +449,6 @@ Namespace Microsoft.SharePoint
         Public ReadOnly Property ID As Integer
             Get
                 Return AttrInt(E, "ID")
-            End Get
-        End Property
-
-        Public ReadOnly Property Title As String
-            Get
-                Return CStr(ValueOf("Title"))
-            End Get
-        End Property
-
-        Public ReadOnly Property Name As String
-            Get
-                Return CStr(ValueOf("LinkFilename"))
             End Get
         End Property
 
@@ -776,12 +758,6 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property Hidden As Boolean
-            Get
-                Return AttrBool(E, "Hidden")
-            End Get
-        End Property
-
         ' Web-relative URL of the view page.
         Public ReadOnly Property Url As String
             Get
@@ -817,12 +793,6 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property Hidden As Boolean
-            Get
-                Return AttrBool(E, "Hidden")
-            End Get
-        End Property
-
         Public Overrides Function ToString() As String
             Return Name
         End Function
@@ -846,12 +816,6 @@ Namespace Microsoft.SharePoint
         Public ReadOnly Property Title As String
             Get
                 Return Attr(E, "Title")
-            End Get
-        End Property
-
-        Public ReadOnly Property ID As Integer
-            Get
-                Return AttrInt(E, "ID")
             End Get
         End Property
     End Class

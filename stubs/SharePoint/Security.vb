@@ -352,12 +352,6 @@ Namespace Microsoft.SharePoint
             Me.E = e
         End Sub
 
-        Public ReadOnly Property ID As Guid
-            Get
-                Return AttrGuid(E, "ID")
-            End Get
-        End Property
-
         Public ReadOnly Property Title As String
             Get
                 Return Attr(E, "Title")

@@ -62,12 +62,6 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        Public ReadOnly Property VirtualServer As SPVirtualServer
-            Get
-                Return New SPVirtualServer(VS)
-            End Get
-        End Property
-
         Public ReadOnly Property RootWeb As SPWeb
             Get
                 Return New SPWeb(Me, E.Element("Web"))
@@ -563,12 +557,6 @@ Namespace Microsoft.SharePoint
         Friend Sub New(ByVal e As XElement)
             Me.E = e
         End Sub
-
-        Public ReadOnly Property ID As Integer
-            Get
-                Return AttrInt(E, "ID")
-            End Get
-        End Property
 
         Public ReadOnly Property Description As String
             Get
