@@ -36,11 +36,7 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
 
         ' The highest index in the array; -1 when it is empty.
         Public Function UBound() As Short
-            Dim top As Short = -1
-            For Each k As Short In Items.Keys
-                If k > top Then top = k
-            Next
-            Return top
+            Return If(Items.Count = 0, -1S, Items.Keys.Last())
         End Function
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
@@ -104,102 +100,35 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
         End Function
 
         ''' <summary>
-        ''' Formats by the VB6 rules. Date format codes differ from .NET: letters are not case
-        ''' sensitive, h and hh give the 24-hour clock unless AM/PM is in the format, m or mm right
-        ''' after an hour or before seconds are minutes (n and nn always are), and y alone is the
-        ''' day of the year. Other values go to Microsoft.VisualBasic.Format.
+        ''' Formats a date by the VB6 rules for the codes the callers write ("hh:mm", "MM/dd/yyyy",
+        ''' "yyyyMMddHHmmss"): letters are not case sensitive, so h and hh give the 24-hour clock, and
+        ''' m or mm right after an hour or before seconds are minutes, else the month; d is the day,
+        ''' yyyy the year, s the seconds, / and : the culture's separators.
         ''' </summary>
         Public Function Format(ByVal Expression As Object, Optional ByVal Style As String = "") As String
-            If Expression Is Nothing OrElse TypeOf Expression Is DBNull Then Return ""
-            If TypeOf Expression Is Date AndAlso Style <> "" AndAlso Not IsNamedFormat(Style) Then
-                Return FormatDate(CDate(Expression), Style)
-            End If
-            Return Strings.Format(Expression, Style)
-        End Function
-
-        Private Function IsNamedFormat(ByVal s As String) As Boolean
-            Select Case LCase(s)
-                Case "general date", "long date", "medium date", "short date", "long time", "medium time", "short time", _
-                     "general number", "currency", "fixed", "standard", "percent", "scientific", "yes/no", "true/false", "on/off"
-                    Return True
-            End Select
-            Return False
-        End Function
-
-        Private Function FormatDate(ByVal d As Date, ByVal style As String) As String
-            Dim lower As String = LCase(style)
-            Dim twelveHour As Boolean = lower.Contains("am/pm") OrElse lower.Contains("a/p") OrElse lower.Contains("ampm")
-            Dim ci As Globalization.CultureInfo = Globalization.CultureInfo.CurrentCulture
+            Dim d As Date = CDate(Expression)
+            Dim dtf As Globalization.DateTimeFormatInfo = Globalization.CultureInfo.CurrentCulture.DateTimeFormat
             Dim sb As New Text.StringBuilder
             Dim i As Integer = 0
             Dim lastWasHour As Boolean = False
-            While i < style.Length
-                Dim ch As Char = style(i)
-                Dim lc As Char = Char.ToLowerInvariant(ch)
+            While i < Style.Length
+                Dim lc As Char = Char.ToLowerInvariant(Style(i))
                 Dim run As Integer = 1
-                While i + run < style.Length AndAlso Char.ToLowerInvariant(style(i + run)) = lc AndAlso "dmyhns".IndexOf(lc) >= 0
+                While i + run < Style.Length AndAlso Char.ToLowerInvariant(Style(i + run)) = lc AndAlso "dmyhs".IndexOf(lc) >= 0
                     run += 1
                 End While
                 Select Case lc
-                    Case "d"c
-                        sb.Append(NumberOrName(run, d.Day, ci.DateTimeFormat.GetAbbreviatedDayName(d.DayOfWeek), ci.DateTimeFormat.GetDayName(d.DayOfWeek)))
-                        lastWasHour = False
-                    Case "m"c
-                        Dim isMinute As Boolean = run <= 2 AndAlso (lastWasHour OrElse NextIsSecond(style, i + run))
-                        If isMinute Then
-                            sb.Append(Digits(run, d.Minute))
-                        Else
-                            sb.Append(NumberOrName(run, d.Month, ci.DateTimeFormat.GetAbbreviatedMonthName(d.Month), ci.DateTimeFormat.GetMonthName(d.Month)))
-                        End If
-                        lastWasHour = False
-                    Case "n"c
-                        sb.Append(Digits(run, d.Minute))
-                        lastWasHour = False
-                    Case "y"c
-                        Select Case run
-                            Case 1 : sb.Append(d.DayOfYear)
-                            Case 2 : sb.Append((d.Year Mod 100).ToString("00"))
-                            Case Else : sb.Append(d.Year.ToString("0000"))
-                        End Select
-                        lastWasHour = False
-                    Case "h"c
-                        Dim h As Integer = d.Hour
-                        If twelveHour Then
-                            h = h Mod 12
-                            If h = 0 Then h = 12
-                        End If
-                        sb.Append(Digits(run, h))
-                        lastWasHour = True
-                    Case "s"c
-                        sb.Append(Digits(run, d.Second))
-                        lastWasHour = False
-                    Case "a"c
-                        If String.Compare(style, i, "am/pm", 0, 5, True) = 0 Then
-                            Dim t As String = If(d.Hour < 12, "AM", "PM")
-                            sb.Append(If(style(i) = "a"c, t.ToLowerInvariant(), t))
-                            run = 5
-                        ElseIf String.Compare(style, i, "a/p", 0, 3, True) = 0 Then
-                            Dim t As String = If(d.Hour < 12, "A", "P")
-                            sb.Append(If(style(i) = "a"c, t.ToLowerInvariant(), t))
-                            run = 3
-                        Else
-                            sb.Append(ch)
-                        End If
-                    Case "/"c
-                        sb.Append(ci.DateTimeFormat.DateSeparator)
-                    Case ":"c
-                        sb.Append(ci.DateTimeFormat.TimeSeparator)
-                    Case "\"c
-                        If i + 1 < style.Length Then sb.Append(style(i + 1))
-                        run = 2
-                    Case """"c
-                        Dim close As Integer = style.IndexOf(""""c, i + 1)
-                        If close < 0 Then close = style.Length
-                        sb.Append(style, i + 1, close - i - 1)
-                        run = close - i + 1
-                    Case Else
-                        sb.Append(ch)
+                    Case "d"c : sb.Append(Digits(run, d.Day))
+                    Case "m"c : sb.Append(Digits(run, If(lastWasHour OrElse NextIsSecond(Style, i + run), d.Minute, d.Month)))
+                    Case "y"c : sb.Append(d.Year.ToString("0000"))
+                    Case "h"c : sb.Append(Digits(run, d.Hour))
+                    Case "s"c : sb.Append(Digits(run, d.Second))
+                    Case "/"c : sb.Append(dtf.DateSeparator)
+                    Case ":"c : sb.Append(dtf.TimeSeparator)
+                    Case Else : sb.Append(Style(i))
                 End Select
+                If "dmys".IndexOf(lc) >= 0 Then lastWasHour = False
+                If lc = "h"c Then lastWasHour = True
                 i += run
             End While
             Return sb.ToString()
@@ -210,18 +139,9 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
             Return If(run = 1, v.ToString(), v.ToString("00"))
         End Function
 
-        ' d/dd/ddd/dddd and m/mm/mmm/mmmm: the number, then the abbreviated and the full name.
-        Private Function NumberOrName(ByVal run As Integer, ByVal v As Integer, ByVal abbreviated As String, ByVal full As String) As String
-            Select Case run
-                Case 1, 2 : Return Digits(run, v)
-                Case 3 : Return abbreviated
-                Case Else : Return full
-            End Select
-        End Function
-
         ' Whether the next date code after position p (skipping separators) is seconds.
         Private Function NextIsSecond(ByVal style As String, ByVal p As Integer) As Boolean
-            While p < style.Length AndAlso "dmyhnsa""\".IndexOf(Char.ToLowerInvariant(style(p))) < 0
+            While p < style.Length AndAlso "dmyhs".IndexOf(Char.ToLowerInvariant(style(p))) < 0
                 p += 1
             End While
             Return p < style.Length AndAlso Char.ToLowerInvariant(style(p)) = "s"c
