@@ -23,18 +23,13 @@ Namespace ADOX
             Return MCn
         End Function
 
-        ''' <summary>A Connection, or a connection string to open one.</summary>
+        ''' <summary>The open Connection the callers set (or the one Create opened).</summary>
         Public Property ActiveConnection As Object
             Get
                 Return MCn
             End Get
             Set(ByVal value As Object)
-                If TypeOf value Is String Then
-                    MCn = New Connection()
-                    MCn.Open(CStr(value))
-                Else
-                    MCn = DirectCast(value, Connection)
-                End If
+                MCn = DirectCast(value, Connection)
             End Set
         End Property
 
@@ -56,28 +51,11 @@ Namespace ADOX
 
     End Class
 
-    ''' <summary>The tables of a Catalog: Count, Item(name or index) and For Each.</summary>
+    ''' <summary>The tables of a Catalog, for For Each.</summary>
     Public Class Tables
         Implements IEnumerable
 
         Friend ReadOnly List As New List(Of Table)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Table
-            Get
-                If TypeOf Index Is String Then
-                    Dim LTable As Table = List.FirstOrDefault(Function(t) String.Equals(t.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
-                    If LTable Is Nothing Then Throw New IndexOutOfRangeException("Item cannot be found in the collection corresponding to the requested name or ordinal: " & CStr(Index))
-                    Return LTable
-                End If
-                Return List(CInt(Index))
-            End Get
-        End Property
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return List.GetEnumerator()
