@@ -257,6 +257,7 @@ Public Class ReportTests
                 Select Case t
                     Case "Virtual Server Summary"
                         Assert.Equal(LNames.OrderBy(Function(n) n, StringComparer.Ordinal).ToArray(), Column(LRows, "Virtual Server"))
+                        Assert.Equal("8081", LRows.Single(Function(r) r("Virtual Server") = "Portal")("Port Number"))
                     Case "Site Collection Summary"
                         Assert.Contains("http://localhost/sites/projects", Column(LRows, "Site URL"))
                         Assert.Contains("http://localhost:8081/personal/jsmith", Column(LRows, "Site URL"))
@@ -369,6 +370,10 @@ Public Class ReportTests
                     Assert.Equal(farm.Descendants("Application").Select(Function(a) a.Attribute("Name").Value).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray(), Column(LRows, "Application Name"))
                 Else
                     Assert.Equal(farm.Descendants("SingleSignOn").First().Attribute("Server").Value, LRows.First(Function(r) r("Properties") = "Server")("Values"))
+                    Dim LValue As Func(Of String, String) = Function(p) LRows.Single(Function(r) r("Properties") = p)("Values")
+                    Assert.Equal(Portal.SingleSignon.Configuration.TicketTimeoutMin.ToString, LValue("Ticket Time out (in min)"))
+                    Assert.Equal(Portal.SingleSignon.Configuration.SQLServer, LValue("SQL Server"))
+                    Assert.Equal(Portal.SingleSignon.Configuration.AdminGroup, LValue("Single Sign-On - Account Name"))
                 End If
             Next
             For Each t As String In Split(ARKSPSupport.clsInfo.GetTabs(False, MGlobal, "PORTAL", ""), ";")
@@ -377,6 +382,7 @@ Public Class ReportTests
                 Select Case t
                     Case "Portal Audience"
                         Assert.Equal(farm.Descendants("Audience").Select(Function(a) a.Attribute("Name").Value).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray(), Column(LRows, "Audience Name"))
+                        Assert.All(LRows, Sub(r) Assert.Equal("Portal", r("Portal Name")))
                     Case "Personal Sites"
                         Assert.Equal({"http://localhost:8081/personal/jsmith"}, Column(LRows, "Personal Site URL"))
                 End Select

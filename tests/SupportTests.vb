@@ -49,54 +49,7 @@ Public Class SupportTests
         Return ARows.Select(Function(r) r(AName)).ToArray()
     End Function
 
-#Region "One tab per gatherer"
-
-    <Fact>
-    Public Sub VirtualServerSummaryHasEveryVirtualServerOfTheFarm()
-        Dim rows = Collect("VIRTUALSERVER", "Virtual Server Summary", 1, "http://localhost/")
-        Dim admin As New Administration.SPGlobalAdmin()
-        Dim names As New List(Of String)
-        For Each vs As Administration.SPVirtualServer In admin.VirtualServers
-            names.Add(vs.Description)
-        Next
-        Assert.Equal(names.OrderBy(Function(s) s).ToArray(), Column(rows, "Virtual Server").OrderBy(Function(s) s).ToArray())
-        Assert.Equal("8081", rows.Single(Function(r) r("Virtual Server") = "Portal")("Port Number"))
-    End Sub
-
-    <Fact>
-    Public Sub SingleSignOnServerSettingsInPortalMode()
-        clsInfo.GB_IsWss = False
-        Dim rows = Collect("SSO", "Single Sign-on Server Settings")
-        Dim value As Func(Of String, String) = Function(p) rows.Single(Function(r) r("Properties") = p)("Values")
-        Assert.Equal(Microsoft.SharePoint.Portal.SingleSignon.Configuration.TicketTimeoutMin.ToString, value("Ticket Time out (in min)"))
-        Assert.Equal(Microsoft.SharePoint.Portal.SingleSignon.Configuration.SQLServer, value("SQL Server"))
-        Assert.Equal(Microsoft.SharePoint.Portal.SingleSignon.Configuration.AdminGroup, value("Single Sign-On - Account Name"))
-    End Sub
-
-    <Fact>
-    Public Sub PortalAudiencesOfThePortalSite()
-        clsInfo.GB_IsWss = False
-        Dim rows = Collect("PORTAL", "Portal Audience")
-        Dim site As Microsoft.SharePoint.Portal.Topology.PortalSite = Nothing
-        For Each site In New Microsoft.SharePoint.Portal.Topology.TopologyManager().PortalSites
-            Exit For
-        Next
-        Dim names As New List(Of String)
-        For Each a As Microsoft.SharePoint.Portal.Audience.Audience In New Microsoft.SharePoint.Portal.Audience.AudienceManager(Microsoft.SharePoint.Portal.PortalApplication.GetContext(site.ID)).Audiences
-            names.Add(a.AudienceName)
-        Next
-        Assert.Equal(names.OrderBy(Function(s) s).ToArray(), Column(rows, "Audience Name").OrderBy(Function(s) s).ToArray())
-        Assert.All(rows, Sub(r) Assert.Equal("Portal", r("Portal Name")))
-    End Sub
-
-    <Fact>
-    Public Sub SiteSummaryOfTheConnectedSite()
-        Dim web As SPWeb = New SPSite("http://localhost").OpenWeb()
-        Dim row = Collect("SITE", "Site Summary", 3, "http://localhost").Single()
-        Assert.Equal(web.Title, row("Web Title"))
-        Assert.Equal(WebsBelow(web).ToString, row("Sub Webs"))
-        Assert.Equal(web.Author.LoginName, row("Author"))
-    End Sub
+#Region "A list's columns"
 
     <Fact>
     Public Sub ListColumnsOfTheConnectedListWithChoices()
@@ -128,6 +81,9 @@ Public Class SupportTests
         Dim withSubs = Collect("SITE", "Site Summary", 2, "http://localhost")
         Dim vs = Collect("SITE", "Site Summary", 1, "http://localhost")
         Assert.Single(connected)
+        Assert.Equal(web.Title, connected(0)("Web Title"))
+        Assert.Equal(WebsBelow(web).ToString, connected(0)("Sub Webs"))
+        Assert.Equal(web.Author.LoginName, connected(0)("Author"))
         Assert.Equal(1 + WebsBelow(web), withSubs.Count)
         ' The virtual server covers every site collection on it, e.g. sites/projects.
         Assert.True(vs.Count > withSubs.Count)
