@@ -20,13 +20,11 @@ Namespace Microsoft.SharePoint.Stub
             Return MRead()
         End Function
 
-        ' The first item that matches; a missing one fails as the object model does: with the
-        ' SPException message given, else "Value does not fall within the expected range.".
-        Protected Function Find(ByVal match As Func(Of T, Boolean), Optional ByVal missing As String = Nothing) As T
+        ' The first item that matches; a missing one fails as the object model does.
+        Protected Function Find(ByVal match As Func(Of T, Boolean)) As T
             For Each x As T In Items()
                 If match(x) Then Return x
             Next
-            If missing IsNot Nothing Then Throw New SPException(missing)
             Throw New ArgumentException("Value does not fall within the expected range.")
         End Function
 

@@ -92,12 +92,6 @@ Namespace Microsoft.SharePoint
                 Return Find(Function(l) String.Equals(l.Title, strListName, StringComparison.OrdinalIgnoreCase))
             End Get
         End Property
-
-        Default Public Overloads ReadOnly Property Item(ByVal uniqueID As Guid) As SPList
-            Get
-                Return Find(Function(l) l.ID = uniqueID, "List does not exist.")
-            End Get
-        End Property
     End Class
 
     Public Class SPList
@@ -134,12 +128,6 @@ Namespace Microsoft.SharePoint
                     Return SPBaseType.GenericList
             End Select
         End Function
-
-        Public ReadOnly Property ID As Guid
-            Get
-                Return AttrGuid(E, "ID")
-            End Get
-        End Property
 
         Public ReadOnly Property Title As String
             Get
