@@ -283,11 +283,14 @@ Public Class TaskTests
         Next
         Dim name As String = "TaskTests Uninstall " & Path.GetFileName(LDir)
         Dim g As JalreNo.clsGlobal = UseGlobalDb(LDir)
+        ' A task of two reports: two rows of one name, which uninstall walks as one task.
         Dim rs As Object = g.OpenQuery("Select * from tblSchedule", g.OpenConnection(LDir & "\ARKSP_Global.mdb"))
-        rs.AddNew()
-        rs("TaskName").Value = name
-        rs("ReportName").Value = "Site Summary (Site)"
-        rs.Update()
+        For Each report As String In {"Site Summary (Site)", "List Summary (List)"}
+            rs.AddNew()
+            rs("TaskName").Value = name
+            rs("ReportName").Value = report
+            rs.Update()
+        Next
         rs.Close()
         File.WriteAllText(Path.Combine(LDir, "ARKSP_Data.mdb"), "")
         ' The task's job, made by the wizard, goes with the copy's job store.
