@@ -116,11 +116,14 @@ Public Class TaskTests
                                                  days(i).Checked = (d = "Wed" OrElse d = "Fri")
                                              Next
                                          End Sub)
+            Dim js As Object = CreateObject("VSSSCHEDULEMGR.JobScheduler")
+            Assert.Equal(1, CInt(js.Job(name).Schedule(1).ScheduleType))
 
             Using frm As ARKSP.frmTask = LoadSchedule(name)
                 Assert.Equal("Weekly", Ctl(frm, "cboScheduleTask").Text)
-                Assert.True(GroupShown(frm, 1))
-                Assert.False(GroupShown(frm, 0))
+                For i As Integer = 0 To 4
+                    Assert.Equal(i = 1, GroupShown(frm, i))
+                Next
                 Assert.Equal(2D, Ctl(frm, "UDWeek").Value)
                 Dim ticked As New List(Of String)
                 Dim days As Object = Ctl(frm, "chkday")
@@ -139,10 +142,10 @@ Public Class TaskTests
     End Sub
 
     ' Wizard type, the scheduler's type it is saved as, and the wizard type it loads back as; the
-    ' two monthly kinds share "Monthly", told apart by the Day/The option.
+    ' two monthly kinds share "Monthly", told apart by the Day/The option. Weekly (1) is the test
+    ' above.
     <Theory>
     <InlineData("Daily", 0, "Daily", 0)>
-    <InlineData("Weekly", 1, "Weekly", 1)>
     <InlineData("Monthly", 2, "Monthly", 2)>
     <InlineData("Monthly", 3, "Monthly", 2)>
     <InlineData("Once", 4, "Once", 3)>
