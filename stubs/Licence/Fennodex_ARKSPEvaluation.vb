@@ -86,7 +86,7 @@ Namespace FennodexARKSPLic
 
         Public ReadOnly Property LicenseDescription As String
             Get
-                Dim LStrDesc As String = ProductName() & " is an unregistered " & TotalPeriod & "-day evaluation."
+                Dim LStrDesc As String = (ProductLongName & " " & ProductVersion).Trim & " is an unregistered " & TotalPeriod & "-day evaluation."
                 If MBlnRegisterRefused Then LStrDesc = "Registration was refused: no licence is available for this copy. " & LStrDesc
                 Return LStrDesc
             End Get
@@ -97,14 +97,6 @@ Namespace FennodexARKSPLic
                 Return ""
             End Get
         End Property
-
-        Private Function ProductName() As String
-            Dim LStrName As String = ProductLongName
-            If LStrName = "" Then LStrName = ProductShortName
-            If LStrName = "" Then LStrName = MStrProduct
-            Dim LStrVersion As String = IIf(ProductVersion <> "", ProductVersion, MStrVersion)
-            Return (LStrName & " " & LStrVersion).Trim
-        End Function
 
         Private Function EvalFilePath() As String
             Dim LStrProduct As String = IIf(MStrProduct <> "", MStrProduct, ProductShortName)
