@@ -5,8 +5,14 @@ cd "$(dirname "$0")"
 dotnet build ARKSP.slnx -nologo -v q -clp:ErrorsOnly || exit 1
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 cd out
-MONO_IOMAP=all timeout 1800 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" Tests.dll -noshadow -parallel none -xml ../TestResults.xml | tee ../TestResults.txt
-rc=${PIPESTATUS[0]}
+# Mono's graphics library now and then crashes or hangs a run before it ends: such a run leaves no
+# results file and is run once more.
+for try in 1 2; do
+  rm -f ../TestResults.xml
+  MONO_IOMAP=all timeout 900 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" Tests.dll -noshadow -parallel none -xml ../TestResults.xml | tee ../TestResults.txt
+  rc=${PIPESTATUS[0]}
+  [ -f ../TestResults.xml ] && break
+done
 python3 - <<'PY'
 import xml.etree.ElementTree as E
 a = E.parse('../TestResults.xml').getroot().find('assembly')
