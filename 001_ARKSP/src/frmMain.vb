@@ -558,6 +558,11 @@ ErrHandler:
         If GetReportForm.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
             Exit Sub
         End If
+        'close the active child window, so the new report does not open alongside the old one
+        ' (Mono ignores its Close while the wizard is shown modally)
+        If Me.MdiChildren.Length > 0 Then
+            Me.ActiveMdiChild.Close()
+        End If
         Me.Refresh()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         Select Case GObjInputInfo.SrcReportName

@@ -714,14 +714,6 @@ L0:
 
             End Select
 
-            'close the active child window
-            If MDIform.MdiChildren.Length > 0 Then
-                ' The active MDI child is closed before the dialog returns OK, so the new report
-                ' does not open alongside the old one.
-                MDIform.ActiveMdiChild.Close()
-            End If
-
-
             ' Setting DialogResult closes this form when it was shown with ShowDialog.
             Me.DialogResult = Windows.Forms.DialogResult.OK
 
