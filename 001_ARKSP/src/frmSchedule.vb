@@ -542,6 +542,7 @@ Err_Renamed:
                 MessageBox.Show("Task " & GObjGlobal.Quotes(LNewTaskName) & " created successfully.", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         End If
+        LFrmCopyTaskName.Dispose()
         LFrmCopyTaskName = Nothing
     End Sub
     Private Sub DeleteExistingTask()
