@@ -19,8 +19,8 @@ Partial Public Class frmTask
 1:      txtRunas.Text = IIf(Trim(MStrUserName) = "", Environ("USERDOMAIN") & "\" & Environ("USERNAME"), MStrUserName)
 2:      dtpStartTime.Value = DateAdd(DateInterval.Second, 300, Date.Now)
         ' Start time defaults to five minutes from now, shown without seconds; for example 14:58
-        ' gives 15:03.
-        dtpStartTime.Text = VB6.Format(dtpStartTime.Value, "hh:mm")
+        ' gives 15:03. Set through Value: Mono's picker rejects any text.
+        dtpStartTime.Value = Date.Parse(VB6.Format(dtpStartTime.Value, "hh:mm"))
 3:      cboScheduleTask.SelectedIndex = 0
 4:      UdDay.Value = 1
 5:      UDWeek.Value = 1
