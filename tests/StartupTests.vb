@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 
 ''' <summary>
 ''' Issue 9: what ARKSP's start rests on, through its own code: the licence check (CheckEval), the
@@ -40,6 +41,26 @@ Public Class StartupTests
         Finally
             Environment.CurrentDirectory = LCwd
         End Try
+    End Sub
+
+    ' The start's CheckAppInstances, here in the test runner's process: alone it lets the program
+    ' start; with a second process running the same program file (the runner, waiting for a key) it
+    ' refuses with its message, under Mono too, where that process is named after the runtime.
+    <Fact>
+    Public Sub ASecondCopyOfTheProgramIsRefused()
+        SetGlobal("GObjGlobal", New JalreNo.clsGlobal(NewTempDir("StartupTests") & "\Log\ARKSPErrorLog.txt", "Tests", True))
+        Dim LCheck As MethodInfo = ARKSPAssembly.GetType("ARKSP.modFunctions").GetMethod("CheckAppInstances", BindingFlags.NonPublic Or BindingFlags.Static)
+        Assert.True(LCheck.Invoke(Nothing, Nothing))
+        Dim LStart As New ProcessStartInfo("mono", """" & Application.ExecutablePath & """ Tests.dll -method None -wait")
+        LStart.UseShellExecute = False
+        LStart.RedirectStandardInput = True
+        LStart.RedirectStandardOutput = True
+        Using p As Process = Process.Start(LStart)
+            Dim LTexts As List(Of String) = DismissBoxes(Sub() Assert.False(LCheck.Invoke(Nothing, Nothing)))
+            p.StandardInput.Close()
+            p.WaitForExit()
+            Assert.Equal({"More than one instance of ARKSP cannot be executed at the same time."}, LTexts)
+        End Using
     End Sub
 
     <Fact>

@@ -43,4 +43,26 @@ Friend Module TestApp
         Return g
     End Function
 
+    ' Runs AAction and closes every dialog it shows, returning their texts (a message box's own).
+    ' Each dialog is closed after the timer's tick returns, so one that asks on closing is answered
+    ' by a later tick.
+    Friend Function DismissBoxes(ByVal AAction As Action) As List(Of String)
+        Dim texts As New List(Of String)
+        Dim closing As New HashSet(Of Form)
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                                       If f.Modal AndAlso closing.Add(f) Then
+                                           Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                           texts.Add(If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
+                                           f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+        AAction()
+        timer.Stop()
+        Return texts
+    End Function
+
 End Module

@@ -130,7 +130,7 @@ ErrHnd:
 1:
         ' The array includes this process, so UBound is 0 when it runs alone and 1 when a second
         ' copy exists.
-        lngProcessCount = UBound(Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName))
+        lngProcessCount = UBound(Array.FindAll(Process.GetProcesses(), AddressOf IsAppInstance))
         Cursor.Current = Cursors.Default
         If lngProcessCount > 0 Then
             GObjGlobal.Log_Error("ARKSP is already running.")
@@ -149,6 +149,15 @@ ErrHnd:
             Return False
         End If
         Resume Next
+    End Function
+
+    ' A copy of this program: a process of its name or, under Mono, where every other copy is named
+    ' after the runtime, a process of the runtime whose command line runs the program file.
+    Private Function IsAppInstance(ByVal AObjProcess As Process) As Boolean
+        Dim LStrCmdLine As String = "/proc/" & AObjProcess.Id & "/cmdline"
+        If AObjProcess.ProcessName = Process.GetCurrentProcess.ProcessName Then Return True
+        If AObjProcess.ProcessName <> Path.GetFileNameWithoutExtension(Process.GetCurrentProcess.MainModule.FileName) Then Return False
+        Return File.Exists(LStrCmdLine) AndAlso File.ReadAllText(LStrCmdLine).Split(Chr(0)).Any(Function(AStrArg) Path.GetFileName(AStrArg) = Path.GetFileName(Application.ExecutablePath))
     End Function
 
     Public Function CheckEval(Optional ByVal ABlnRegister As Boolean = False) As Boolean
