@@ -106,10 +106,13 @@ Public Class ExportTests
 
     <Fact>
     Public Sub StoredFilterRequeriesOnlyTheChosenColumnsAndRows()
-        NewDataDB()
+        ' With the root web, whose URL begins every other web's.
+        Dim cn As Object = MGlobal.OpenConnection(NewDataDB())
+        cn.Execute("Insert Into tblSite_Summary Values ('http://localhost', 'Root', 'CONTOSO\u0', 3)")
+        cn.Close()
         Dim filterDb As String = MDir & "\ARKSP_Global.mdb"
         Assert.True(MGlobal.CreateMDB(filterDb))
-        Dim cn As Object = MGlobal.OpenConnection(filterDb)
+        cn = MGlobal.OpenConnection(filterDb)
         cn.Execute("Create table tblFilter       ([ReportName] Text(255), [Path] Memo, [FieldColumns] Memo, [FieldRows] Memo, [GroupBy] Text(255))")
         cn.Close()
         SetGlobal("GStrFilterDBName", filterDb)
@@ -129,7 +132,7 @@ Public Class ExportTests
         Dim cols As TreeView = DirectCast(dlg.Controls.Find("TvFields", True).Single(), TreeView)
         Dim rows As TreeView = DirectCast(dlg.Controls.Find("TvRows", True).Single(), TreeView)
         Assert.Equal({"Web URL", "Web Title", "Author", "Sub Webs"}, cols.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray())
-        Assert.Equal(12, rows.Nodes.Count)
+        Assert.Equal(13, rows.Nodes.Count)
         ' Untick Author and Sub Webs (image 1), and every web but w03 and w07.
         cols.Nodes(2).ImageIndex = 1
         cols.Nodes(3).ImageIndex = 1
@@ -137,6 +140,9 @@ Public Class ExportTests
             If n.Text <> "http://localhost/w03" And n.Text <> "http://localhost/w07" Then n.ImageIndex = 1
         Next
         GetType(ARKSP.frmCustomize).GetMethod("StoreDetails", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dlg, Nothing)
+        ' Reopened, exactly the saved rows are ticked.
+        GetType(ARKSP.frmCustomize).GetMethod("LoadInfo", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dlg, Nothing)
+        Assert.Equal({"http://localhost/w03", "http://localhost/w07"}, rows.Nodes.Cast(Of TreeNode).Where(Function(n) n.ImageIndex = 2).Select(Function(n) n.Text).ToArray())
 
         CallModule("modFunctions", "BuildQuery")
         Assert.True(frm.blnFiltered)

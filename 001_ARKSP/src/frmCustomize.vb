@@ -279,12 +279,13 @@ Public Class frmCustomize
 20:         While Not RsTemp.Eof
                 objNode = TvRows.Nodes.Add(CStr(RsTemp.Fields(0).Value))
                 If blngroupby Then
-                    ' Type 7 is an ADO date. Dates are compared in the quoted yyyyMMddHHmmss form
-                    ' that StoreDetails writes, so 5 Mar 2004 14:07:09 becomes "20040305140709".
+                    ' Type 7 is an ADO date. Values are compared quoted, as StoreDetails writes them,
+                    ' so one cannot match inside another; dates in the yyyyMMddHHmmss form, so
+                    ' 5 Mar 2004 14:07:09 becomes "20040305140709".
                     If RsTemp.Fields(0).Type = 7 Then
                         LStrValue = GObjGlobal.Quotes(Format(CDate(RsTemp.Fields(0).Value.ToString()), "yyyyMMddHHmmss"))
                     Else
-                        LStrValue = RsTemp.Fields(0).Value.ToString
+                        LStrValue = GObjGlobal.Quotes(RsTemp.Fields(0).Value.ToString)
                     End If
                     objNode.ImageIndex = IIf(LStrFieldRows = "" Or InStr(LStrFieldRows, LStrValue) > 0, 2, 1)
                     objNode.SelectedImageIndex = objNode.ImageIndex
