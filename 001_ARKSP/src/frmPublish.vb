@@ -288,6 +288,9 @@ ErrExport:
 6:      Dim web As SPWeb = New SPSite(siteURL).OpenWeb()
         Dim Folder As SPFolder
 7:      Folder = web.GetFolder(siteURL)
+        ' File URLs are web-relative. A web's own root folder has an empty Url, so its files
+        ' take no leading "/".
+        Dim LStrFolderUrl As String = IIf(Folder.Url = "", "", Folder.Url + "/")
 8:      If Not Folder.Exists Then
             ' The caption shows the URL that was tried. blnCloseForm False keeps the dialog open
             ' for correction.
@@ -296,8 +299,8 @@ ErrExport:
             Exit Sub
         End If
 9:      If optDontOverwrite.Checked = True Then
-10:         If Not web.GetFile(Folder.Url + "/" + txtExportFileName.Text & "." & format).Exists Then
-11:             web.Files.Add(Folder.Url + "/" + Mid(srcFile, InStrRev(srcFile, "\") + 1), myData, True)
+10:         If Not web.GetFile(LStrFolderUrl + txtExportFileName.Text & "." & format).Exists Then
+11:             web.Files.Add(LStrFolderUrl + Mid(srcFile, InStrRev(srcFile, "\") + 1), myData, True)
                 MessageBox.Show("Published successfully", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 blnCloseForm = True
             Else
@@ -305,23 +308,23 @@ ErrExport:
                 blnCloseForm = False
             End If
 20:     ElseIf optOverwrite.Checked = True Then
-21:         If web.GetFile(Folder.Url + "/" + txtExportFileName.Text & "." & format).Exists Then
+21:         If web.GetFile(LStrFolderUrl + txtExportFileName.Text & "." & format).Exists Then
                 ' The existing file is deleted by its name relative to the folder before the new
                 ' one is added.
                 web.GetFolder(Folder.Url).Files.Delete(txtExportFileName.Text & "." & format)
-12:             web.Files.Add(Folder.Url + "/" + Mid(srcFile, InStrRev(srcFile, "\") + 1), myData, True)
+12:             web.Files.Add(LStrFolderUrl + Mid(srcFile, InStrRev(srcFile, "\") + 1), myData, True)
                 MessageBox.Show("Published successfully", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 blnCloseForm = True
             Else
-                web.Files.Add(Folder.Url + "/" + Mid(srcFile, InStrRev(srcFile, "\") + 1), myData, True)
+                web.Files.Add(LStrFolderUrl + Mid(srcFile, InStrRev(srcFile, "\") + 1), myData, True)
                 MessageBox.Show("Published successfully", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 blnCloseForm = True
             End If
         ElseIf optCreateNewVersion.Checked = True Then
-            If web.GetFile(Folder.Url + "/" + txtExportFileName.Text & "." & format).Exists Then
+            If web.GetFile(LStrFolderUrl + txtExportFileName.Text & "." & format).Exists Then
                 ' A new version is added only when nobody has the file checked out.
-                If web.GetFile(Folder.Url + "/" + txtExportFileName.Text & "." & format).CheckOutStatus = SPFile.SPCheckOutStatus.None Then
-18:                 web.Files.Add(Folder.Url + "/" + Mid(srcFile, InStrRev(srcFile, "\") + 1), myData, True)
+                If web.GetFile(LStrFolderUrl + txtExportFileName.Text & "." & format).CheckOutStatus = SPFile.SPCheckOutStatus.None Then
+18:                 web.Files.Add(LStrFolderUrl + Mid(srcFile, InStrRev(srcFile, "\") + 1), myData, True)
 19:                 MessageBox.Show("Published successfully", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     blnCloseForm = True
                 Else
@@ -329,7 +332,7 @@ ErrExport:
                     blnCloseForm = False
                 End If
             Else
-                web.Files.Add(Folder.Url + "/" + Mid(srcFile, InStrRev(srcFile, "\") + 1), myData, True)
+                web.Files.Add(LStrFolderUrl + Mid(srcFile, InStrRev(srcFile, "\") + 1), myData, True)
                 MessageBox.Show("Published successfully", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 blnCloseForm = True
             End If
