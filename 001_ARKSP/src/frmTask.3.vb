@@ -361,9 +361,8 @@ ErrHandler:
         Dim i As Short
         lblSelected.Text = ""
 5:
-        ' The start date is overwritten with today's date on every call, so ", starting" always
-        ' shows the current day.
-        GTaskInfo.GStrStartDate = Date.Today
+        ' Today fills the start date only where none is set (frmAdvanced sets one).
+        If GTaskInfo.GStrStartDate = "" Then GTaskInfo.GStrStartDate = Date.Today
 6:
         ' Only the first four schedule entries get the "Every ..." or "At ..." time prefix. The
         ' other entries build their own text below.
