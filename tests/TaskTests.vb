@@ -275,6 +275,56 @@ Public Class TaskTests
     End Sub
 
     ''' <summary>
+    ''' Clean-up History with "Retain task history for last 30 days" only: the run of 40 days ago
+    ''' leaves tblTaskHistory and tblReportDetails and its folder goes; the run of 2 days ago stays.
+    ''' </summary>
+    <Fact>
+    Public Sub CleanupByDateRemovesOnlyTheOlderRuns()
+        Dim LDir As String = NewTempDir("TaskTests")
+        Dim g As JalreNo.clsGlobal = UseGlobalDb(LDir)
+        Dim cn As Object = g.OpenConnection(LDir & "\ARKSP_Global.mdb")
+        Dim rs As Object = g.OpenQuery("Select * from tblSchedule", cn)
+        rs.AddNew()
+        rs("TaskName").Value = "Nightly"
+        rs.Update()
+        rs.Close()
+        ' A run of each age, as QuadaRa writes it: its history row, its report row and its folder.
+        For Each LDays As Integer In {2, 40}
+            Directory.CreateDirectory(Path.Combine(LDir, LDays.ToString()))
+            For Each LTable As String() In {New String() {"tblTaskHistory", "TaskRunTime", "TaskFolder"}, New String() {"tblReportDetails", "StartTime", "ReportName"}}
+                rs = g.OpenQuery("Select * from " & LTable(0), cn)
+                rs.AddNew()
+                rs("TaskName").Value = "Nightly"
+                rs(LTable(1)).Value = Date.Today.AddDays(-LDays).AddHours(7)
+                rs(LTable(2)).Value = Path.Combine(LDir, LDays.ToString())
+                rs.Update()
+                rs.Close()
+            Next
+        Next
+        cn.Close()
+
+        Using frm As New ARKSP.frmCleanupTaskHistory
+            frm.Show()
+            Ctl(frm, "chkRuns").Checked = False
+            Ctl(frm, "txtDays").Text = "30"
+            Ctl(frm, "cmdCleanup").PerformClick()
+            ' The clean-up runs on its own thread and enables Close again when it ends.
+            Dim LEnd As Date = Now.AddSeconds(60)
+            Do
+                Application.DoEvents()
+            Loop Until Ctl(frm, "cmdClose").Enabled Or Now > LEnd
+        End Using
+
+        cn = g.OpenConnection(LDir & "\ARKSP_Global.mdb")
+        For Each LTable As String() In {New String() {"tblTaskHistory", "TaskFolder"}, New String() {"tblReportDetails", "ReportName"}}
+            Assert.Equal({Path.Combine(LDir, "2")}, TaskRows(g, cn, LTable(0), "Nightly", LTable(1)).ToArray())
+        Next
+        cn.Close()
+        Assert.True(Directory.Exists(Path.Combine(LDir, "2")))
+        Assert.False(Directory.Exists(Path.Combine(LDir, "40")))
+    End Sub
+
+    ''' <summary>
     ''' BrasaRio /Uninstall in a copy of the program folder holding a task: the task leaves the
     ''' scheduler, every subfolder and both databases go.
     ''' </summary>

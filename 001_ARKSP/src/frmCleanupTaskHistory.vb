@@ -129,12 +129,25 @@ Public Class frmCleanupTaskHistory
             If objRs IsNot Nothing Then
                 Dim strTaskName As String
                 Dim strQueryString As String
+                Dim objRsRuns As Object, nRetainRuns As Integer
                 While objRs.Eof = False
                     strTaskName = objRs("TaskName").value.ToString
                     OnProcessStatusUpdate("Cleaning task history... '" + strTaskName + "'")
+                    strQueryString = "SELECT * FROM tblTaskHistory WHERE [TaskName] = " + GObjGlobal.Quotes(strTaskName) + " ORDER BY [TaskRunTime] DESC"
                     If bByRun Then
-                        strQueryString = "SELECT * FROM tblTaskHistory WHERE [TaskName] = " + GObjGlobal.Quotes(strTaskName) + " ORDER BY [TaskRunTime] DESC"
                         Me.ClearTaskHistory(strTaskName, strQueryString, RetainRecordCount)
+                    End If
+                    If bByDate Then
+                        ' Runs are newest first: those since RetainRecordDate are counted and kept.
+                        objRsRuns = GObjGlobal.OpenQuery(strQueryString, objConnection)
+                        nRetainRuns = 0
+                        Do Until objRsRuns.Eof
+                            If CDate(objRsRuns("TaskRunTime").value) < RetainRecordDate Then Exit Do
+                            nRetainRuns = nRetainRuns + 1
+                            objRsRuns.MoveNext()
+                        Loop
+                        objRsRuns.Close()
+                        Me.ClearTaskHistory(strTaskName, strQueryString, nRetainRuns)
                     End If
                     objRs.MoveNext()
                 End While
