@@ -187,7 +187,8 @@ Public Class TaskTests
     ''' <summary>
     ''' A task as the task manager saves it (tblSchedule, tblCriteria and its scheduler job) runs
     ''' with QuadaRa.exe "task" in the program folder: one CSV per report with the sample farm's
-    ''' rows, filtered by the criterion, and the run in tblTaskHistory and tblReportDetails.
+    ''' rows, filtered by the criterion (Site Collection Summary: every site collection of the
+    ''' connected server, none of the other), and the run in tblTaskHistory and tblReportDetails.
     ''' </summary>
     <Fact>
     Public Sub QuadaRaRunsATaskToItsExportFilesAndHistory()
@@ -207,7 +208,7 @@ Public Class TaskTests
             Try
                 ' Rows as the wizard's Finish writes them (frmTask.7).
                 Dim rs As Object = g.OpenQuery("Select * from tblSchedule", cn)
-                For Each report As String In {"Site Summary (Site)", "List Summary (List)"}
+                For Each report As String In {"Site Summary (Site)", "List Summary (List)", "Site Collection Summary (Virtual Server)"}
                     rs.AddNew()
                     rs("TaskName").Value = name
                     rs("ReportName").Value = report
@@ -220,7 +221,9 @@ Public Class TaskTests
                 rs.Close()
                 rs = g.OpenQuery("Select * from tblCriteria", cn)
                 For Each c As String() In {New String() {"Site", "Site Summary", "http://localhost/hr", "", "", "Connected site only", ""},
-                                           New String() {"List", "List Summary", "http://localhost", "[Base Template] = 'Events'", "Web URL", "All lists in the connected site", "All"}}
+                                           New String() {"List", "List Summary", "http://localhost", "[Base Template] = 'Events'", "Web URL", "All lists in the connected site", "All"},
+                                           New String() {"Virtual Server", "Site Collection Summary", "http://localhost", "", "", "Connected virtual server only", ""},
+                                           New String() {"Virtual Server", "Site Collection Summary", "http://localhost:8081", "", "", "Connected virtual server only", ""}}
                     rs.AddNew()
                     rs("TaskName").Value = name
                     rs("ReportName").Value = c(0)
@@ -252,6 +255,11 @@ Public Class TaskTests
                 Dim list As String = File.ReadAllText(Path.Combine(runs(0), "List - List Summary - http_localhost.CSV"))
                 Assert.Contains("""http://localhost"",""Contoso Team Site"",""Events"",""Events""", list)
                 Assert.DoesNotContain("Announcements", list)
+                Dim sites As String = File.ReadAllText(Path.Combine(runs(0), "Virtual Server - Site Collection Summary - http_localhost.CSV"))
+                Assert.Contains("""http://localhost/sites/projects""", sites)
+                Assert.Contains("""http://localhost/sites/meetings""", sites)
+                Assert.DoesNotContain("localhost:8081", sites)
+                Assert.Contains("""http://localhost:8081/personal/jsmith""", File.ReadAllText(Path.Combine(runs(0), "Virtual Server - Site Collection Summary - http_localhost_8081.CSV")))
 
                 cn = g.OpenConnection(LGlobalDb)
                 Dim hist As List(Of String) = TaskRows(g, cn, "tblTaskHistory", name, "TaskFolder")
@@ -260,7 +268,7 @@ Public Class TaskTests
                 Assert.StartsWith(Path.Combine(OutDir, "Power Reports", name) & "/", runFolder)
                 Assert.True(File.Exists(Path.Combine(runFolder, "PRTErrorLog.txt")))
                 Assert.False(File.Exists(Path.Combine(runFolder, "ARKSP_Data.mdb")))
-                Assert.Equal({"Site Summary (Site)", "List Summary (List)"}, TaskRows(g, cn, "tblReportDetails", name, "ReportName").ToArray())
+                Assert.Equal({"Site Summary (Site)", "List Summary (List)", "Site Collection Summary (Virtual Server)", "Site Collection Summary (Virtual Server)"}, TaskRows(g, cn, "tblReportDetails", name, "ReportName").ToArray())
                 cn.Close()
             Finally
                 If cn.State <> 0 Then cn.Close()

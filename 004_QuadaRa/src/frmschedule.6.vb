@@ -223,11 +223,11 @@ ErrorHandler:
         End If
         If MStrUrl <> "" Then
             ' The trailing slash is removed from the field itself, so it stays removed for later
-            ' calls. Here only the slash-less form is matched.
+            ' calls. The server's own URL and every site URL below it are matched.
             If MStrUrl.EndsWith("/") Then
                 MStrUrl = Mid(MStrUrl, 1, Len(MStrUrl) - 1)
             End If
-            Return ("SELECT " & IIf(AStrCols.Trim <> "", AStrCols, "*") & " From " & MStrTableName & " WHERE  [Site URL] =" & MObjGlobal.Quotes(MStrUrl))
+            Return ("SELECT " & IIf(AStrCols.Trim <> "", AStrCols, "*") & " From " & MStrTableName & " WHERE  ([Site URL] =" & MObjGlobal.Quotes(MStrUrl) & " OR [Site URL] LIKE " & MObjGlobal.Quotes(MStrUrl & "/%") & ")")
         Else
             Return ("SELECT " & IIf(AStrCols.Trim <> "", AStrCols, "*") & " From " & MStrTableName)
         End If
