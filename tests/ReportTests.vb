@@ -343,18 +343,20 @@ Public Class ReportTests
             Assert.True(LTop.Count < LAll.Count)
 
             ' Last N days: the Tasks items created in the last 7 days (the default), then in the
-            ' last 30, collected again.
+            ' last 30, collected again; then those modified in the last 7 days.
             Dim farm As XElement = XDocument.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SampleFarm", "farm.xml")).Root
             Dim LTaskItems = farm.Descendants("List").First(Function(l) l.Attribute("Folder")?.Value = "Lists/Tasks").Elements("Item")
-            Dim LNew As Func(Of Integer, String()) = Function(n) LTaskItems.Where(Function(i) DateDiff(DateInterval.Day, CDate(i.Attribute("Created").Value), Now) < n).Select(Function(i) i.Attribute("Title").Value).OrderBy(Function(t) t, StringComparer.Ordinal).ToArray()
+            Dim LIn As Func(Of String, Integer, String()) = Function(a, n) LTaskItems.Where(Function(i) DateDiff(DateInterval.Day, CDate(i.Attribute(a).Value), Now) < n).Select(Function(i) i.Attribute("Title").Value).OrderBy(Function(t) t, StringComparer.Ordinal).ToArray()
             Report("LIST", "List", "Newly Added Items", Sub(q) ConnectedList(q, "http://localhost/Lists/Tasks"))
             frm = MMain.ActiveMdiChild
             Dim LItems = GridRows(frm).Where(Function(r) r("Item URL") <> "No record found").ToList()
-            Assert.Equal(LNew(7), Column(LItems, "Item URL"))
+            Assert.Equal(LIn("Created", 7), Column(LItems, "Item URL"))
             CType(Ctl(frm, "txtItems"), TextBox).Text = "30"
             CType(Ctl(frm, "cmdGoItems"), Button).PerformClick()
-            Assert.Equal(LNew(30), Column(GridRows(frm), "Item URL"))
-            Assert.NotEmpty(LNew(30))
+            Assert.Equal(LIn("Created", 30), Column(GridRows(frm), "Item URL"))
+            Assert.NotEmpty(LIn("Created", 30))
+            Report("LIST", "List", "Last Modified Items", Sub(q) ConnectedList(q, "http://localhost/Lists/Tasks"))
+            Assert.Equal(LIn("Modified", 7), Column(GridRows(MMain.ActiveMdiChild).Where(Function(r) r("Item URL") <> "No record found").ToList(), "Item URL"))
         End Sub)
     End Sub
 

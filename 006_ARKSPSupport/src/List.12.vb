@@ -40,7 +40,7 @@ ErrHandler:
     End Sub
 
     ''' <summary>
-    ''' Adds a row for each file in this folder last modified within the last MI_ListItems months
+    ''' Adds a row for each file in this folder last modified within the last MI_ListItems days
     ''' (the rule of CollectListLastModifiedItems_OtherLists), then recurses into subfolders.
     ''' </summary>
     Private Sub CollectListLastModifiedItems_Library(ByVal web As SPWeb, ByVal list As SPList, ByVal folder As SPFolder, ByVal processCount As Integer, ByRef processIndex As Integer)
@@ -59,7 +59,7 @@ ErrHandler:
         For Each objItem In folder.Files
             If Me.processCancelRequest = True Then Exit For
             datModified = web.RegionalSettings.TimeZone.UTCToLocalTime(objItem.TimeLastModified)
-            If DateDiff(DateInterval.Month, datModified, Now) < MI_ListItems And datModified <= Now Then
+            If DateDiff(DateInterval.Day, datModified, Now) < MI_ListItems And datModified <= Now Then
                 If MBlnScheduleReportType = False Then
                     processIndex = processIndex + 1
                     Me.processStatusUpdater.OnProcessStatusUpdate("processing file '" + objItem.Name + "'", CInt((processIndex / processCount) * 100))

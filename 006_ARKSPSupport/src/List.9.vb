@@ -48,11 +48,9 @@ Partial Public Class List
                 _listItems = list.GetItems(_query)
 
                 For Each _listItem In _listItems
-                    ' DateDiff by month counts calendar month boundaries crossed, not elapsed
-                    ' 30-day spans. An item modified on the last day of one month and checked on
-                    ' the first of the next counts as 1. The second test drops items dated in the
-                    ' future.
-                    If DateDiff(DateInterval.Month, CDate(_listItem("Modified")), Now()) < MI_ListItems And _listItem("Modified") <= Now Then
+                    ' Items modified in the last MI_ListItems days are kept, as days are counted
+                    ' by DateDiff. The second test drops items dated in the future.
+                    If DateDiff(DateInterval.Day, CDate(_listItem("Modified")), Now()) < MI_ListItems And _listItem("Modified") <= Now Then
                         If Not MBlnScheduleReportType Then
                             ' processIndex is ByRef, so the caller's counter keeps advancing
                             ' across lists. It is only advanced in interactive runs, because
@@ -84,7 +82,7 @@ Partial Public Class List
 
                 _listItems = list.GetItems(_query)
                 For Each _listItem In _listItems
-                    If DateDiff(DateInterval.Month, CDate(_listItem("Modified")), Now()) < MI_ListItems And _listItem("Modified") <= Now Then
+                    If DateDiff(DateInterval.Day, CDate(_listItem("Modified")), Now()) < MI_ListItems And _listItem("Modified") <= Now Then
                         If Not MBlnScheduleReportType Then
                             processIndex += 1
                             processStatusUpdater.OnProcessStatusUpdate("processing item '" + _listItem("DisplayResponse").ToString + "'", CInt((processIndex / processCount) * 100))
@@ -112,7 +110,7 @@ Partial Public Class List
 
                 _listItems = list.GetItems(_query)
                 For Each _listItem In _listItems
-                    If DateDiff(DateInterval.Month, CDate(_listItem("Modified")), Now()) < MI_ListItems And _listItem("Modified") <= Now Then
+                    If DateDiff(DateInterval.Day, CDate(_listItem("Modified")), Now()) < MI_ListItems And _listItem("Modified") <= Now Then
                         If Not MBlnScheduleReportType Then
                             processIndex += 1
                             processStatusUpdater.OnProcessStatusUpdate("processing item '" + _listItem("Title").ToString + "'", CInt((processIndex / processCount) * 100))
@@ -203,8 +201,8 @@ ErrHandler:
                     Dim intDay As Integer = CInt(arrFolderName(2))
                     Dim datFile As New DateTime(intYear, intMonth, intDay)
                     ' This uses <= while the item filters use <, so log folders from one more
-                    ' month boundary back are read.
-                    If DateDiff(DateInterval.Month, datFile, Now()) <= MI_ListItems Then
+                    ' day back are read.
+                    If DateDiff(DateInterval.Day, datFile, Now()) <= MI_ListItems Then
                         Dim files() As String = Directory.GetFiles(folder)
                         For Each file As String In files
                             ' Cancellation is checked per file and ends the whole scan at once.
