@@ -324,12 +324,19 @@ Public Class ReportTests
                 If t = "List Summary" Then
                     Assert.Equal(LLists.OrderBy(Function(n) n, StringComparer.Ordinal).ToArray(), Column(LRows, "List Name"))
                 End If
+                ' Each list's own address, in the sub-site too.
+                If t = "List General Settings" Then
+                    Assert.Contains("http://localhost/it/helpdesk/Lists/Tickets/AllItems.aspx", Column(LRows, "Web Address"))
+                    Assert.Contains("http://localhost/it/Shared Documents/Forms/template.doc", Column(LRows, "Document Template"))
+                End If
             Next
 
             ' Connected list only: the one list, with its items.
             Dim LOne = Report("LIST", "List", "List Summary", Sub(q) ConnectedList(q, "http://localhost/Lists/Tasks"))
             Assert.Equal({"Tasks"}, Column(LOne, "List Name"))
             Assert.Equal(CStr(LTasks), LOne(0)("Number of Items"))
+            Dim LLib = Report("LIST", "List", "List General Settings", Sub(q) ConnectedList(q, "http://localhost/sites/projects/Shared Documents"))
+            Assert.Equal({"http://localhost/sites/projects/Shared Documents/Forms/AllItems.aspx"}, Column(LLib, "Web Address"))
 
             ' Top N: the lists with the N largest item counts.
             Report("LIST", "List", "Top List Items", Sub(q) ListsInSiteAndSubSites(q, "http://localhost"))

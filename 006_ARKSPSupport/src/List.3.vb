@@ -17,7 +17,7 @@ Partial Public Class List
         Select Case strProp
             Case "Web Address"
 10:
-                Return MStr_WebPath + list.DefaultViewUrl
+                Return New Uri(list.ParentWeb.Url).GetLeftPart(UriPartial.Authority) + list.DefaultViewUrl
             Case "Document Template"
                 Dim doclibrary As SPDocumentLibrary
 20:
@@ -25,7 +25,7 @@ Partial Public Class List
                 ' here, which is logged.
                 doclibrary = CType(list, SPDocumentLibrary)
 21:
-                Return MStr_WebPath + doclibrary.DocumentTemplateUrl
+                Return New Uri(list.ParentWeb.Url).GetLeftPart(UriPartial.Authority) + doclibrary.DocumentTemplateUrl
             Case "Attachments Enabled"
 30:
                 Return IIf(list.EnableAttachments, "Yes", "No")

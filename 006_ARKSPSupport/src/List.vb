@@ -100,7 +100,7 @@ Partial Public Class List
             'Take a complete copy of the path first
             MStr_WebPath = Mid(MStr_Url, 1, (InStrRev(MStr_Url, "/", -1) - 1))
             If LCase(MStr_WebPath & "/").EndsWith("/lists/") Then
-                MStr_WebPath = Mid(MStr_Url, 1, (InStrRev(MStr_Url, "/", -1) - 1))
+                MStr_WebPath = Mid(MStr_WebPath, 1, (InStrRev(MStr_WebPath, "/", -1) - 1))
             End If
             'Get the list name
             MStr_ListName = Mid(MStr_Url, InStrRev(MStr_Url, "/", -1) + 1)
