@@ -69,6 +69,7 @@ Err_Main:
             Exit Sub
         Else
             frmGUIUninstall = New frmUninstall()
+            frmGUIUninstall.Show()
         End If
 
         Do While Not objdbRec.Eof()
@@ -86,6 +87,7 @@ Err_Main:
             RemoveTask((objdbRec("TaskName").Value))
             objdbRec.MoveNext()
             frmGUIUninstall.PbTask.Increment(1)
+            Application.DoEvents()
         Loop
         objdbRec.close()
         objdbRead.close()
