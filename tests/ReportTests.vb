@@ -364,6 +364,20 @@ Public Class ReportTests
             Assert.NotEmpty(LIn("Created", 30))
             Report("LIST", "List", "Last Modified Items", Sub(q) ConnectedList(q, "http://localhost/Lists/Tasks"))
             Assert.Equal(LIn("Modified", 7), Column(GridRows(MMain.ActiveMdiChild).Where(Function(r) r("Item URL") <> "No record found").ToList(), "Item URL"))
+
+            ' A library's visits and hits of the last 30 days, from the farm's usage logs.
+            Dim LLibrary As Func(Of String, List(Of Dictionary(Of String, String))) =
+                Function(t)
+                    Report("LIST", "List", t, Sub(q) ConnectedList(q, "http://localhost/Shared Documents"))
+                    CType(Ctl(MMain.ActiveMdiChild, "txtItems"), TextBox).Text = "30"
+                    CType(Ctl(MMain.ActiveMdiChild, "cmdGoItems"), Button).PerformClick()
+                    Return GridRows(MMain.ActiveMdiChild)
+                End Function
+            Dim LVisits = LLibrary("List Visits")
+            Assert.All(LVisits, Sub(r) Assert.StartsWith("http://localhost/Shared Documents/", r("Item URL")))
+            Dim LHits = LLibrary("List Hits Summary").Single()
+            Assert.Equal("http://localhost/Shared Documents", LHits("List URL"))
+            Assert.Equal(CStr(LVisits.Count), LHits("List Hits"))
         End Sub)
     End Sub
 

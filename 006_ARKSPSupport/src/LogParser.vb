@@ -70,7 +70,7 @@ Namespace Global.WSSLog
                 If Not InScope(LArr_Fields(1).TrimEnd("/"c), LStr_Web, LStr_Document, LStr_Target, AStr_RootFolderUrl, AI_Type) Then Continue For
 
                 LObj_Rs.AddNew()
-                LObj_Rs.Fields("SiteName").Value = AStr_WebUrl
+                LObj_Rs.Fields("SiteName").Value = AStr_WebUrl & If(AI_Type = 1, AStr_RootFolderUrl, "")
                 LObj_Rs.Fields("ListName").Value = AStr_ListName
                 If AStr_TabName = "List Visits" Then
                     LObj_Rs.Fields("Item URL").Value = LStr_Web & "/" & LStr_Document
