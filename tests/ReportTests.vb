@@ -365,7 +365,8 @@ Public Class ReportTests
             Report("LIST", "List", "Last Modified Items", Sub(q) ConnectedList(q, "http://localhost/Lists/Tasks"))
             Assert.Equal(LIn("Modified", 7), Column(GridRows(MMain.ActiveMdiChild).Where(Function(r) r("Item URL") <> "No record found").ToList(), "Item URL"))
 
-            ' A library's visits and hits of the last 30 days, from the farm's usage logs.
+            ' A library's visits, hits and deleted documents of the last 30 days, from the farm's
+            ' usage and IIS logs.
             Dim LLibrary As Func(Of String, List(Of Dictionary(Of String, String))) =
                 Function(t)
                     Report("LIST", "List", t, Sub(q) ConnectedList(q, "http://localhost/Shared Documents"))
@@ -378,6 +379,8 @@ Public Class ReportTests
             Dim LHits = LLibrary("List Hits Summary").Single()
             Assert.Equal("http://localhost/Shared Documents", LHits("List URL"))
             Assert.Equal(CStr(LVisits.Count), LHits("List Hits"))
+            Dim LDeleted = LLibrary("Last Deleted Items (Library only)").Single(Function(r) r("Item URL") = "http://localhost/Shared Documents/Old Plan.doc")
+            Assert.Equal("CONTOSO\mgarcia", LDeleted("Deleted By"))
         End Sub)
     End Sub
 

@@ -113,8 +113,8 @@ Public Class SupportTests
         Assert.Equal(files, modified.Count)
         ' Deleted documents come from the IIS log's requests into the SHADOW folder.
         Dim deleted = Collect("LIST", "Last Deleted Items", 1, "http://localhost/Shared Documents")
-        Assert.Contains("/Shared Documents/Old Plan.doc", Column(deleted, "Item URL"))
-        Assert.All(deleted, Sub(r) Assert.StartsWith("/Shared Documents/", r("Item URL")))
+        Assert.Contains("http://localhost/Shared Documents/Old Plan.doc", Column(deleted, "Item URL"))
+        Assert.All(deleted, Sub(r) Assert.StartsWith("http://localhost/Shared Documents/", r("Item URL")))
     End Sub
 
     <Fact>
@@ -122,11 +122,11 @@ Public Class SupportTests
         ' sites/projects is another site collection under the root web's path, no sub web of it.
         Dim subs = Collect("LIST", "Last Deleted Items", 3, "http://localhost")
         Assert.NotEmpty(subs)
-        Assert.DoesNotContain(subs, Function(r) r("Item URL").StartsWith("/sites/"))
+        Assert.DoesNotContain(subs, Function(r) r("Item URL").StartsWith("http://localhost/sites/"))
         MGlobal.Zap(MDb, "tblList_Deleted_Items")
         Dim vs = Collect("LIST", "Last Deleted Items", 4, "http://localhost/sites/projects")
-        Assert.Contains(vs, Function(r) r("Item URL").StartsWith("/sites/projects/"))
-        Assert.Contains(vs, Function(r) Not r("Item URL").StartsWith("/sites/"))
+        Assert.Contains(vs, Function(r) r("Item URL").StartsWith("http://localhost/sites/projects/"))
+        Assert.Contains(vs, Function(r) Not r("Item URL").StartsWith("http://localhost/sites/"))
     End Sub
 
     Private Shared Function WebsBelow(ByVal AWeb As SPWeb) As Integer

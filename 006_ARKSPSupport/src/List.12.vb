@@ -182,7 +182,7 @@ ErrHandler:
                     MObj_Rs.Fields("SiteName").Value = MStr_Url
                     MObj_Rs.Fields("ListName").Value = MStr_ListName
                     MObj_Rs.Fields("Deleted Date").Value = datDeleted
-                    MObj_Rs.Fields("Item URL").Value = strDocUrl
+                    MObj_Rs.Fields("Item URL").Value = New Uri(M_Web.Url).GetLeftPart(UriPartial.Authority) & strDocUrl
                     MObj_Rs.Fields("Deleted By").Value = DBNVL(objIISLog.UserName, False)
 10:                 MObj_Rs.Update()
                 End If
