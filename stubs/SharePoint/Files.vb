@@ -267,11 +267,10 @@ Namespace Microsoft.SharePoint
             End Get
         End Property
 
-        ' The current version with every earlier one.
+        ' The file's own size (with its Web Parts, which have no size in the farm file), not its versions.
         Public ReadOnly Property TotalLength As Long
             Get
-                Dim x As XElement = Need()
-                Return AttrLong(x, "Length") + x.Elements("Version").Sum(Function(v) AttrLong(v, "Size"))
+                Return AttrLong(Need(), "Length")
             End Get
         End Property
 
