@@ -162,8 +162,8 @@ ErrHandler:
         Dim site As New SPSite(Web.Url)
         ws = New SPSite(Web.Url).OpenWeb
         Dim sitecollout As Microsoft.SharePoint.SPWebTemplateCollection
-        ' Templates are filtered by the web's language. Both the full list and the custom list are
-        ' written, and each row carries its IsCustomTemplate flag.
+        ' Templates are filtered by the web's language. Both the site definitions and the custom
+        ' templates are written, and each row carries its IsCustomTemplate flag.
         sitecollout = site.GetWebTemplates(ws.Language)
 
         For Each template As SPWebTemplate In sitecollout

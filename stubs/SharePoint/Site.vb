@@ -148,7 +148,6 @@ Namespace Microsoft.SharePoint
             For Each t As XElement In FarmStore.Root.Elements("WebTemplate")
                 all.Add(New SPWebTemplate(t, False))
             Next
-            all.AddRange(GetCustomWebTemplates(LCID).Cast(Of SPWebTemplate)())
             Return New SPWebTemplateCollection(all)
         End Function
 
@@ -334,12 +333,10 @@ Namespace Microsoft.SharePoint
             Return New SPListCollection(Me, E.Elements("List").Select(Function(l) SPList.Create(Me, l)).Where(Function(l) l.BaseType = baseType).ToList())
         End Function
 
-        ' The farm's list templates plus those in the site's list template gallery.
+        ' The farm's list definitions; the site's list template gallery is SPSite.GetCustomListTemplates.
         Public ReadOnly Property ListTemplates As SPListTemplateCollection
             Get
-                Dim all As List(Of SPListTemplate) = FarmStore.Root.Elements("ListTemplate").Select(Function(t) New SPListTemplate(t, False)).ToList()
-                all.AddRange(MSite.E.Elements("ListTemplate").Select(Function(t) New SPListTemplate(t, True)))
-                Return New SPListTemplateCollection(all)
+                Return New SPListTemplateCollection(FarmStore.Root.Elements("ListTemplate").Select(Function(t) New SPListTemplate(t, False)).ToList())
             End Get
         End Property
 
