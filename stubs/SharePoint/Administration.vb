@@ -181,10 +181,6 @@ Namespace Microsoft.SharePoint.Administration
                 Return New SPVirtualServerConfig(E)
             End Get
         End Property
-
-        Public Overrides Function ToString() As String
-            Return Description
-        End Function
     End Class
 
     Public Class SPVirtualServerConfig
