@@ -17,7 +17,8 @@ Public Class ActionTests
 
     Private ReadOnly R As ReportTests
     Private ReadOnly MFarmDir As String = Path.Combine(Path.GetTempPath(), "ActionTests", Guid.NewGuid().ToString("N"))
-    ' The stand-in loads its farm file once: the loaded farm is put aside, and back at the end.
+    ' The stand-in keeps the farm it loaded while the file's write time stays (a copy keeps it):
+    ' the loaded farm is put aside, and back at the end.
     Private Shared ReadOnly FarmFields() As FieldInfo = {"MDoc", "MChanged"}.Select(Function(n) GetType(Stub.FarmStore).GetField(n, BindingFlags.NonPublic Or BindingFlags.Static)).ToArray()
     Private ReadOnly MFarmState() As Object = FarmFields.Select(Function(f) f.GetValue(Nothing)).ToArray()
     Private ReadOnly MEnv() As String = {Environment.GetEnvironmentVariable("ARKSP_FARM"), Environment.GetEnvironmentVariable("ARKSP_USER")}
@@ -58,11 +59,16 @@ Public Class ActionTests
             R.StartApp(True)
             Dim frm As Object = SiteSummary("http://localhost/hr")
             Assert.Equal({"Human Resources"}, ReportTests.Column(ReportTests.GridRows(frm), "Web Title"))
-            ' The web is renamed in the farm; F5 shows the new title in place of the old.
-            Stub.FarmStore.Root.Descendants("Web").First(Function(w) w.@Title = "Human Resources").SetAttributeValue("Title", "People and Culture")
+            ' Another administrator renames the web in the farm file; F5 shows the new title in place
+            ' of the old, and the file keeps it.
+            Dim LFarm As String = Path.Combine(MFarmDir, "farm.xml")
+            Dim x As XDocument = XDocument.Load(LFarm)
+            x.Descendants("Web").First(Function(w) w.@Title = "Human Resources").SetAttributeValue("Title", "People and Culture")
+            x.Save(LFarm)
             R.MMain.ToolBar_Click("Refresh")
             Application.DoEvents()
             Assert.Equal({"People and Culture"}, ReportTests.Column(ReportTests.GridRows(frm), "Web Title"))
+            Assert.Contains("People and Culture", File.ReadAllText(LFarm))
         End Sub)
     End Sub
 

@@ -10,6 +10,8 @@ Namespace Microsoft.SharePoint.Stub
         Private ReadOnly SyncRoot As New Object
         Private MDoc As XDocument
         Private MChanged As Boolean
+        ' The file's last write time when it was read or written here.
+        Private MStamp As DateTime
 
         ' ARKSP_FARM if set, else SampleFarm\farm.xml beside the program.
         Public ReadOnly Property FilePath As String
@@ -20,14 +22,17 @@ Namespace Microsoft.SharePoint.Stub
             End Get
         End Property
 
-        ' The <Farm> element, loaded once on first use.
+        ' The <Farm> element, loaded on first use and again whenever the file changed on disk (the
+        ' farm is a server that others change).
         Public ReadOnly Property Root As XElement
             Get
                 SyncLock SyncRoot
-                    If MDoc Is Nothing Then
+                    If MDoc Is Nothing OrElse File.GetLastWriteTimeUtc(FilePath) <> MStamp Then
+                        MStamp = File.GetLastWriteTimeUtc(FilePath)
                         Dim d As XDocument = XDocument.Load(FilePath)
                         AddHandler d.Changed, Sub(s, e) MChanged = True
                         MDoc = d
+                        MChanged = False
                     End If
                     Return MDoc.Root
                 End SyncLock
@@ -41,11 +46,12 @@ Namespace Microsoft.SharePoint.Stub
             Return f
         End Function
 
-        ' Writes the farm file back if the model changed it.
+        ' Writes the farm file back if the model changed it, never over a file changed on disk since.
         Public Sub Save()
             SyncLock SyncRoot
-                If MDoc Is Nothing OrElse Not MChanged Then Exit Sub
+                If MDoc Is Nothing OrElse Not MChanged OrElse File.GetLastWriteTimeUtc(FilePath) <> MStamp Then Exit Sub
                 MDoc.Save(FilePath)
+                MStamp = File.GetLastWriteTimeUtc(FilePath)
                 MChanged = False
             End SyncLock
         End Sub
