@@ -48,7 +48,6 @@ Partial Module modFunctions
             .Width = 0
             .Left = -100
             .Top = -100
-            .Show()
         End With
 
         ' Adds a trailing backslash only when missing, so "C:\App" and "C:\App\" both give
@@ -70,6 +69,9 @@ Partial Module modFunctions
             GObjGlobal.Log_Error("-App End-")
             Exit Sub
         End If
+        ' Shown after the instance check: under Mono, painting the zero-size splash fails in GDI+,
+        ' which ended the check's message box before it could be read.
+        objSplash.Show()
 
         'Reset variables
         GStrCustomerName = ""
