@@ -20,6 +20,8 @@ Public Class ReportTests
     Friend ReadOnly MMessages As New List(Of String)
     ' What a user does in the farm browser (frmConnect) when it opens.
     Private MBrowse As Action(Of Form)
+    ' Quick Reports, when the main window opens it, is finished with its first report, not cancelled.
+    Private MFinishQuickReports As Boolean
     ' Made on the test's own thread, whose modal loops run its ticks.
     Private WithEvents MTimer As Timer
 
@@ -98,7 +100,7 @@ Public Class ReportTests
     End Function
 
     ' The dialogs a user answers: the licence dialog's Start, the Quick Reports that the main
-    ' window opens at its start (Cancel), and message boxes, read and closed as with OK.
+    ' window opens (Cancel, or Finish), and message boxes, read and closed as with OK.
     Private Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs) Handles MTimer.Tick
         MTimer.Stop()
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
@@ -109,7 +111,7 @@ Public Class ReportTests
                 MBrowse = Nothing
                 LBrowse(f)
             ElseIf TypeOf f Is ARKSP.frmQuickReports AndAlso f.Modal AndAlso f.Visible Then
-                CType(Ctl(f, "cmdCancel"), Button).PerformClick()
+                CType(Ctl(f, If(MFinishQuickReports, "cmdNext", "cmdCancel")), Button).PerformClick()
             ElseIf f.GetType().Name.Contains("MessageBox") Then
                 Dim LText As String = ""
                 For Each fi As FieldInfo In f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance)
@@ -145,8 +147,9 @@ Public Class ReportTests
     End Function
 
     ''' <summary>
-    ''' What frmMain.GetAndShowReport does once Quick Reports returns OK: the window for the report
-    ''' key, LoadTabs, Show, then the tab selected, which collects it and fills the grid.
+    ''' What frmMain.GetAndShowReport does once Quick Reports returns OK: the open report closed, the
+    ''' window for the report key, LoadTabs, Show, then the tab selected, which collects it and fills
+    ''' the grid.
     ''' </summary>
     Private Function OpenReport() As Object
         Dim frm As Object = Nothing
@@ -161,6 +164,7 @@ Public Class ReportTests
         frm.MStrStdRepName = Input("SrcReportName")
         frm.MStrRepName = Input("ReportName")
         frm.MBIsCustom = Input("BlnIsCustom")
+        If MMain.MdiChildren.Length > 0 Then MMain.ActiveMdiChild.Close()
         frm.MdiParent = MMain
         Dim LTab As TabPage = CallModule("modDefaultTbls", "LoadTabs", frm, LName)
         frm.Show()
@@ -263,8 +267,20 @@ Public Class ReportTests
                         Assert.Contains("http://localhost:8081/personal/jsmith", Column(LRows, "Site URL"))
                 End Select
             Next
-            ' Each Finish closed the report open before: one window is left.
-            Assert.Single(MMain.MdiChildren)
+        End Sub)
+    End Sub
+
+    ' Finish in the Quick Reports that the main window opens at its start and again from its
+    ' Reports menu (frmMain.GetAndShowReport): the new report replaces the one open before.
+    <Fact>
+    Public Sub QuickReportsFinishReplacesTheOpenReport()
+        OnUiThread(Sub()
+            MFinishQuickReports = True
+            StartApp(True)
+            Dim LFirst As Form = MMain.MdiChildren.Single()
+            CType(Ctl(MMain, "mnuReports"), MenuItem).PerformClick()
+            Application.DoEvents()
+            Assert.NotSame(LFirst, MMain.MdiChildren.Single())
         End Sub)
     End Sub
 
