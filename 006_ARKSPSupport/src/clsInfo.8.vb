@@ -318,10 +318,11 @@ Errlabel:
 5:      objReadStream.Close()
 6:      Dim objSPWeb As SPWeb
         Dim objSPFolder As SPFolder
-        ' siteURL both opens the web and names the destination folder, so it must point at a
-        ' folder inside that site.
+        ' siteURL both opens the web and names the destination folder: a folder inside that site,
+        ' or the site itself, whose root folder has an empty Url, so its files take no leading "/".
         objSPWeb = (New SPSite(siteURL)).OpenWeb
 7:      objSPFolder = objSPWeb.GetFolder(siteURL)
+        Dim strFolderUrl As String = IIf(objSPFolder.Url = "", "", objSPFolder.Url + "/")
 8:      If objSPFolder.Exists = False Then
 9:          AObjGlobal.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, "Unable to find the destination Folder. Ensure the folder exists.", siteURL)
 10:         Exit Sub
@@ -331,27 +332,27 @@ Errlabel:
             ' An existing file is kept and reported. Overwrite deletes it before adding. A new
             ' version is added only when the file is not checked out.
             Case "Don't Overwrite"
-14:             If objSPWeb.GetFile(objSPFolder.Url + "/" + FileName).Exists = False Then
-15:                 objSPWeb.Files.Add(objSPFolder.Url + "/" + Mid(srcFile + "\" + FileName, InStrRev(srcFile + "\" + FileName, "\") + 1), bytFileContent, True)
+14:             If objSPWeb.GetFile(strFolderUrl + FileName).Exists = False Then
+15:                 objSPWeb.Files.Add(strFolderUrl + Mid(srcFile + "\" + FileName, InStrRev(srcFile + "\" + FileName, "\") + 1), bytFileContent, True)
 16:             Else
 17:                 AObjGlobal.Log_Error("File " & AObjGlobal.Quotes(FileName) & " already exists in " & AObjGlobal.Quotes(siteURL))
 18:             End If
 19:         Case "Overwrite"
-20:             If objSPWeb.GetFile(objSPFolder.Url + "/" + FileName).Exists = True Then
+20:             If objSPWeb.GetFile(strFolderUrl + FileName).Exists = True Then
 21:                 objSPWeb.GetFolder(objSPFolder.Url).Files.Delete(FileName)
-22:                 objSPWeb.Files.Add(objSPFolder.Url + "/" + Mid(srcFile + "\" + FileName, InStrRev(srcFile + "\" + FileName, "\") + 1), bytFileContent, True)
+22:                 objSPWeb.Files.Add(strFolderUrl + Mid(srcFile + "\" + FileName, InStrRev(srcFile + "\" + FileName, "\") + 1), bytFileContent, True)
 23:             Else
-24:                 objSPWeb.Files.Add(objSPFolder.Url + "/" + Mid(srcFile + "\" + FileName, InStrRev(srcFile + "\" + FileName, "\") + 1), bytFileContent, True)
+24:                 objSPWeb.Files.Add(strFolderUrl + Mid(srcFile + "\" + FileName, InStrRev(srcFile + "\" + FileName, "\") + 1), bytFileContent, True)
 25:             End If
 26:         Case "Create a new version"
-27:             If objSPWeb.GetFile(objSPFolder.Url + "/" + FileName).Exists = True Then
-28:                 If objSPWeb.GetFile(objSPFolder.Url + "/" + FileName).CheckOutStatus = SPFile.SPCheckOutStatus.None Then
-29:                     objSPWeb.Files.Add(objSPFolder.Url + "/" + Mid(srcFile + "\" + FileName, InStrRev(srcFile + "\" + FileName, "\") + 1), bytFileContent, True)
+27:             If objSPWeb.GetFile(strFolderUrl + FileName).Exists = True Then
+28:                 If objSPWeb.GetFile(strFolderUrl + FileName).CheckOutStatus = SPFile.SPCheckOutStatus.None Then
+29:                     objSPWeb.Files.Add(strFolderUrl + Mid(srcFile + "\" + FileName, InStrRev(srcFile + "\" + FileName, "\") + 1), bytFileContent, True)
 30:                 Else
 31:                     AObjGlobal.Log_Error("File " + AObjGlobal.Quotes(FileName) + " already exists in " + AObjGlobal.Quotes(siteURL) + " and is checked out. Please check-in the file and re-publish the report.")
 32:                 End If
 33:             Else
-34:                 objSPWeb.Files.Add(objSPFolder.Url + "/" + Mid(srcFile + "\" + FileName, InStrRev(srcFile + "\" + FileName, "\") + 1), bytFileContent, True)
+34:                 objSPWeb.Files.Add(strFolderUrl + Mid(srcFile + "\" + FileName, InStrRev(srcFile + "\" + FileName, "\") + 1), bytFileContent, True)
 35:             End If
 36:     End Select
         objSPWeb.Close()
