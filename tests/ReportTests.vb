@@ -226,6 +226,23 @@ Public Class ReportTests
         End If
     End Sub
 
+    ' A copy of the sample farm whose dates are moved by the days from its newest item to today,
+    ' so that the same items, deletions and log entries fall in a "last N days" on any day: each
+    ' yyyy-MM-dd of farm.xml, of the log lines and of the usage logs' day folders, and the yyMMdd
+    ' of the IIS logs' names. Returns the copy's farm.xml.
+    Private Shared Function ShiftedSampleFarm() As String
+        Dim LSample As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SampleFarm")
+        Dim LCopy As String = NewTempDir("ReportTests")
+        Dim LNewest As Date = XDocument.Load(Path.Combine(LSample, "farm.xml")).Root.Descendants().Attributes("Modified").Max(Function(a) CDate(a.Value))
+        Dim LShift As Func(Of String, String, String, String) = Function(s, p, f) Regex.Replace(s, p, Function(m) Date.ParseExact(m.Value, f, Nothing).AddDays(DateDiff(DateInterval.Day, LNewest, Now)).ToString(f))
+        For Each f As String In Directory.GetFiles(LSample, "*", SearchOption.AllDirectories)
+            Dim LTo As String = Path.Combine(LCopy, LShift(LShift(f.Substring(LSample.Length + 1), "\d{4}-\d\d-\d\d", "yyyy-MM-dd"), "(?<=ex)\d{6}", "yyMMdd"))
+            Directory.CreateDirectory(Path.GetDirectoryName(LTo))
+            File.WriteAllText(LTo, LShift(File.ReadAllText(f), "\d{4}-\d\d-\d\d", "yyyy-MM-dd"))
+        Next
+        Return Path.Combine(LCopy, "farm.xml")
+    End Function
+
     Private Shared Sub ConnectedList(ByVal q As Form, ByVal AUrl As String)
         CType(Ctl(q, "optConnectedListOnly"), RadioButton).Checked = True
         CType(Ctl(q, "cmbListURL"), ComboBox).Text = AUrl
@@ -365,38 +382,45 @@ Public Class ReportTests
             Assert.All(LTop, Sub(r) Assert.Equal(CStr(LMax), r("Number of Items")))
             Assert.True(LTop.Count < LAll.Count)
 
-            ' Last N days: the Tasks items created in the last 7 days (the default), then in the
+            ' Last N days, on a copy of the sample farm whose dates are moved to today (see
+            ' ShiftedSampleFarm): the Tasks items created in the last 7 days (the default), then in the
             ' last 30, collected again; then those modified in the last 7 days.
-            Dim farm As XElement = XDocument.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SampleFarm", "farm.xml")).Root
-            Dim LTaskItems = farm.Descendants("List").First(Function(l) l.Attribute("Folder")?.Value = "Lists/Tasks").Elements("Item")
-            Dim LIn As Func(Of String, Integer, String()) = Function(a, n) LTaskItems.Where(Function(i) DateDiff(DateInterval.Day, CDate(i.Attribute(a).Value), Now) < n).Select(Function(i) i.Attribute("Title").Value).OrderBy(Function(t) t, StringComparer.Ordinal).ToArray()
-            Report("LIST", "List", "Newly Added Items", Sub(q) ConnectedList(q, "http://localhost/Lists/Tasks"))
-            frm = MMain.ActiveMdiChild
-            Dim LItems = GridRows(frm).Where(Function(r) r("Item URL") <> "No record found").ToList()
-            Assert.Equal(LIn("Created", 7), Column(LItems, "Item URL"))
-            CType(Ctl(frm, "txtItems"), TextBox).Text = "30"
-            CType(Ctl(frm, "cmdGoItems"), Button).PerformClick()
-            Assert.Equal(LIn("Created", 30), Column(GridRows(frm), "Item URL"))
-            Assert.NotEmpty(LIn("Created", 30))
-            Report("LIST", "List", "Last Modified Items", Sub(q) ConnectedList(q, "http://localhost/Lists/Tasks"))
-            Assert.Equal(LIn("Modified", 7), Column(GridRows(MMain.ActiveMdiChild).Where(Function(r) r("Item URL") <> "No record found").ToList(), "Item URL"))
+            Dim LFarmFile As String = Environment.GetEnvironmentVariable("ARKSP_FARM")
+            Environment.SetEnvironmentVariable("ARKSP_FARM", ShiftedSampleFarm())
+            Try
+                Dim farm As XElement = XDocument.Load(Environment.GetEnvironmentVariable("ARKSP_FARM")).Root
+                Dim LTaskItems = farm.Descendants("List").First(Function(l) l.Attribute("Folder")?.Value = "Lists/Tasks").Elements("Item")
+                Dim LIn As Func(Of String, Integer, String()) = Function(a, n) LTaskItems.Where(Function(i) DateDiff(DateInterval.Day, CDate(i.Attribute(a).Value), Now) < n).Select(Function(i) i.Attribute("Title").Value).OrderBy(Function(t) t, StringComparer.Ordinal).ToArray()
+                Report("LIST", "List", "Newly Added Items", Sub(q) ConnectedList(q, "http://localhost/Lists/Tasks"))
+                frm = MMain.ActiveMdiChild
+                Dim LItems = GridRows(frm).Where(Function(r) r("Item URL") <> "No record found").ToList()
+                Assert.Equal(LIn("Created", 7), Column(LItems, "Item URL"))
+                CType(Ctl(frm, "txtItems"), TextBox).Text = "30"
+                CType(Ctl(frm, "cmdGoItems"), Button).PerformClick()
+                Assert.Equal(LIn("Created", 30), Column(GridRows(frm), "Item URL"))
+                Assert.NotEmpty(LIn("Created", 30))
+                Report("LIST", "List", "Last Modified Items", Sub(q) ConnectedList(q, "http://localhost/Lists/Tasks"))
+                Assert.Equal(LIn("Modified", 7), Column(GridRows(MMain.ActiveMdiChild).Where(Function(r) r("Item URL") <> "No record found").ToList(), "Item URL"))
 
-            ' A library's visits, hits and deleted documents of the last 30 days, from the farm's
-            ' usage and IIS logs.
-            Dim LLibrary As Func(Of String, List(Of Dictionary(Of String, String))) =
-                Function(t)
-                    Report("LIST", "List", t, Sub(q) ConnectedList(q, "http://localhost/Shared Documents"))
-                    CType(Ctl(MMain.ActiveMdiChild, "txtItems"), TextBox).Text = "30"
-                    CType(Ctl(MMain.ActiveMdiChild, "cmdGoItems"), Button).PerformClick()
-                    Return GridRows(MMain.ActiveMdiChild)
-                End Function
-            Dim LVisits = LLibrary("List Visits")
-            Assert.All(LVisits, Sub(r) Assert.StartsWith("http://localhost/Shared Documents/", r("Item URL")))
-            Dim LHits = LLibrary("List Hits Summary").Single()
-            Assert.Equal("http://localhost/Shared Documents", LHits("List URL"))
-            Assert.Equal(CStr(LVisits.Count), LHits("List Hits"))
-            Dim LDeleted = LLibrary("Last Deleted Items (Library only)").Single(Function(r) r("Item URL") = "http://localhost/Shared Documents/Old Plan.doc")
-            Assert.Equal("CONTOSO\mgarcia", LDeleted("Deleted By"))
+                ' A library's visits, hits and deleted documents of the last 30 days, from the farm's
+                ' usage and IIS logs.
+                Dim LLibrary As Func(Of String, List(Of Dictionary(Of String, String))) =
+                    Function(t)
+                        Report("LIST", "List", t, Sub(q) ConnectedList(q, "http://localhost/Shared Documents"))
+                        CType(Ctl(MMain.ActiveMdiChild, "txtItems"), TextBox).Text = "30"
+                        CType(Ctl(MMain.ActiveMdiChild, "cmdGoItems"), Button).PerformClick()
+                        Return GridRows(MMain.ActiveMdiChild)
+                    End Function
+                Dim LVisits = LLibrary("List Visits")
+                Assert.All(LVisits, Sub(r) Assert.StartsWith("http://localhost/Shared Documents/", r("Item URL")))
+                Dim LHits = LLibrary("List Hits Summary").Single()
+                Assert.Equal("http://localhost/Shared Documents", LHits("List URL"))
+                Assert.Equal(CStr(LVisits.Count), LHits("List Hits"))
+                Dim LDeleted = LLibrary("Last Deleted Items (Library only)").Single(Function(r) r("Item URL") = "http://localhost/Shared Documents/Old Plan.doc")
+                Assert.Equal("CONTOSO\mgarcia", LDeleted("Deleted By"))
+            Finally
+                Environment.SetEnvironmentVariable("ARKSP_FARM", LFarmFile)
+            End Try
         End Sub)
     End Sub
 
