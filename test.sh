@@ -9,7 +9,7 @@ cd out
 # results file and is run once more.
 for try in 1 2; do
   rm -f ../TestResults.xml
-  FONTCONFIG_FILE=$PWD/../fonts.conf MONO_IOMAP=all timeout 900 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" Tests.dll -noshadow -parallel none -xml ../TestResults.xml | tee ../TestResults.txt
+  FONTCONFIG_FILE=$PWD/../fonts.conf MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" timeout -k 10 900 mono "$runner" Tests.dll -noshadow -parallel none -xml ../TestResults.xml | tee ../TestResults.txt
   rc=${PIPESTATUS[0]}
   [ -f ../TestResults.xml ] && break
 done
