@@ -233,8 +233,8 @@ Public Class ReportTests
     Private Shared Function ShiftedSampleFarm() As String
         Dim LSample As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SampleFarm")
         Dim LCopy As String = NewTempDir("ReportTests")
-        Dim LNewest As Date = XDocument.Load(Path.Combine(LSample, "farm.xml")).Root.Descendants().Attributes("Modified").Max(Function(a) CDate(a.Value))
-        Dim LShift As Func(Of String, String, String, String) = Function(s, p, f) Regex.Replace(s, p, Function(m) Date.ParseExact(m.Value, f, Nothing).AddDays(DateDiff(DateInterval.Day, LNewest, Now)).ToString(f))
+        Dim LDays As Long = DateDiff(DateInterval.Day, XDocument.Load(Path.Combine(LSample, "farm.xml")).Root.Descendants().Attributes("Modified").Max(Function(a) CDate(a.Value)), Now)
+        Dim LShift As Func(Of String, String, String, String) = Function(s, p, f) Regex.Replace(s, p, Function(m) Date.ParseExact(m.Value, f, Nothing).AddDays(LDays).ToString(f))
         For Each f As String In Directory.GetFiles(LSample, "*", SearchOption.AllDirectories)
             Dim LTo As String = Path.Combine(LCopy, LShift(LShift(f.Substring(LSample.Length + 1), "\d{4}-\d\d-\d\d", "yyyy-MM-dd"), "(?<=ex)\d{6}", "yyMMdd"))
             Directory.CreateDirectory(Path.GetDirectoryName(LTo))
