@@ -51,6 +51,14 @@ Public Class StartupTests
         SetGlobal("GObjGlobal", New JalreNo.clsGlobal(NewTempDir("StartupTests") & "\Log\ARKSPErrorLog.txt", "Tests", True))
         Dim LCheck As MethodInfo = ARKSPAssembly.GetType("ARKSP.modFunctions").GetMethod("CheckAppInstances", BindingFlags.NonPublic Or BindingFlags.Static)
         Assert.True(LCheck.Invoke(Nothing, Nothing))
+        ' Processes that end while the check reads them are no copies: beside loops of short
+        ' processes the check lets the program start, with no question.
+        Dim LLoops As List(Of Process) = Enumerable.Range(1, 3).Select(Function(i) Process.Start("sh", "-c ""while :; do /bin/true; done""")).ToList()
+        Try
+            Assert.Empty(DismissBoxes(Sub() Assert.All(Enumerable.Range(1, 20), Sub(i) Assert.True(LCheck.Invoke(Nothing, Nothing)))))
+        Finally
+            LLoops.ForEach(Sub(p) p.Kill())
+        End Try
         Dim LStart As New ProcessStartInfo("mono", """" & Application.ExecutablePath & """ Tests.dll -method None -wait")
         LStart.UseShellExecute = False
         LStart.RedirectStandardInput = True

@@ -157,9 +157,14 @@ ErrHnd:
     ' after the runtime, a process of the runtime whose command line runs the program file.
     Private Function IsAppInstance(ByVal AObjProcess As Process) As Boolean
         Dim LStrCmdLine As String = "/proc/" & AObjProcess.Id & "/cmdline"
-        If AObjProcess.ProcessName = Process.GetCurrentProcess.ProcessName Then Return True
-        If AObjProcess.ProcessName <> Path.GetFileNameWithoutExtension(Process.GetCurrentProcess.MainModule.FileName) Then Return False
-        Return File.Exists(LStrCmdLine) AndAlso File.ReadAllText(LStrCmdLine).Split(Chr(0)).Any(Function(AStrArg) Path.GetFileName(AStrArg) = Path.GetFileName(Application.ExecutablePath))
+        Try
+            If AObjProcess.ProcessName = Process.GetCurrentProcess.ProcessName Then Return True
+            If AObjProcess.ProcessName <> Path.GetFileNameWithoutExtension(Process.GetCurrentProcess.MainModule.FileName) Then Return False
+            Return File.Exists(LStrCmdLine) AndAlso File.ReadAllText(LStrCmdLine).Split(Chr(0)).Any(Function(AStrArg) Path.GetFileName(AStrArg) = Path.GetFileName(Application.ExecutablePath))
+        Catch When AObjProcess.HasExited
+            ' A process that ended after the list was taken is no copy of the program.
+            Return False
+        End Try
     End Function
 
     Public Function CheckEval(Optional ByVal ABlnRegister As Boolean = False) As Boolean
