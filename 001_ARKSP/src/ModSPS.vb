@@ -91,7 +91,9 @@ error_handler:
         Dim temp As Microsoft.SharePoint.Portal.SiteData.Area
 
         Dim web As Microsoft.SharePoint.SPWeb
-1:      web = New Microsoft.SharePoint.SPSite(ara.Web.Url).OpenWeb
+        Dim site As Microsoft.SharePoint.SPSite
+1:      site = New Microsoft.SharePoint.SPSite(ara.Web.Url)
+        web = site.OpenWeb
 
 2:      AreaUsers(Vserver, ctx, web, strTbl)
 
@@ -101,10 +103,14 @@ error_handler:
 4:              EnumAreaUsers(temp, ctx, Vserver, strTbl)
             End If
         Next temp
+        If Not web Is Nothing Then web.Dispose()
+        If Not site Is Nothing Then site.Dispose()
         Exit Sub
 
 error_handler:
-        GObjGlobal.Log_Error("ModSPS", System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, web.Url)
+        Dim strWebUrl As String = ""
+        If Not web Is Nothing Then strWebUrl = web.Url
+        GObjGlobal.Log_Error("ModSPS", System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, strWebUrl)
         Resume Next
     End Sub
 
@@ -117,8 +123,11 @@ error_handler:
         If (Ara.IsKeywordItem = False And Ara.System = False) Or Ara.Web.WebTemplate.ToUpper = "SPS" Then
             Dim Temp As Microsoft.SharePoint.Portal.SiteData.Area
             Dim web As Microsoft.SharePoint.SPWeb
-            web = New Microsoft.SharePoint.SPSite(Ara.Web.Url).OpenWeb
+            Dim site As New Microsoft.SharePoint.SPSite(Ara.Web.Url)
+            web = site.OpenWeb
             intCount += 1
+            If Not web Is Nothing Then web.Dispose()
+            If Not site Is Nothing Then site.Dispose()
 
             For Each Temp In Ara.Areas
                 EnumAreas(Temp, intCount)
@@ -142,9 +151,13 @@ error_handler:
 
 6:      ctx = GetCntxt(vserver.Url.ToString)
 
-7:      Ara = _
+7:      Dim rootSite As New Microsoft.SharePoint.SPSite(vserver.Url.ToString)
+        Dim rootWeb As Microsoft.SharePoint.SPWeb = rootSite.OpenWeb
+        Ara = _
             Microsoft.SharePoint.Portal.SiteData.AreaManager.GetArea(ctx, _
-            New Microsoft.SharePoint.SPSite(vserver.Url.ToString).OpenWeb.ID)
+            rootWeb.ID)
+        rootWeb.Dispose()
+        rootSite.Dispose()
 
 8:      For Each Temp In Ara.Areas
             ' The root area itself is never passed to AreaUsers; only its non-keyword descendants
@@ -245,12 +258,15 @@ error_handler:
     Public Function EnumerateAreas(ByVal Area As Microsoft.SharePoint.Portal.SiteData.Area, ByRef strQuery As String) As String
         Dim Temp As Microsoft.SharePoint.Portal.SiteData.Area
         Dim web As Microsoft.SharePoint.SPWeb
-        web = New Microsoft.SharePoint.SPSite(Area.Web.Url).OpenWeb
+        Dim site As New Microsoft.SharePoint.SPSite(Area.Web.Url)
+        web = site.OpenWeb
 
         ' The starting area is always appended; the include rule applies only to its children.
         ' Each term begins with " OR ", so strQuery must already hold a leading condition. An area
         ' with two included children appends three terms, in depth-first order.
         strQuery = strQuery & " OR [Site] =" & GObjGlobal.Quotes(web.Url)
+        web.Dispose()
+        site.Dispose()
         For Each Temp In Area.Areas
             If (Temp.IsKeywordItem = False And Temp.System = False) Or _
                 Temp.Web.WebTemplate.ToUpper = "SPS" Then
@@ -265,10 +281,13 @@ error_handler:
     Public Function GetSubQueryForList(ByVal Area As Microsoft.SharePoint.Portal.SiteData.Area, ByRef strQuery As String) As String
         Dim Temp As Microsoft.SharePoint.Portal.SiteData.Area
         Dim web As Microsoft.SharePoint.SPWeb
-        web = New Microsoft.SharePoint.SPSite(Area.Web.Url).OpenWeb
+        Dim site As New Microsoft.SharePoint.SPSite(Area.Web.Url)
+        web = site.OpenWeb
 
         ' Same accumulation as EnumerateAreas, but on the [SiteName] column.
         strQuery = strQuery & " OR [SiteName] =" & GObjGlobal.Quotes(web.Url)
+        web.Dispose()
+        site.Dispose()
         For Each Temp In Area.Areas
             If (Temp.IsKeywordItem = False And Temp.System = False) Or _
                 Temp.Web.WebTemplate.ToUpper = "SPS" Then
@@ -309,12 +328,14 @@ error_handler:
             aVsrv = scrId.ID
         End If
 
-        web = New Microsoft.SharePoint.SPSite(aVsrv).OpenWeb
+        Dim site As New Microsoft.SharePoint.SPSite(aVsrv)
+        web = site.OpenWeb
 6:      Dim ctx As Microsoft.SharePoint.Portal.PortalContext = Microsoft.SharePoint.Portal.PortalApplication.GetContext(aVsrv)
         ' Node tags carry a one-character type prefix, "A" for areas, before the URL; Mid from
         ' position 2 strips it.
         Dim MyWeb As Microsoft.SharePoint.SPWeb
-7:      MyWeb = New Microsoft.SharePoint.SPSite(CStr(Mid(AObjNode.Tag, 2))).OpenWeb
+7:      Dim MySite As New Microsoft.SharePoint.SPSite(CStr(Mid(AObjNode.Tag, 2)))
+        MyWeb = MySite.OpenWeb
 8:      id = MyWeb.ID
 9:      myarea = Microsoft.SharePoint.Portal.SiteData.AreaManager.GetArea(ctx, id)
 10:
@@ -348,6 +369,7 @@ error_handler:
 
                             ' A virtual-server ancestor showing image 26 or 25 overrides the state
                             ' taken from the grid.
+                            vsrv = AObjNode
                             While Not IsNothing(vsrv.Parent.Parent)
                                 vsrv = vsrv.Parent
                                 If vsrv.Tag.GetType.FullName = "Microsoft.SharePoint.Administration.SPVirtualServer" Then
@@ -380,6 +402,8 @@ error_handler:
             MyWeb.Dispose()
             MyWeb = Nothing
         End If
+        If Not IsNothing(site) Then site.Dispose()
+        If Not IsNothing(MySite) Then MySite.Dispose()
         GC.Collect()
         Exit Function
 
@@ -418,10 +442,12 @@ error_handler:
         End If
 
         'get web
-        web = New Microsoft.SharePoint.SPSite(aVsrv).OpenWeb
+        Dim site As New Microsoft.SharePoint.SPSite(aVsrv)
+        web = site.OpenWeb
 6:      Dim ctx As Microsoft.SharePoint.Portal.PortalContext = Microsoft.SharePoint.Portal.PortalApplication.GetContext(aVsrv)
         Dim MyWeb As Microsoft.SharePoint.SPWeb
-7:      MyWeb = New Microsoft.SharePoint.SPSite(CStr(Mid(AObjNode.Tag, 2))).OpenWeb
+7:      Dim MySite As New Microsoft.SharePoint.SPSite(CStr(Mid(AObjNode.Tag, 2)))
+        MyWeb = MySite.OpenWeb
 8:      id = MyWeb.ID
 9:      myarea = Microsoft.SharePoint.Portal.SiteData.AreaManager.GetArea(ctx, id)
 10:
@@ -436,6 +462,18 @@ error_handler:
 22:             End If
             End If
 23:     Next nde
+        If Not IsNothing(web) Then
+            web.Close()
+            web.Dispose()
+            web = Nothing
+        End If
+        If Not IsNothing(MyWeb) Then
+            MyWeb.Close()
+            MyWeb.Dispose()
+            MyWeb = Nothing
+        End If
+        If Not IsNothing(site) Then site.Dispose()
+        If Not IsNothing(MySite) Then MySite.Dispose()
         Exit Function
 
 error_handler:
