@@ -37,8 +37,23 @@ Partial Public Class frmAdvanced
         ' With blnIsCond set, GTaskInfo is neither read nor written.
         If Not blnIsCond Then
             With GTaskInfo
-                ' Month/day/year order with no zero padding.
-                .GStrStartDate = DtpStartDate.Value.Month & "/" & DtpStartDate.Value.Day & "/" & DtpStartDate.Value.Year
+                lngDateDiff = DateDiff(Microsoft.VisualBasic.DateInterval.Day, DtpStartDate.Value, Me.dtpEndDate.Value)
+                ' An end date on the same day as the start passes, because the picker texts match.
+                ' Only an earlier day is rejected, and only when End Date is ticked.
+                If lngDateDiff <= 0 And DtpStartDate.Text <> Me.dtpEndDate.Text And Me.ChkEndDate.Checked = True Then
+                    ShowMessage("The end date must be later than the start date.", System.Windows.Forms.MessageBoxIcon.Exclamation)
+                    Exit Sub
+                End If
+
+                ' Both sides are in minutes. Every 1 Hour with a duration of 1 hour 0 minutes is
+                ' 60 against 60 and is rejected.
+                If (((Val(Me.UpDownHour.Text) * 60) + Val(Me.UpDownMinute.Text)) <= (Val(Me.UpDownEvery.Text) * IIf(Me.cboEvery.SelectedIndex = 1, 60, 1))) And Me.ChkRepeatTask.Checked = True Then
+                    ShowMessage("The duration must be greater than the repetition interval.", System.Windows.Forms.MessageBoxIcon.Exclamation)
+                    Exit Sub
+                End If
+
+                ' The culture's short date, as Restore and the wizard read it back.
+                .GStrStartDate = DtpStartDate.Value.Date
                 If ChkEndDate.CheckState = System.Windows.Forms.CheckState.Checked Then
                     GTaskInfo.GBEndDate = True
                     GTaskInfo.GStrEndDate = dtpEndDate.Value
@@ -53,21 +68,6 @@ Partial Public Class frmAdvanced
                     GTaskInfo.GLRepeatCnt = Val(UpDownEvery.Text) * IIf(cboEvery.SelectedIndex = 1, 60, 1)
                     ' Duration in minutes: 3 hours 15 minutes saves 195.
                     GTaskInfo.GLRepeatDur = (Val(UpDownHour.Text) * 60) + Val(UpDownMinute.Text)
-                End If
-
-                lngDateDiff = DateDiff(Microsoft.VisualBasic.DateInterval.Day, DtpStartDate.Value, Me.dtpEndDate.Value)
-                ' An end date on the same day as the start passes, because the picker texts match.
-                ' Only an earlier day is rejected, and only when End Date is ticked.
-                If lngDateDiff <= 0 And DtpStartDate.Text <> Me.dtpEndDate.Text And Me.ChkEndDate.Checked = True Then
-                    ShowMessage("The end date must be later than the start date.", System.Windows.Forms.MessageBoxIcon.Exclamation)
-                    Exit Sub
-                End If
-
-                ' Both sides are in minutes. Every 1 Hour with a duration of 1 hour 0 minutes is
-                ' 60 against 60 and is rejected.
-                If (((Val(Me.UpDownHour.Text) * 60) + Val(Me.UpDownMinute.Text)) <= (Val(Me.UpDownEvery.Text) * IIf(Me.cboEvery.SelectedIndex = 1, 60, 1))) And Me.ChkRepeatTask.Checked = True Then
-                    ShowMessage("The duration must be greater than the repetition interval.", System.Windows.Forms.MessageBoxIcon.Exclamation)
-                    Exit Sub
                 End If
 
             End With
