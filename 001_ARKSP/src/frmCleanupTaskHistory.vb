@@ -112,9 +112,8 @@ Public Class frmCleanupTaskHistory
         Return retVal
     End Function
     Private Sub CleanupTaskHistory()
-        ' On Error Resume Next skips any failing statement and goes on, so one failing task does
-        ' not end the run.
-        On Error Resume Next
+        ' An error stops the run, and the failure is shown in the status label.
+        On Error GoTo CleanupFailed
         ' The option states are read once at the start. The checkboxes stay disabled until the run
         ' ends.
         Dim bByRun As Boolean = chkRuns.Checked
@@ -162,12 +161,17 @@ Public Class frmCleanupTaskHistory
         ' can close.
         Me.Invoke(invalidateControlsCallBack, True)
         Cursor.Current = Cursors.Default
+        Exit Sub
+CleanupFailed:
+        If objConnection IsNot Nothing Then objConnection.Close()
+        OnProcessStatusUpdate("Cleanup failed: " + Err.Description)
+        Me.Invoke(invalidateControlsCallBack, True)
+        Cursor.Current = Cursors.Default
     End Sub
 
     Private Sub ClearTaskHistory(ByVal taskName As String, ByVal queryString As String, ByVal nMoveRecords As Integer)
-        ' On Error Resume Next skips any failing statement and goes on, so one failed delete does
-        ' not stop the loop.
-        On Error Resume Next
+        ' A failing statement stops the loop, and the error is passed on to the caller.
+        On Error GoTo ClearFailed
         Dim recCount As Integer, recProcessed As Integer
         Dim sTime As Date, sTaskFolder As String
         Dim objConnection As Object
@@ -205,6 +209,11 @@ Public Class frmCleanupTaskHistory
         objRs = Nothing
         objConnection.close()
         objConnection = Nothing
+        Exit Sub
+ClearFailed:
+        Dim failure As Exception = Err.GetException()
+        If objConnection IsNot Nothing Then objConnection.close()
+        Throw failure
     End Sub
 
 #End Region
@@ -217,6 +226,7 @@ Public Class frmCleanupTaskHistory
 
 #Region " Delegates "
     Private Delegate Sub BooleanCallback(ByVal value As Boolean)
+    Private Delegate Sub StatusUpdateCallback(ByVal sender As Object, ByVal e As Pelvera.SharePoint.Browsing.ProcessStatusUpdateEventArgs)
 #End Region
 
 #Region "IProcessStatusUpdate Events"
@@ -241,10 +251,14 @@ Public Class frmCleanupTaskHistory
     ''' </summary>
     Private WithEvents updatableObject As IProcessStatusUpdatable = Me
     Private Sub updatableObject_ProcessStatusUpdate(ByVal sender As Object, ByVal e As Pelvera.SharePoint.Browsing.ProcessStatusUpdateEventArgs) Handles updatableObject.ProcessStatusUpdate
+        If Me.InvokeRequired Then
+            Me.Invoke(New StatusUpdateCallback(AddressOf updatableObject_ProcessStatusUpdate), sender, e)
+            Return
+        End If
         lblStatus.Text = e.StatusText
         lblStatus.Refresh()
         ' ProgressBar accepts only values from its Minimum to its Maximum, 0 to 100 here.
-        CleanupProgress.Value = e.PercentageCompleted
+        If e.PercentageCompleted >= 0 Then CleanupProgress.Value = e.PercentageCompleted
     End Sub
 #End Region
 End Class
