@@ -95,6 +95,7 @@ Inherits System.Windows.Forms.Form
             ' SelectedNode is still the temporary root, so this removes its "Searching virtual
             ' servers..." child.
             Me.tvTarget.SelectedNode.Nodes.Clear()
+            tvTarget.EndUpdate()
             Exit Sub
         End If
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
@@ -177,7 +178,7 @@ Err_Renamed:
         ' Erl is the last numeric line label reached before the error, so this branch depends on
         ' how the labels in the body are numbered. Renumbering them changes which failures get the
         ' rights message.
-        If Err.Erl = 2 Then
+        If Err.Erl >= 16 And Err.Erl <= 19 Then
             GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
             MessageBox.Show("Unable to enumerate virtual servers. Ensure the currently logged on user has sufficient rights.", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             ClearStatus()
@@ -362,6 +363,7 @@ Err_Renamed:
 
     Private Sub cmdOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdOk.Click
         Dim strList As String, strFolder As String
+        Dim site As Microsoft.SharePoint.SPSite
         On Error GoTo Err_1
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         If MBAllowMultiSelect Then
@@ -452,23 +454,27 @@ Err_Renamed:
 5:          If GObjInputInfo.blnIsList Then
                 Dim web As Microsoft.SharePoint.SPWeb
 6:              If Not tvTarget.SelectedNode.Tag = "DocLib" Then Exit Sub
-8:              web = New Microsoft.SharePoint.SPSite(Mid(tvTarget.SelectedNode.Parent.Tag, 2)).OpenWeb
+8:              site = New Microsoft.SharePoint.SPSite(Mid(tvTarget.SelectedNode.Parent.Tag, 2))
+                web = site.OpenWeb
 9:              GetPath(tvTarget.SelectedNode, GStrGlobalList, MStrFolderUrl, web)
                 ' Each SPWeb opened here is closed and disposed before the next is opened.
                 web.Close()
                 web.Dispose()
+                site.Dispose()
                 web = Nothing
                 System.GC.Collect()
                 GObjInputInfo.Input = Mid(tvTarget.SelectedNode.Parent.Tag.ToString, 2) & "/"
                 strList = GStrGlobalList
-                web = New Microsoft.SharePoint.SPSite(GObjInputInfo.Input).OpenWeb
+                site = New Microsoft.SharePoint.SPSite(GObjInputInfo.Input)
+                web = site.OpenWeb
 
                 strFolder = GObjInputInfo.Input & GetListInternalName(strList, web)
                 web.Close()
                 web.Dispose()
+                site.Dispose()
                 web = Nothing
                 System.GC.Collect()
-            ElseIf GObjInputInfo.blnIsSite Then
+            ElseIf GObjInputInfo.blnIsSite AndAlso Not TypeOf tvTarget.SelectedNode.Tag Is Microsoft.SharePoint.Administration.SPVirtualServer Then
                 strFolder = Mid(tvTarget.SelectedNode.Tag.ToString, 2)
             Else
                 Dim VirtualServer As Microsoft.SharePoint.Administration.SPVirtualServer
@@ -476,10 +482,12 @@ Err_Renamed:
                 VirtualServer = tvTarget.SelectedNode.Tag
                 Dim web As Microsoft.SharePoint.SPWeb
                 ' web.Url is used instead of VirtualServer.Url, which ends with a slash.
-                web = New Microsoft.SharePoint.SPSite(VirtualServer.Url.ToString).OpenWeb
+                site = New Microsoft.SharePoint.SPSite(VirtualServer.Url.ToString)
+                web = site.OpenWeb
                 strFolder = web.Url
                 web.Close()
                 web.Dispose()
+                site.Dispose()
                 web = Nothing
                 System.GC.Collect()
             End If
@@ -492,7 +500,9 @@ Err_Renamed:
         Exit Sub
 Err_1:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
-        Resume Next
+        GObjInputInfo.Input = ""
+        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        Exit Sub
     End Sub
 
     Private Sub AddWSSSiteCollection(ByRef AObjNode As System.Windows.Forms.TreeNode)
@@ -568,6 +578,7 @@ Err_1:
                 web.Dispose()
             End If
             web = Nothing
+            site.Dispose()
             System.GC.Collect()
         Next
         Exit Sub
@@ -586,6 +597,7 @@ Err_1:
         GBlnNoPermission = False
         site = New Microsoft.SharePoint.SPSite(Mid(AObjNode.Tag, 2))
         web = site.OpenWeb
+        Dim rootWeb As Microsoft.SharePoint.SPWeb = web
 1:
 2:      For Each web In web.Webs
             tmpTvNode = AObjNode
@@ -633,10 +645,12 @@ Err_1:
 9:          AObjNode.Nodes.Add(tvNode)
 10:         tvNode.Nodes.Add("")
             tvNode = Nothing
+            web.Dispose()
             web = Nothing
             System.GC.Collect()
         Next
-        ' Only the SPSite is disposed here; the child web references are simply dropped.
+        ' Each child web is disposed in the loop; the root web and the SPSite are disposed here.
+        If Not IsNothing(rootWeb) Then rootWeb.Dispose()
         If Not IsNothing(site) Then
             site.Close()
             site.Dispose()
@@ -653,6 +667,8 @@ Err_Renamed:
             GBlnNoPermission = True
             GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AObjNode.FullPath)
             AObjNode.Nodes.Clear()
+            If Not IsNothing(rootWeb) Then rootWeb.Dispose()
+            If Not IsNothing(site) Then site.Dispose()
             Exit Sub
         End If
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AObjNode.FullPath)
@@ -663,6 +679,7 @@ Err_Renamed:
         On Error GoTo Err_1
 1:
         Dim a_site As Microsoft.SharePoint.SPWeb
+        Dim site As Microsoft.SharePoint.SPSite
         Dim strFolder, strList As String
 3:
         Dim cnt, k As Integer
@@ -672,37 +689,45 @@ Err_Renamed:
         Dim url, title As String
         If GObjInputInfo.blnIsList Then
 6:          If Not AObjNode.Tag = "DocLib" Then Exit Sub
-8:          a_site = New Microsoft.SharePoint.SPSite(Mid(AObjNode.Parent.Tag, 2)).OpenWeb
+8:          site = New Microsoft.SharePoint.SPSite(Mid(AObjNode.Parent.Tag, 2))
+            a_site = site.OpenWeb
 9:          GetPath(AObjNode, GStrGlobalList, MStrFolderUrl, a_site)
             a_site.Close()
 10:         a_site.Dispose()
+            site.Dispose()
 11:         a_site = Nothing
             System.GC.Collect()
 12:         GObjInputInfo.Input = Mid(AObjNode.Parent.Tag.ToString, 2) & "/"
             strList = GStrGlobalList
-            a_site = New Microsoft.SharePoint.SPSite(GObjInputInfo.Input).OpenWeb
+            site = New Microsoft.SharePoint.SPSite(GObjInputInfo.Input)
+            a_site = site.OpenWeb
 
 17:         strFolder = GObjInputInfo.Input & GetListInternalName(strList, a_site)
             a_site.Close()
             a_site.Dispose()
+            site.Dispose()
             a_site = Nothing
             System.GC.Collect()
         ElseIf GObjInputInfo.blnIsSite Then
 19:         strFolder = Mid(AObjNode.Tag.ToString, 2)
-20:         a_site = New Microsoft.SharePoint.SPSite(strFolder).OpenWeb
+20:         site = New Microsoft.SharePoint.SPSite(strFolder)
+            a_site = site.OpenWeb
 21:         title = a_site.Title.ToString
             a_site.Close()
             a_site.Dispose()
+            site.Dispose()
             a_site = Nothing
             System.GC.Collect()
         Else
             VirtualServer = AObjNode.Tag
-            a_site = New Microsoft.SharePoint.SPSite(VirtualServer.Url.ToString).OpenWeb
+            site = New Microsoft.SharePoint.SPSite(VirtualServer.Url.ToString)
+            a_site = site.OpenWeb
             strFolder = a_site.Url
             title = a_site.Title.ToString
 
             a_site.Close()
             a_site.Dispose()
+            site.Dispose()
             a_site = Nothing
             System.GC.Collect()
 29:
@@ -777,7 +802,8 @@ CheckAgain:
         Exit Sub
 Err_1:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
-        Resume Next
+        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        Exit Sub
     End Sub
 
     ''' <summary>
