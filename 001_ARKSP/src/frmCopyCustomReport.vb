@@ -77,12 +77,21 @@ Public Class frmCopyCustomReport
         Exit Sub
 LocalError:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
+        Cursor.Current = Cursors.Default
+        Resume LocalCleanup
+LocalCleanup:
+        On Error Resume Next
+        lObjRsNew.Close()
+        lObjRsOld.Close()
+        lObjCn.Close()
     End Sub
 
     Private Sub CopyReportDetails(ByVal AObjCn As Object, ByVal AStrOldReportName As String, ByVal AStrNewReportName As String)
         On Error GoTo LocalError
         Dim lObjRsOld As Object
         Dim lObjRsNew As Object
+        Dim lIntErrNum As Integer
+        Dim lStrErrDesc As String
 
 10:     lObjRsOld = GObjGlobal.OpenQuery("select * from tblReportTabs Where ReportName =" & GObjGlobal.Quotes(AStrOldReportName), AObjCn)
         ' Where 1=2 returns no rows, so this opens an empty recordset with the tab table's columns
@@ -112,5 +121,14 @@ LocalError:
         Exit Sub
 LocalError:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
+        lIntErrNum = Err.Number
+        lStrErrDesc = Err.Description
+        Resume LocalCleanup
+LocalCleanup:
+        On Error Resume Next
+        lObjRsNew.Close()
+        lObjRsOld.Close()
+        On Error GoTo 0
+        Err.Raise(lIntErrNum, , lStrErrDesc)
     End Sub
 End Class
