@@ -3,10 +3,9 @@ Public Class frmCopyTask
     Public GrdSchedule As AxVSFlex7U.AxVSFlexGrid
     Public MblnErrorTask As Boolean = False
     ''' <summary>
-    ''' The path is fixed when the form is created, from whatever the current directory is at that
-    ''' moment.
+    ''' The path is fixed when the form is created, from the folder the program was started from.
     ''' </summary>
-    Dim strApplicationName As String = Environment.CurrentDirectory & "\QuadaRa.Exe"
+    Dim strApplicationName As String = Application.StartupPath & "\QuadaRa.Exe"
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         '****************************************************
         'Add a Copy Task. OK
@@ -63,7 +62,11 @@ Public Class frmCopyTask
 
         ' If SaveTask fails here, a warning is shown and MblnErrorTask is set. The record copies
         ' below still run and the dialog still returns OK.
-        CopyTask(txtSaveAs.Text, GTaskInfo)
+        If Not CopyTask(txtSaveAs.Text, GTaskInfo) AndAlso Not MblnErrorTask Then
+            LockWindowUpdate(0)
+            Cursor.Current = Cursors.Default
+            Exit Sub
+        End If
 
         ' Each of these copies every row of one table whose TaskName is the old name, giving it
         ' the new name. Each one opens its own connection and logs its own errors, so a failure in
@@ -140,6 +143,9 @@ LocalErr:
         Exit Sub
 LocalErr:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description)
+        CloseQuietly(lObjRSI)
+        CloseQuietly(lObjRS)
+        CloseQuietly(lObjDB)
     End Sub
 
     ''' <summary>
@@ -190,6 +196,9 @@ LocalErr:
         Exit Sub
 LocalErr:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description)
+        CloseQuietly(lObjRSI)
+        CloseQuietly(lObjRS)
+        CloseQuietly(lObjDB)
     End Sub
     ''' <summary>
     ''' Same copy pattern for tblVirtualServer rows.
@@ -324,6 +333,15 @@ LocalErr:
         Exit Sub
 LocalErr:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description)
+        CloseQuietly(lObjRSI)
+        CloseQuietly(lObjRS)
+        CloseQuietly(lObjDB)
+    End Sub
+    Private Sub CloseQuietly(ByVal AObj As Object)
+        Try
+            If AObj IsNot Nothing Then AObj.Close()
+        Catch
+        End Try
     End Sub
     ''' <summary>
     ''' Fills ATaskInfo from the scheduler job named AStrTaskName. ScheduleInfo must be a reference
@@ -475,7 +493,7 @@ LocalErr:
 
 
         lobjTask.account = Trim(txtRunAs.Text)
-        lobjTask.Password = Trim(txtpassword.Text)
+        lobjTask.Password = txtpassword.Text
         ' The quotes keep a path or task name with spaces as one argument. For example, task
         ' Weekly Sales is passed as "Weekly Sales".
         lobjTask.ApplicationName = """" & strApplicationName & """"
@@ -518,7 +536,7 @@ LocalErr:
             Case 7
                 lobjSchedule.ScheduleType = 7
                 lnDurTime = ATaskInfo.GVarVnInterval
-                lobjTask.SetTaskIdleTime(lnDurTime, lnDurTime)
+                lobjTask.SetTaskIdleTime(lnDurTime, ATaskInfo.GVarVsMax)
         End Select
 
         ' These settings apply only to the types that GetTaskDetails filled them for.
