@@ -49,10 +49,10 @@ Partial Public Class frmCriteria
     Dim lStrTemp As String
     ' "OR  " has two spaces because connectors are padded to 4 characters. The "(" goes after the
     ' connector, or at the very start when there is none.
-    If InStr(CType(lstCriteria.SelectedItem, String), "OR  ") > 0 Then
-      lStrTemp = Replace(CType(lstCriteria.SelectedItem, String), "OR  ", "OR  (")
-    ElseIf InStr(CType(lstCriteria.SelectedItem, String), "AND ") > 0 Then
-      lStrTemp = Replace(CType(lstCriteria.SelectedItem, String), "AND ", "AND (")
+    If CType(lstCriteria.SelectedItem, String).StartsWith("OR  ") Then
+      lStrTemp = Replace(CType(lstCriteria.SelectedItem, String), "OR  ", "OR  (", 1, 1)
+    ElseIf CType(lstCriteria.SelectedItem, String).StartsWith("AND ") Then
+      lStrTemp = Replace(CType(lstCriteria.SelectedItem, String), "AND ", "AND (", 1, 1)
     Else : lStrTemp = "(" & lstCriteria.SelectedItem
     End If
     lstCriteria.Items(lstCriteria.SelectedIndex) = lStrTemp
@@ -81,6 +81,7 @@ Partial Public Class frmCriteria
     Else
       ' A rule without a connector has its parentheses at the start, so the first character is
       ' dropped.
+      If Not CType(lstCriteria.SelectedItem, System.String).StartsWith("(") Then Exit Sub
       lstrTempCriteria = Mid(CType(lstCriteria.SelectedItem, System.String), 2)
     End If
     lstCriteria.Items(lstCriteria.SelectedIndex) = lstrTempCriteria
@@ -107,13 +108,13 @@ Partial Public Class frmCriteria
     End If
     ' Keeps the rule that item 0 carries no connector. If the new first rule starts with AND or
     ' OR, that connector is removed.
-    If Not (InStr(CType(lstCriteria.Items(0), String), "AND ") > 0 Or _
-    InStr(CType(lstCriteria.Items(0), String), "OR  ") > 0) Then Exit Sub
-    If InStr(CType(lstCriteria.Items(0), String), "AND ") > 0 Then
-      lstCriteria.Items(0) = Replace(CType(lstCriteria.Items(0), String), "AND ", "")
+    If Not (CType(lstCriteria.Items(0), String).StartsWith("AND ") Or _
+    CType(lstCriteria.Items(0), String).StartsWith("OR  ")) Then Exit Sub
+    If CType(lstCriteria.Items(0), String).StartsWith("AND ") Then
+      lstCriteria.Items(0) = Replace(CType(lstCriteria.Items(0), String), "AND ", "", 1, 1)
     End If
-    If InStr(CType(lstCriteria.Items(0), String), "OR  ") > 0 Then
-      lstCriteria.Items(0) = Replace(CType(lstCriteria.Items(0), String), "OR  ", "")
+    If CType(lstCriteria.Items(0), String).StartsWith("OR  ") Then
+      lstCriteria.Items(0) = Replace(CType(lstCriteria.Items(0), String), "OR  ", "", 1, 1)
     End If
   End Sub
 
@@ -267,6 +268,7 @@ Partial Public Class frmCriteria
             End If
             If MObjSrcFrm.grdCriteria.TextMatrix(lintCount, 0).ToString.StartsWith("Newly Added Items") _
             Or MObjSrcFrm.grdCriteria.TextMatrix(lintCount, 0).ToString.StartsWith("Last Modified Items") _
+            Or MObjSrcFrm.grdCriteria.TextMatrix(lintCount, 0).ToString.StartsWith("List Visits") _
             Or MObjSrcFrm.grdCriteria.TextMatrix(lintCount, 0).ToString.StartsWith("Last Deleted Items") Then
               MObjSrcFrm.grdCriteria.TextMatrix(lintCount, 3) = cmbGrpBy.Text & vbCrLf & txt_N_Days.Text
               MObjSrcFrm.grdCriteria.TextMatrix(lintCount, 6) = "Group By: " & cmbGrpBy.Text _
@@ -283,7 +285,7 @@ Partial Public Class frmCriteria
             Or MObjSrcFrm.grdCriteria.TextMatrix(lintCount, 0).ToString.StartsWith("Top List Items") Then
               MObjSrcFrm.grdCriteria.TextMatrix(lintCount, 3) = cmbGrpBy.Text & vbCrLf & txtRankTop.Text
               MObjSrcFrm.grdCriteria.TextMatrix(lintCount, 6) = "Group By: " & cmbGrpBy.Text & _
-                    vbCrLf & vbCrLf & "Rank Top " & txtRankTop.Text & " Days"
+                    vbCrLf & vbCrLf & "Top " & txtRankTop.Text & " Records"
               Exit For
             End If
             Exit For
@@ -338,8 +340,9 @@ Err_Renamed:
 2:  If LblRepName.Tag = "SITE" Then
       For lintCount = 1 To MObjSrcFrm.grdSiteUrl.Rows - 1
         If MObjSrcFrm.grdSiteUrl.TextMatrix(lintCount, 0) = LblTab.Text & " (" & LblRepName.Text & ")" Then
+          lblnSelected = False
           For lintCount1 = 0 To lobjfrmUrl.LstURL.Items.Count - 1
-            If MObjSrcFrm.grdSiteUrl.TextMatrix(lintCount, 2) Is lobjfrmUrl.LstURL.Items.Item(lintCount1) Then
+            If MObjSrcFrm.grdSiteUrl.TextMatrix(lintCount, 2) = lobjfrmUrl.LstURL.Items.Item(lintCount1).Text Then
               lblnSelected = True : Exit For
             End If
           Next
@@ -355,8 +358,9 @@ Err_Renamed:
     ElseIf LblRepName.Tag = "LIST" Then
       For lintCount = 1 To MObjSrcFrm.GrdListUrl.Rows - 1
         If MObjSrcFrm.GrdListUrl.TextMatrix(lintCount, 0) = LblTab.Text & " (" & LblRepName.Text & ")" Then
+          lblnSelected = False
           For lintCount1 = 0 To lobjfrmUrl.LstURL.Items.Count - 1
-            If MObjSrcFrm.GrdListUrl.TextMatrix(lintCount, 2) Is lobjfrmUrl.LstURL.Items.Item(lintCount1) Then
+            If MObjSrcFrm.GrdListUrl.TextMatrix(lintCount, 2) = lobjfrmUrl.LstURL.Items.Item(lintCount1).Text Then
               lblnSelected = True : Exit For
             End If
           Next
@@ -372,8 +376,9 @@ Err_Renamed:
         If MObjSrcFrm.grdVirtualServer.TextMatrix(lintCount, 0) = LblTab.Text & " (" & LblRepName.Text & ")" Then
           ' Rows with the URL "NA" are not offered.
           If MObjSrcFrm.grdVirtualServer.TextMatrix(lintCount, 2) <> "NA" Then
+            lblnSelected = False
             For lintCount1 = 0 To lobjfrmUrl.LstURL.Items.Count - 1
-              If MObjSrcFrm.grdVirtualServer.TextMatrix(lintCount, 2) Is lobjfrmUrl.LstURL.Items.Item(lintCount1) Then
+              If MObjSrcFrm.grdVirtualServer.TextMatrix(lintCount, 2) = lobjfrmUrl.LstURL.Items.Item(lintCount1).Text Then
                 lblnSelected = True : Exit For
               End If
             Next
@@ -416,6 +421,7 @@ Err_Renamed:
     ' cmbtmpURL is replaced only on OK; Cancel keeps the previous selection.
     If lobjfrmUrl.ShowDialog = DialogResult.OK Then
 41:   cmbtmpURL.Items.Clear()
+      MICount = 0
 42:   For Each LItem In lobjfrmUrl.LstURL.Items
 43:     For lintCount1 = 0 To lobjfrmUrl.LstURL.Items.Count - 1
 44:       If LItem.Checked Then
@@ -432,12 +438,14 @@ Err_Renamed:
         cmbtmpURL.SelectedIndex = 0
       End If
     End If
+    lobjfrmUrl.Dispose()
     Cursor.Current = Cursors.Default
     Exit Sub
 
 Err_Renamed:
     GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, _
     Err.Number, Err.Description, "")
+    If Not lobjfrmUrl Is Nothing Then lobjfrmUrl.Dispose()
   End Sub
 
   Private Sub txt_N_Days_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_N_Days.KeyPress
