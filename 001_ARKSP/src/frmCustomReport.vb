@@ -20,6 +20,10 @@ Public Class frmCustomReport
     Dim GBlnEditMode As Boolean = False
     Dim blnAskClose As Boolean = True
     ''' <summary>
+    ''' Set when storing the report header or details raised an error.
+    ''' </summary>
+    Dim blnSaveFailed As Boolean = False
+    ''' <summary>
     ''' The last accepted report type index, -1 before the first.
     ''' </summary>
     Dim PrevIndex As Integer = -1
@@ -58,8 +62,13 @@ Public Class frmCustomReport
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
         Cursor.Current = Cursors.WaitCursor
         If IsValidInput() Then
+            blnSaveFailed = False
             StoreCustomReport()
             Cursor.Current = Cursors.Default
+            If blnSaveFailed Then
+                MessageBox.Show("The report could not be saved.", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Exit Sub
+            End If
             ' Cleared before setting DialogResult, which closes the dialog and would otherwise
             ' prompt.
             blnAskClose = False
@@ -233,9 +242,9 @@ L0:
     End Sub
 
     ''' <summary>
-    ''' Takes the grid string written by UpdateGrid. Matching is by substring, not exact name. A
+    ''' Takes the grid string written by UpdateGrid. Children are matched by substring. A
     ''' child is ticked when any entry contains both its group text and its own text; a plain node
-    ''' is ticked when the whole string contains its text.
+    ''' is ticked when an entry equals its text.
     ''' </summary>
     Private Sub SelectFieldNode(ByVal AStrFieldNames As String)
         On Error GoTo L0
@@ -258,9 +267,9 @@ L0:
                     PTmpNodeTo = PTmpNodeTo.NextNode
                 Loop
             Else
-                If InStr(StrTemp, PTmpNodeFrom.Text) > 0 Then
-                    PTmpNodeFrom.Checked = True
-                End If
+                For i = 0 To UBound(StrFieldname)
+                    If Trim(StrFieldname(i)) = PTmpNodeFrom.Text Then PTmpNodeFrom.Checked = True
+                Next
             End If
             PTmpNodeFrom = PTmpNodeFrom.NextNode
         Loop
@@ -378,6 +387,16 @@ L0:
         Next
     End Sub
 
+    ''' <summary>
+    ''' Closes a connection or recordset if present, ignoring errors from the close.
+    ''' </summary>
+    Private Sub CloseObject(ByVal AObj As Object)
+        Try
+            If Not AObj Is Nothing Then AObj.Close()
+        Catch
+        End Try
+    End Sub
+
 
     ''' <summary>
     ''' Works one level deep only, and each assignment raises AfterCheck for that child.
@@ -418,7 +437,7 @@ L0:
             End If
             ' Store the report Details
             StoreReportDetails(objCn)
-            objRS.Close()
+            If Not objRS Is Nothing Then objRS.Close()
             objRS = Nothing
         End If
         objCn.Close()
@@ -426,6 +445,8 @@ L0:
         Exit Sub
 L0:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, CStr(Erl()), CStr(Err.Number()), Err.Description, "")
+        blnSaveFailed = True
+        CloseObject(objCn)
     End Sub
 
     Private Sub StoreReportDetails(ByRef AObjCn As Object)
@@ -463,6 +484,7 @@ L0:
         Exit Sub
 L0:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, CStr(Erl()), CStr(Err.Number()), Err.Description, "")
+        blnSaveFailed = True
     End Sub
 
     Private Sub SetTabNodeColor(ByVal AStrTabName As String, ByVal ABHighLight As Boolean)
@@ -707,6 +729,7 @@ L1:
         txtReport.Text = AStrReportName
         txtDescription.Text = GetReportDescription(GObjGlobal, AStrReportName, True, GStrFilterDBName)
         CmbReportInfo.Text = ReportKey & ";" & objRS("ReportImage").Value
+        objRS.Close()
         objRS = GObjGlobal.OpenQuery("Select * from tblReportTabs Where ReportName=" & GObjGlobal.Quotes(AStrReportName), objCn)
         If Not objRS Is Nothing Then
             Do While Not objRS.EOF
@@ -733,6 +756,7 @@ L1:
 
 L0:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, CStr(Erl()), CStr(Err.Number()), Err.Description, "")
+        CloseObject(objCn)
     End Sub
 
     Private Sub LoadFields(ByVal AStrNode As String)
