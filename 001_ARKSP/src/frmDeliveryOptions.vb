@@ -350,9 +350,13 @@ LineError:
         ' under the current directory is created for a row with no export yet. DriveExists lets a
         ' bare drive root such as "C:\" through without CreateFolder.
         FSObj = CreateObject("Scripting.FileSystemObject")
-        If Not (FSObj.FolderExists(txtExportPath.Text) Or FSObj.DriveExists(txtExportPath.Text)) Then
-            FSObj.CreateFolder(txtExportPath.Text)
-        End If
+        Try
+            If Not (FSObj.FolderExists(txtExportPath.Text) Or FSObj.DriveExists(txtExportPath.Text)) Then
+                FSObj.CreateFolder(txtExportPath.Text)
+            End If
+        Catch ex As Exception
+            ' A folder that cannot be created is left as is; OK checks the path when export is on.
+        End Try
 
         chkPrint.Checked = IIf(MObjFrmTask.GrdExport.get_TextMatrix(MObjFrmTask.GrdExport.Row, 4) = "", False, True)
         blnPrint = chkPrint.Checked
@@ -365,7 +369,10 @@ LineError:
         Next
         ' With no printers the list stays empty, and chkPrint_CheckedChanged refuses to turn
         ' printing on.
-        If cmbPrinter.Items.Count > 0 Then
+        Dim intPrinterIndex As Integer = cmbPrinter.FindStringExact(GTaskInfo.GStrPrintSettings)
+        If intPrinterIndex >= 0 Then
+            cmbPrinter.SelectedIndex = intPrinterIndex
+        ElseIf cmbPrinter.Items.Count > 0 Then
             cmbPrinter.Text = cmbPrinter.Items(0)
         End If
 
@@ -399,7 +406,7 @@ LineError:
         strPublishOption = GTaskInfo.GStrPublishOption
         If strPublishOption = "Create a new version" Then
             optCreatenewversion.Checked = True
-        ElseIf strPublishOption = "Don't overwrite" Then
+        ElseIf strPublishOption = "Don't Overwrite" Then
             optDontoverwrite.Checked = True
         ElseIf strPublishOption = "Overwrite" Then
             optOverwrite.Checked = True
