@@ -91,7 +91,9 @@ Partial Public Class frmErrorReport
                     grdErrorReports.TextMatrix(grdErrorReports.Rows - 1, 4) = VRstErrorReport.Fields("Solution").value.ToString
                     VRstErrorReport.MoveNext()                  'Move to next record
                 Loop
+                VRstErrorReport.Close()
             End If
+            VConErrorReport.Close()
         End If
 
         grdErrorReports.AutoSizeMode = VSFlex7U.AutoSizeSettings.flexAutoSizeRowHeight
