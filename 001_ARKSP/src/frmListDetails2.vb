@@ -392,7 +392,8 @@ Partial Public Class frmlistdetails
 
         If txtURL.Tag = 1 Then
             MStrListName = GetDisplayName(Path)
-            Dim SPWebObj As SPWeb = New SPSite(Path).OpenWeb
+            Dim SPSiteObj As SPSite = New SPSite(Path)
+            Dim SPWebObj As SPWeb = SPSiteObj.OpenWeb
             MStrListInternalName = GetListInternalName(MStrListName, SPWebObj)
             ' Only the text after the first "/" is kept, so "Lists/Tasks" becomes "Tasks".
             If InStr(MStrListInternalName, "/") > 0 Then
@@ -401,6 +402,8 @@ Partial Public Class frmlistdetails
             SPWebObj.Close()
             SPWebObj.Dispose()
             SPWebObj = Nothing
+            SPSiteObj.Dispose()
+            SPSiteObj = Nothing
             GC.Collect()
         Else
             MStrListName = ""
