@@ -337,9 +337,9 @@ Public Class frmMain
 
             Case "Help"
 12:
-                ' The help file is resolved against the current directory, not the executable
-                ' folder.
-                System.Diagnostics.Process.Start(Environment.CurrentDirectory & "\ARKSP.chm")
+                ' The help file is resolved against the executable folder, not the current
+                ' directory.
+                System.Diagnostics.Process.Start(Application.StartupPath & "\ARKSP.chm")
 
         End Select
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
@@ -525,7 +525,7 @@ ErrHandler:
 
 ErrHandler:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, CStr(Err.Erl()), CStr(Err.Number), Err.Description, "")
-        Resume Next
+        Exit Sub
     End Sub
 
     Public Sub Initialize()
@@ -555,7 +555,9 @@ ErrHandler:
         GetReportForm.Prepare(False)
         ClearStatus()
         ' Cancelling leaves the open report windows unchanged.
-        If GetReportForm.ShowDialog() = Windows.Forms.DialogResult.Cancel Then
+        Dim ReportResult As Windows.Forms.DialogResult = GetReportForm.ShowDialog()
+        GetReportForm.Dispose()
+        If ReportResult = Windows.Forms.DialogResult.Cancel Then
             Exit Sub
         End If
         'close the active child window, so the new report does not open alongside the old one
