@@ -164,7 +164,17 @@ L0:
         ' This releases the window lock taken by Tv_Reports_AfterSelect, which would otherwise
         ' stay frozen after an error here.
         LockWindowUpdate(0)
+        TvFields.EndUpdate()
+        Cursor.Current = Cursors.Default
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
+    End Sub
+
+    Private Sub CloseQuietly(ByVal AObj As Object)
+        'close a recordset or connection, ignoring any error
+        Try
+            If Not AObj Is Nothing Then AObj.Close()
+        Catch
+        End Try
     End Sub
 
     Private Sub LoadSavedUrls(ByVal AStrReport As String, ByVal strReportKey As String)
@@ -214,6 +224,8 @@ L0:
 8:
             LObjConn.Close()
 
+        Else
+            CloseQuietly(LObjConn)
         End If
 9:
         LARst = Nothing
@@ -224,6 +236,8 @@ L0:
 
 L0:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AStrReport)
+        CloseQuietly(LARst)
+        CloseQuietly(LObjConn)
     End Sub
 
     Private Sub SaveUrl(ByVal AStrReport As String, ByVal AStrPath As String)
@@ -277,6 +291,8 @@ L0:
 
 L0:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AStrReport)
+        CloseQuietly(LARst)
+        CloseQuietly(LObjConn)
     End Sub
 
     Private Sub Tvw_Reports_BeforeCollapse(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles Tvw_Reports.BeforeCollapse
@@ -410,6 +426,7 @@ L0:
         Dim LBlnIsList As Boolean
         Dim LStrValidUrl As String
         Dim LIntLngTop As IntPtr
+        Dim LBlnFinish As Boolean
 
 
         On Error GoTo L3
@@ -422,6 +439,7 @@ L0:
 
         'display report
         If cmdNext.Text = "&Finish" Then
+            LBlnFinish = True
 
             ' This branch is picked by comparing the button caption with "&Finish". The captions
             ' set in Tv_Reports_AfterSelect, cmdBack_Click and at the end of this method therefore
@@ -970,8 +988,13 @@ L0:
         Exit Sub
 L3:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
-        ' After an error is logged, execution continues with the statement after the failing one.
-        ' A failed validation step therefore does not stop the rest of this method.
+        ' After an error is logged on Finish, the method stops and the dialog stays open. On the
+        ' scope page path, execution continues with the statement after the failing one.
+        If LBlnFinish Then
+            ClearStatus()
+            Cursor.Current = Cursors.Default
+            Exit Sub
+        End If
         Resume Next
     End Sub
 
@@ -1128,6 +1151,7 @@ L3:
         '******************************
 
         Dim LObjSite As Microsoft.SharePoint.SPWeb
+        Dim LObjSPSite As Microsoft.SharePoint.SPSite
         Dim LArrListTemplates As Microsoft.SharePoint.SPListTemplateCollection
         Dim LObjListTemplate As Microsoft.SharePoint.SPListTemplate
 
@@ -1153,7 +1177,8 @@ L3:
         ' The web is opened before the URL checks below. If opening fails, L0 logs the error and
         ' resumes with LObjSite still Nothing, so the Nothing check that follows skips all
         ' template loading.
-        LObjSite = (New Microsoft.SharePoint.SPSite(LStrSiteUrl)).OpenWeb()
+        LObjSPSite = New Microsoft.SharePoint.SPSite(LStrSiteUrl)
+        LObjSite = LObjSPSite.OpenWeb()
 
         If Not LObjSite Is Nothing Then
             'validate URL
@@ -1161,12 +1186,16 @@ L3:
                 MessageBox.Show(GObjGlobal.Quotes(LStrSiteUrl) & " may not be a valid site URL. Please select or enter a valid site url.", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Cursor.Current = Cursors.Default
                 ClearStatus()
+                LObjSite.Dispose()
+                LObjSPSite.Dispose()
                 Exit Sub
             End If
 
             If URLCheck(LStrSiteUrl) = False Then
                 Cursor.Current = Cursors.Default
                 ClearStatus()
+                LObjSite.Dispose()
+                LObjSPSite.Dispose()
                 Exit Sub
             End If
             LStrValidUrl = ARKSPSupport.clsInfo.IsValidUrl(GObjGlobal, LStrSiteUrl)
@@ -1174,6 +1203,8 @@ L3:
                 MessageBox.Show(GObjGlobal.Quotes(LStrSiteUrl) & " may not be a valid site URL. Please select or enter a valid site url.", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Cursor.Current = Cursors.Default
                 ClearStatus()
+                LObjSite.Dispose()
+                LObjSPSite.Dispose()
                 Exit Sub
             End If
 2:
@@ -1213,6 +1244,7 @@ L3:
             GC.Collect()
 
         End If
+        If Not LObjSPSite Is Nothing Then LObjSPSite.Dispose()
 
         ClearStatus()
 
