@@ -55,6 +55,7 @@ Public Class frmreportmenu
             Else
                 objTaskRs.Close()
                 objTaskRs = Nothing
+                objDbConn.close()
             End If
             objReportSelection.LoadCustomReport(Tvw_Reports.SelectedNode.Text)
         End If
@@ -117,6 +118,7 @@ Public Class frmreportmenu
 2:
         ' Button2 (No) is the default, so pressing Enter does not delete.
         If MessageBox.Show("Are you sure you want to delete the report " & GObjGlobal.Quotes(Tvw_Reports.SelectedNode.Text) & "?", "ARKSP", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.No Then
+            objDbConn.Close()
             Exit Sub
         End If
 5:
