@@ -391,7 +391,11 @@ Err_Renamed:
                     LvntNextRunTime = Nothing
                     LObjRecTasks.MoveNext()
 56:             End While
+                LObjRecTasks.Close()
+                LObjRecTasks = Nothing
 57:         End If
+            LObjConn.Close()
+            LObjConn = Nothing
         End If
 59:     If GrdSchedule.Row = 0 And GrdSchedule.Rows > 1 Then GrdSchedule.Row = 1
         GrdSchedule.AutoSizeMode = VSFlex7U.AutoSizeSettings.flexAutoSizeColWidth
@@ -554,6 +558,7 @@ Err_Renamed:
 
         If GrdSchedule.Row = 0 Then GrdSchedule.Row = 1
         Dim LStrTaskShortName As String = GrdSchedule.TextMatrix(GrdSchedule.Row, 0)
+        MStrTask = ""
         LobjConn = GObjGlobal.OpenConnection(GStrFilterDBName)
         ' From here on, the name used comes from tblSchedule, not from the grid text.
         LObjRec = GObjGlobal.OpenQuery("Select TaskName from tblSchedule where TaskName =" & GObjGlobal.Quotes(LStrTaskShortName), LobjConn)
@@ -670,7 +675,7 @@ Err_Renamed:
 
         LObjConn = GObjGlobal.OpenConnection(GStrFilterDBName)
         LObjRecTasks = GObjGlobal.OpenQuery("Select TaskName from tblSchedule where TaskName =" & GObjGlobal.Quotes(AStrTaskName), LObjConn)
-        IsTaskNameInDb = (AStrTaskName = LObjRecTasks("TaskName").value.ToString())
+        If Not LObjRecTasks.Eof Then IsTaskNameInDb = (AStrTaskName = LObjRecTasks("TaskName").value.ToString())
         LObjRecTasks.close()
         LObjRecTasks = Nothing
         LObjConn.close()
