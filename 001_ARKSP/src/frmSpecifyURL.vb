@@ -967,9 +967,9 @@ Public Class frmSpecifyURL
                                 MObjFrmTask.GrdListUrl.TextMatrix(IntNewCount, 3) = grdListScope.TextMatrix(IntCounter1, 2)
                                 IntNewCount = IntNewCount + 1
                             End If
-174:                    ElseIf lblListReportName.Text.StartsWith("File Types (Library only)") Or _
+174:                    ElseIf (lblListReportName.Text.StartsWith("File Types (Library only)") Or _
                             lblListReportName.Text.StartsWith("All Folder Items (Library only)") Or _
-                            lblListReportName.Text.StartsWith("Version History (Library only)") And _
+                            lblListReportName.Text.StartsWith("Version History (Library only)")) And _
                             grdListScope.TextMatrix(IntCounter1, 1) = "Connected list only" Then
                             ' Only a URL whose list IsLibrary accepts is written.
                             objListCollection = GetListFromUrl(grdListScope.TextMatrix(IntCounter1, 0), False)
@@ -1021,7 +1021,7 @@ Public Class frmSpecifyURL
 180:                Next IntCounter1
 181:            End If
                 ' Reset so counts from this report do not carry into the first Apply To target.
-                ' They are not reset between targets.
+                ' They are reset again for each target.
                 BlnIsSupported = True
                 IntSelectedPort = 0
 
@@ -1030,6 +1030,8 @@ Public Class frmSpecifyURL
                     ' prefixes as for this report.
                     strReportName = HiddenLstList.Items(IntCount).ToString
                     BlnIsRowPresent = False
+                    BlnIsSupported = True
+                    IntSelectedPort = 0
 183:                If strReportName.StartsWith("List Users (Site only)") Then
 184:                    For IntCounter1 = 1 To grdListScope.Rows - 1
                             'If condition not satisfied would mean listuser task is being applied to a task for
@@ -1180,9 +1182,9 @@ Public Class frmSpecifyURL
                                     MObjFrmTask.GrdListUrl.TextMatrix(IntNewCount, 3) = grdListScope.TextMatrix(IntCounter1, 2)
                                     IntNewCount = IntNewCount + 1
                                 End If
-223:                        ElseIf strReportName.StartsWith("File Types (Library only)") Or _
+223:                        ElseIf (strReportName.StartsWith("File Types (Library only)") Or _
                                 strReportName.StartsWith("All Folder Items (Library only)") Or _
-                                strReportName.StartsWith("Version History (Library only)") And _
+                                strReportName.StartsWith("Version History (Library only)")) And _
                                 grdListScope.TextMatrix(IntCounter1, 1) = "Connected list only" Then
                                 objSiteCollection = GetListFromUrl(grdListScope.TextMatrix(IntCounter1, 0), False)
                                 If clsInfo.IsLibrary(objSiteCollection) Then
