@@ -90,6 +90,8 @@ Partial Public Class frmSso
 
     Public Function MakeQuery(ByVal AStrCol As String, ByVal AStrRows As String)
         Dim StrQuery As String
+        Dim objConn As Object = Nothing
+        Dim objRs As Object = Nothing
         On Error GoTo ErrHnd
 
         Dim StrDefault As String = clsInfo.GetDefaultFields("SSO", PortalTab.SelectedTab.Text)
@@ -104,14 +106,12 @@ Partial Public Class frmSso
                     StrQuery = StrQuery & " where Properties In (" & Replace(Replace(Replace(AStrCol, "'", "''"), "[", "'"), "]", "'") & ")"
                 End If
                 If MBIsCustom Then
-                    Dim objConn As Object
                     objConn = GObjGlobal.OpenConnection(GStrFilterDBName)
                     If objConn Is Nothing Then Return Nothing
-                    Dim objRs As Object
                     objRs = GObjGlobal.OpenQuery("Select TabFields from tblReportTabs where ReportName =" & GObjGlobal.Quotes(MStrRepName) & "and TabTitle =" & GObjGlobal.Quotes(PortalTab.SelectedTab.Text), objConn)
-                    If objRs Is Nothing Then Return Nothing
+                    If objRs Is Nothing Then objConn.close() : objConn = Nothing : Return Nothing
 
-                    If objRs.State <> 1 Then Return Nothing
+                    If objRs.State <> 1 Then objRs = Nothing : objConn.close() : objConn = Nothing : Return Nothing
 
                     Dim StrSplit() As String
                     Dim StrSplit1() As String
@@ -165,6 +165,10 @@ Partial Public Class frmSso
 ' instead of a query.
 ErrHnd:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, CStr(Err.Erl), CStr(Err.Number), Err.Description, "")
+        If objRs IsNot Nothing AndAlso objRs.State = 1 Then objRs.close()
+        objRs = Nothing
+        If objConn IsNot Nothing AndAlso objConn.State = 1 Then objConn.close()
+        objConn = Nothing
         Return Nothing
 
     End Function
@@ -173,6 +177,7 @@ ErrHnd:
         On Error GoTo ErrHnd
         Dim objInfo As ARKSPSupport.SSO
         Dim strTab As String
+        Dim blnBegun As Boolean = False
 
         strTab = PortalTab.SelectedTab.Text
 
@@ -189,6 +194,7 @@ ErrHnd:
 
         Objfrm = Me
         BeginActivity()
+        blnBegun = True
 
         objInfo = clsInfo.GetInstance(False, MStrStdRepName, GObjGlobal, GStrDBName)
         objInfo.SetTabName(strTab)
@@ -209,6 +215,7 @@ ErrHnd:
         Exit Sub
 ErrHnd:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, CStr(Err.Erl), CStr(Err.Number), Err.Description, "")
+        If blnBegun Then EndActivity()
     End Sub
 
 End Class
