@@ -594,6 +594,7 @@ ErR:
         '06/Aug/2007 Fix for CASP-1418 end 
 
         ifrmSpecifyUrl.ShowDialog()
+        ifrmSpecifyUrl.Dispose()
         ifrmSpecifyUrl = Nothing
         ' Repaints once the modal dialog has closed.
         Me.Refresh()
