@@ -290,9 +290,11 @@ ErrHandler:
                 cmdEdit.Text = "&Edit..."
                 Dim strReportName As String
                 Dim StrCriteriaName As String
-                strReportName = Mid(grdCriteria.TextMatrix(grdCriteria.Row, 0), 1, grdCriteria.TextMatrix(grdCriteria.Row, 0).LastIndexOf(" ("))
-                StrCriteriaName = Mid(grdCriteria.TextMatrix(grdCriteria.Row, 0), grdCriteria.TextMatrix(grdCriteria.Row, 0).LastIndexOf(" (") + 3)
-                StrCriteriaName = Mid(StrCriteriaName, 1, Len(StrCriteriaName) - 1)
+                If grdCriteria.Rows > 1 AndAlso grdCriteria.TextMatrix(grdCriteria.Row, 0).LastIndexOf(" (") >= 0 Then
+                    strReportName = Mid(grdCriteria.TextMatrix(grdCriteria.Row, 0), 1, grdCriteria.TextMatrix(grdCriteria.Row, 0).LastIndexOf(" ("))
+                    StrCriteriaName = Mid(grdCriteria.TextMatrix(grdCriteria.Row, 0), grdCriteria.TextMatrix(grdCriteria.Row, 0).LastIndexOf(" (") + 3)
+                    If Len(StrCriteriaName) > 0 Then StrCriteriaName = Mid(StrCriteriaName, 1, Len(StrCriteriaName) - 1)
+                End If
                 grdCriteria.AutoSizeMode = VSFlex7U.AutoSizeSettings.flexAutoSizeColWidth
                 grdCriteria.AutoSize(0, grdCriteria.Cols - 1)
                 ' The resize handler is run once after auto-sizing, with zero event arguments and
