@@ -256,7 +256,7 @@ ErrHandler:
             lobjTV = Nothing
         End If
         grdVirtualServer.AutoSizeMode = Vsflex7u.AutoSizeSettings.flexAutoSizeColWidth
-        grdVirtualServer.AutoSize(0, grdSiteUrl.Cols - 1)
+        grdVirtualServer.AutoSize(0, grdVirtualServer.Cols - 1)
 
         Exit Sub
 ErrHandler:
