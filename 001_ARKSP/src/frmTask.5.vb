@@ -60,7 +60,7 @@ PROC_ERR:
             LObjRs1 = Nothing
         End If
         GrdListUrl.AutoSizeMode = VSFlex7U.AutoSizeSettings.flexAutoSizeColWidth
-        GrdListUrl.AutoSize(0, grdSiteUrl.Cols - 1)
+        GrdListUrl.AutoSize(0, GrdListUrl.Cols - 1)
 
         Exit Sub
 PROC_ERR:
@@ -290,6 +290,12 @@ PROC_ERR:
         Exit Function
 PROC_ERR:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description, "")
+        On Error GoTo -1
+        On Error Resume Next
+        If Not LObjRs Is Nothing Then LObjRs.Close()
+        LObjRs = Nothing
+        If Not LObjCn Is Nothing Then LObjCn.Close()
+        LObjCn = Nothing
         Return ""
     End Function
     ''' <summary>
