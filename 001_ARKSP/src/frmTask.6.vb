@@ -97,7 +97,14 @@ PROC_ERR:
 PROC_ERR:
         ' There is no Resume here, so the first failing row ends the save and later rows are not
         ' written.
-        GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, GrdExport.TextMatrix(IntForLoop, 4) & "         " & GrdExport.TextMatrix(IntForLoop, 6))
+        Dim strRow As String = ""
+        If IntForLoop < grdVirtualServer.Rows Then strRow = grdVirtualServer.TextMatrix(IntForLoop, 0) & "         " & grdVirtualServer.TextMatrix(IntForLoop, 2)
+        GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, strRow)
+        ' Closing the connection also closes the recordset opened on it.
+        If Not (objCon Is Nothing) Then
+            If objCon.State = 1 Then objCon.Close()
+            objCon = Nothing
+        End If
     End Sub
 
     ''' <summary>
@@ -131,7 +138,9 @@ PROC_ERR:
 39:     End If
         Exit Sub
 PROC_ERR:
-        GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, GrdExport.TextMatrix(IntForLoop, 4) & "         " & GrdExport.TextMatrix(IntForLoop, 6))
+        Dim strRow As String = ""
+        If IntForLoop < grdSiteUrl.Rows Then strRow = grdSiteUrl.TextMatrix(IntForLoop, 0) & "         " & grdSiteUrl.TextMatrix(IntForLoop, 2)
+        GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, strRow)
     End Sub
 
     ''' <summary>
@@ -168,7 +177,9 @@ PROC_ERR:
 39:     End If
         Exit Sub
 PROC_ERR:
-        GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, GrdExport.TextMatrix(IntForLoop, 4) & "         " & GrdExport.TextMatrix(IntForLoop, 6))
+        Dim strRow As String = ""
+        If IntForLoop < GrdListUrl.Rows Then strRow = GrdListUrl.TextMatrix(IntForLoop, 0) & "         " & GrdListUrl.TextMatrix(IntForLoop, 2)
+        GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, strRow)
     End Sub
 
 #End Region
