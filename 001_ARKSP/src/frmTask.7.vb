@@ -79,12 +79,17 @@ Partial Public Class frmTask
             End If
             objRs.Close()
             objRs = Nothing
+            objConn.Close()
+            objConn = Nothing
         End If
-        objConn.Close()
-        objConn = Nothing
         Exit Sub
 ErrSubB:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
+        ' Closing the connection also closes the recordset opened on it, dropping an unfinished row.
+        If Not objConn Is Nothing Then
+            objConn.Close()
+            objConn = Nothing
+        End If
         Exit Sub
     End Sub
 
@@ -172,6 +177,11 @@ ErrSubB:
 ErrSubB:
         ' Columns 4 and 6 of the failing row are added to the log.
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, GrdExport.TextMatrix(I, 4) & "         " & GrdExport.TextMatrix(I, 6))
+        ' Closing the connection also closes the recordset opened on it, dropping an unfinished row.
+        If Not objConn Is Nothing Then
+            objConn.Close()
+            objConn = Nothing
+        End If
         Exit Sub
     End Sub
 
