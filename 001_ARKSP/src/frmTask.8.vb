@@ -28,7 +28,7 @@ Partial Public Class frmTask
         LStrReportAnalyzerPath = Environment.CurrentDirectory
         LStrScheduleApp = LStrReportAnalyzerPath + "\QuadaRa.Exe"
 
-        LObjTask = LObjService.EditTask(TxtTaskName.Text)
+        LObjTask = LObjService.EditTask(TxtTaskName.Text.Trim)
         If txtRunas.Text <> "" Then
             If txtRunas.Text <> MStrAccount Then
                 LObjTask.account = txtRunas.Text
@@ -225,8 +225,8 @@ LineError:
 
                         Loop
 
-                        LTVSelectedNode = LTVSelectedNode.NextNode
                     End If
+                    LTVSelectedNode = LTVSelectedNode.NextNode
                 Loop
             End If
 
