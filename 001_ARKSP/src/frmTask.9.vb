@@ -229,6 +229,8 @@ Err_Renamed:
         End If
 
         ANodeSavedReport = (AReportNode.Nodes(0))
+        Dim StrDefaultFileOptions As String = StrFileOptions
+        Dim StrDefaultFileName As String = Str
 
         Do While Not ANodeSavedReport Is Nothing
             If ANodeSavedReport.ImageIndex = 17 Then
@@ -262,6 +264,8 @@ Err_Renamed:
             End If
             ' Reset for each child so a value can't carry over to the next saved report.
             StrReportURL = ""
+            StrFileOptions = StrDefaultFileOptions
+            Str = StrDefaultFileName
             ANodeSavedReport = ANodeSavedReport.NextNode
         Loop
         ' Cell text contains line breaks, so row heights are fitted to show them.
