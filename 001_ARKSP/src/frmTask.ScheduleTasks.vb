@@ -163,7 +163,7 @@ ErrHandler:
 2:      Tn = Tv_ReportSelection.SelectedNode
 
 
-3:      If Tn Is Nothing OrElse Tn.ImageIndex = 11 OrElse Tn.ImageIndex = 5 Then Exit Sub
+3:      If Tn Is Nothing OrElse Tn.ImageIndex = 11 OrElse Tn.ImageIndex = 5 OrElse Tn.ImageIndex = 19 Then Exit Sub
 4:      If e.KeyChar = " " Then
 6:          If (Tn.ImageIndex = 16) Or (Tn.ImageIndex = -1) Then
 7:              Tn.ImageIndex = 17
@@ -321,6 +321,7 @@ ErrHandler:
                 objSPwebSite.Close()
                 objSPwebSite.Dispose()
                 objSPwebSite = Nothing
+                objSPSite.Dispose()
 
                 GC.Collect()
             ElseIf strRepName = "LIST" Then
@@ -543,6 +544,7 @@ ErrHandler:
     Private Sub DeleteDatabases()
         'Deletes the records corresponding to the Taskname.
         With GObjGlobal.OpenConnection(GStrFilterDBName)
+          Try
             .Execute("DELETE * FROM TblSchedule       " & _
                      "WHERE trim(TaskName)=" & (GObjGlobal.Quotes((Me.TxtTaskName.Text))))
             .Execute("DELETE * FROM TblCriteria       " & _
@@ -553,8 +555,10 @@ ErrHandler:
                      "WHERE trim(TaskName)=" & (GObjGlobal.Quotes((Me.TxtTaskName.Text))))
             .Execute("DELETE * FROM TblList           " & _
                      "WHERE trim(TaskName)=" & (GObjGlobal.Quotes((Me.TxtTaskName.Text))))
-            ' Close is only reached when all five deletes succeed.
+          Finally
+            ' Close is reached whether or not all five deletes succeed.
             .close()
+          End Try
         End With
     End Sub
 
