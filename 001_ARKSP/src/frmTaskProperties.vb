@@ -317,6 +317,7 @@ L0:
             End If
 
             'Export tag
+            If Not ClnScheduleRs Is Nothing Then ClnScheduleRs.Close()
             ClnScheduleRs = GObjGlobal.OpenQuery("Select * from tblSchedule where TaskName =" & GObjGlobal.Quotes(AStrTaskName) & " and ReportName =" & GObjGlobal.Quotes(StrScheduleTabName & " (" & StrScheduleReportName & ")"), ClnConnection)
 
             ' A report with no tblSchedule row keeps blank Export, Publish, Print and File cells.
@@ -385,6 +386,8 @@ L0:
         Exit Sub
 L0:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Erl, Err.Number, Err.Description, "")
+        If Not ClnQuery Is Nothing Then ClnQuery.Close()
+        If Not ClnConnection Is Nothing Then ClnConnection.Close()
         ClearStatus()
 
     End Sub
