@@ -159,6 +159,7 @@ Partial Public Class frmlistdetails
             List = GetListFromUrl(Path, True)
             If List Is Nothing Then
                 VSFlexGrd.Rows = 1
+                EndActivity()
                 Exit Sub
             End If
         End If
@@ -219,7 +220,7 @@ Partial Public Class frmlistdetails
                 rs = GObjGlobal.OpenQuery("Select * from tblErrorReport", objConn)
                 If rs.State = 1 Then
                     Do Until rs.Eof
-                        If (rs.Fields("ReportCategory").value = MStrRepName) And (rs.Fields("ReportName").value = PortalTab.SelectedTab.Text) And (rs.Fields("URL").value = ARKSPSupport.clsInfo.GetURLFromDescription(GObjGlobal, arr1(i).ToString)) Then
+                        If (rs.Fields("ReportCategory").value = MStrRepName) And (rs.Fields("ReportName").value = PortalTab.SelectedTab.Text) And (rs.Fields("URL").value = arr1(i).ToString) Then
                             blnIsInError = True
                             Exit Do
                         Else
