@@ -52,10 +52,10 @@ Partial Module modFunctions
                 Grd.ColSort(k) = VSFlex7U.SortSettings.flexSortNone
                 Select Case Grd.ColData(CurrCol)
                     Case 1, 3, 5
-                        If Grd.ColData(CurrCol) = 1 Then
+                        If Grd.ColData(k) = 1 Or Grd.ColData(k) = 2 Then
                             Grd.ColSort(k) = VSFlex7U.SortSettings.flexSortStringNoCaseAscending
                         Else
-                            If Grd.ColData(CurrCol) = 3 Then
+                            If Grd.ColData(k) = 3 Or Grd.ColData(k) = 4 Then
                                 Grd.ColSort(k) = VSFlex7U.SortSettings.flexSortNumericAscending
                             Else
                                 Grd.ColSort(k) = VSFlex7U.SortSettings.flexSortGenericAscending
