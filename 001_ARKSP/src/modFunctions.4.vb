@@ -48,10 +48,10 @@ Partial Module modFunctions
 19:                 .set_ColSort(I, VSFlex7U.SortSettings.flexSortNone)
 20:                 Select Case .get_ColData(CurrCol)
                         Case 0, 2
-21:                         .set_ColSort(I, IIf(.get_ColData(CurrCol) = 0, VSFlex7U.SortSettings.flexSortStringNoCaseAscending, VSFlex7U.SortSettings.flexSortNumericAscending))
+21:                         .set_ColSort(I, IIf(.get_ColData(I) = 0 Or .get_ColData(I) = 1, VSFlex7U.SortSettings.flexSortStringNoCaseAscending, VSFlex7U.SortSettings.flexSortNumericAscending))
 22:
                         Case 1, 3
-23:                         .set_ColSort(I, IIf(.get_ColData(I) = 0, VSFlex7U.SortSettings.flexSortStringNoCaseDescending, VSFlex7U.SortSettings.flexSortNumericDescending))
+23:                         .set_ColSort(I, IIf(.get_ColData(I) = 0 Or .get_ColData(I) = 1, VSFlex7U.SortSettings.flexSortStringNoCaseDescending, VSFlex7U.SortSettings.flexSortNumericDescending))
 24:
                     End Select
 25:                 Select Case .get_ColData(I)
@@ -299,11 +299,12 @@ CatchErr:
 4:      StrVal = StrVal.Replace("</p>", vbCrLf)
 5:      StrVal = StrVal.Replace("<Br>", vbCrLf)
 6:      StrVal = StrVal.Replace("<Br/>", vbCrLf)
-7:      StrVal = StrVal.Replace("<Br>", vbCrLf)
+7:      StrVal = StrVal.Replace("<br>", vbCrLf)
 
 8:      first = InStr(StrVal, "<")
 9:      While first > 0
 10:         last = InStr(first, StrVal, ">")
+            If last = 0 Then Exit While
 
 11:         StrVal = Replace(StrVal, Mid(StrVal, first, last - first + 1), "")
 12:         first = InStr(StrVal, "<")
