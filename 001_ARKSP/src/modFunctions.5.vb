@@ -51,6 +51,10 @@ Partial Module modFunctions
 
 ErrHandler:
         GObjGlobal.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description, "")
+        If Not lObjRsRs Is Nothing Then lObjRsRs.close()
+        lObjRsRs = Nothing
+        If Not lObjAdo Is Nothing Then lObjAdo.close()
+        lObjAdo = Nothing
 
     End Function
 
@@ -212,7 +216,7 @@ ErrHandler:
 
         If Err.Number Then
             GetScheduleDescription = "Error: Unable to create schedule component."
-            GObjGlobal.Log_Error("Mod Functions", System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number, Err.Description, "ModGlob", "GetScheduleDescription")
+            GObjGlobal.Log_Error("Mod Functions", System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description, "")
             Exit Function
         End If
 
@@ -308,9 +312,13 @@ ErrHandler:
                 '-- Get the timezone values from Subweb
                 LObjGlobalAdmin = New STB.SPGlobalAdmin
 
-                For LIntCnt = 0 To LObjGlobalAdmin.TimeZones.Count - 1
-                    ACmbField.Items.Add(LObjGlobalAdmin.TimeZones.Item(LIntCnt).Description)
-                Next LIntCnt
+                Try
+                    For LIntCnt = 0 To LObjGlobalAdmin.TimeZones.Count - 1
+                        ACmbField.Items.Add(LObjGlobalAdmin.TimeZones.Item(LIntCnt).Description)
+                    Next LIntCnt
+                Finally
+                    LObjGlobalAdmin.Dispose()
+                End Try
 
             Case "Last Compilation", "Last Rule Update"
                 '-- Added for 4303
