@@ -50,6 +50,8 @@ Partial Module modFunctions
         If Not GBlnIsVS Then
             If LObjSPWeb Is Nothing = True Or LObjSPWeb.Configuration = -1 Then
                 MessageBox.Show("Unable to retrieve '" & AStrURL & "' information. Please ensure the site template is assigned properly.", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                LObjSPWeb.Dispose()
+                LObjSPSite.Dispose()
                 Return False
             End If
         End If
@@ -57,6 +59,8 @@ Partial Module modFunctions
         ' A web whose template is SPSBWEB is refused with the same message as an invalid URL.
         If LObjSPWeb Is Nothing OrElse LObjSPWeb.WebTemplate = "SPSBWEB" Then
             MessageBox.Show("Unable to connect to " & GObjGlobal.Quotes(AStrURL) & ". Please ensure the URL is valid.", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            If Not LObjSPWeb Is Nothing Then LObjSPWeb.Dispose()
+            LObjSPSite.Dispose()
             Return False
         End If
 
@@ -65,6 +69,8 @@ Partial Module modFunctions
         LObjSPWeb.Close()
         LObjSPWeb.Dispose()
         LObjSPWeb = Nothing
+        LObjSPSite.Dispose()
+        LObjSPSite = Nothing
         GC.Collect()
         SetStatus("Connecting to the site")
         ' The "A" or "S" prefix on Input records whether the URL was taken as an area or
@@ -80,6 +86,8 @@ Partial Module modFunctions
         End If
         Return True
 L0:
+        If Not LObjSPWeb Is Nothing Then LObjSPWeb.Dispose()
+        If Not LObjSPSite Is Nothing Then LObjSPSite.Dispose()
         MessageBox.Show("Unable to connect to " & GObjGlobal.Quotes(AStrURL) & ". Please ensure the URL is valid.", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Return False
     End Function
@@ -99,16 +107,20 @@ L0:
             LObjSPWeb.Close()
             LObjSPWeb.Dispose()
             LObjSPWeb = Nothing
+            LObjSPSite.Dispose()
             GC.Collect()
             Return False
         End If
         LObjSPWeb.Close()
         LObjSPWeb.Dispose()
         LObjSPWeb = Nothing
+        LObjSPSite.Dispose()
         GC.Collect()
         Return True
 
 L0:
+        If Not LObjSPWeb Is Nothing Then LObjSPWeb.Dispose()
+        If Not LObjSPSite Is Nothing Then LObjSPSite.Dispose()
         GObjGlobal.Log_Error(Name, Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
         MessageBox.Show("Unable to find the destination folder. Ensure the folder exists.", AStrURL, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Return False
@@ -145,6 +157,8 @@ L0:
                         Next
 24:
                     End If
+                    GOBJSPS.Close()
+                    GOBJSPS.Dispose()
 25:
                 End If
 26:
@@ -161,6 +175,8 @@ L0:
                     Next
 34:
                 End If
+                GOBJSPS.Close()
+                GOBJSPS.Dispose()
 35:
             End If
 36:
@@ -456,9 +472,12 @@ L0:
 6:          LObjSPWeb.Close()
         LObjSPWeb.Dispose()
 7:          LObjSPWeb = Nothing
+        LObjSPSite.Dispose()
         GC.Collect()
 8:          Return True
 L0:
+        If Not LObjSPWeb Is Nothing Then LObjSPWeb.Dispose()
+        If Not LObjSPSite Is Nothing Then LObjSPSite.Dispose()
         GObjGlobal.Log_Error(Name, Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AStrURL)
         Return False
     End Function
