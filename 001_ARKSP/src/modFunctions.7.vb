@@ -95,7 +95,7 @@ Partial Module modFunctions
         ' comparison below.
         OBjSPListCollection.IncludeRootFolder = True
         For Each OBJlist In OBjSPListCollection
-            If LCase(OBJlist.ParentWeb.Url & "/" & OBJlist.RootFolder.Url) = LCase(AStrUrl) Then
+            If LCase(OBJlist.ParentWeb.Url & "/" & OBJlist.RootFolder.Url) = LCase(If(AStrUrl.EndsWith("/"), Mid(AStrUrl, 1, AStrUrl.Length - 1), AStrUrl)) Then
                 blnListConnected = True
                 Exit For
             End If
@@ -135,6 +135,7 @@ HandleErr:
 
         If Not ((LCase(AStrUrl).StartsWith("http://")) Or (LCase(AStrUrl).StartsWith("https://"))) Then
             ShowMessage("Invalid URI. The format of the URL could not be determined.", MessageBoxIcon.Exclamation)
+            Return False
         End If
 
 1:
