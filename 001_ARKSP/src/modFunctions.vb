@@ -93,10 +93,10 @@ Partial Module modFunctions
         End If
         GObjGlobal.Log_Error("-App End-")
         GObjGlobal = Nothing
-        If System.IO.File.Exists(Application.StartupPath & "\Log\ARKSPErrorLog.txt") = True Then
+        If System.IO.File.Exists(GStrLogPath) = True Then
 
 1:
-            FSO = File.OpenText(Application.StartupPath & "\Log\ARKSPErrorLog.txt")
+            FSO = File.OpenText(GStrLogPath)
             strText = FSO.ReadToEnd
             FSO.Close()
 
@@ -107,7 +107,7 @@ Partial Module modFunctions
             If Val(strText.Length / (1024 * 1024)) > Val(25) Then
                 ' Deletes the whole Log folder recursively, so any other file kept there is
                 ' removed along with the log.
-                Directory.Delete((Application.StartupPath & "\Log"), True)
+                Directory.Delete((GStrAppDir & "Log"), True)
 
             End If
         End If
@@ -346,6 +346,7 @@ ErrHnd:
     Public Sub CleanUpTaskHistory()
         Dim frmCleanupTask As New frmCleanupTaskHistory
         frmCleanupTask.ShowDialog()
+        frmCleanupTask.Dispose()
         frmCleanupTask = Nothing
     End Sub
 End Module
