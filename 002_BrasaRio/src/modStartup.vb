@@ -97,6 +97,9 @@ Err_Main:
         frmGUIUninstall.Hide()
 
 Err_CheckTasks:
+        If Not objdbRead Is Nothing Then
+            If objdbRead.State <> 0 Then objdbRead.Close()
+        End If
     End Sub
 
     Public Sub ClearDirectories()
