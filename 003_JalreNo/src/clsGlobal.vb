@@ -39,7 +39,7 @@ Public Class clsGlobal
         Exit Function
 
 L0:
-        Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description)
+        Log_Error(GCStr_Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description)
         CreateMDB = False
     End Function
 
@@ -81,7 +81,7 @@ l0:
         Return lObj_Query
 
 l0:
-        Log_Error(GCStr_Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AStr_Query & ", " & AObj_Cn.ConnectionString)
+        Log_Error(GCStr_Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AStr_Query & ", " & If(AObj_Cn Is Nothing, "", AObj_Cn.ConnectionString))
         lObj_Query = Nothing
 
         OpenQuery = Nothing
@@ -95,6 +95,11 @@ l0:
         Dim Lbln_Blank As Boolean
         ObjDbCon = OpenConnection(AStr_DBPath)
         ObjRs = OpenQuery(AStr_Query, ObjDbCon)
+        If ObjRs Is Nothing Then
+            If ObjDbCon IsNot Nothing Then ObjDbCon.close()
+            ObjDbCon = Nothing
+            Return False
+        End If
         ' This is True when the query yields at least one row, despite the variable's name.
         Lbln_Blank = Not ObjRs.Eof
         ObjRs.close()
@@ -124,6 +129,8 @@ l0:
 
 L0:
         Log_Error(GCStr_Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AStr_DBPath & "," & AStr_Query & ", " & AStr_Where)
+        If ObjDBCon IsNot Nothing AndAlso ObjDBCon.State <> 0 Then ObjDBCon.close()
+        ObjDBCon = Nothing
         Zap = False
     End Function
 
@@ -145,6 +152,8 @@ L0:
         Exit Function
 L0:
         Log_Error("modFunctions", "ExecuteQuery", Err.Erl, Err.Number, Err.Description, AStr_Query & "," & AStr_DBPath)
+        If ObjCn IsNot Nothing AndAlso ObjCn.State <> 0 Then ObjCn.Close()
+        ObjCn = Nothing
         ExecuteQuery = False
     End Function
 
