@@ -25,9 +25,9 @@ Partial Public Class frmSchedule
         RsDtStartTime = RsDtStartTime.AddSeconds(LDtStartTime.Second)
         'Display Start Time
         Lbl_Start.Text = "Start Time: " & LDtStartTime.ToLongDateString & " " & LDtStartTime.ToShortTimeString
-        ' For 3 Mar 2024 14:05:09 this gives "03_03_2024_02_05_09", because "hh" is the 12-hour
-        ' clock with no AM/PM marker.
-        LStrStartTime = LDtStartTime.ToString("dd_MM_yyyy_hh_mm_ss")
+        ' For 3 Mar 2024 14:05:09 this gives "03_03_2024_14_05_09", because "HH" is the 24-hour
+        ' clock.
+        LStrStartTime = LDtStartTime.ToString("dd_MM_yyyy_HH_mm_ss")
         'Set the path to store the data collected
         LStrAppDir = Application.StartupPath
         LStrAppDir = LStrAppDir & IIf(LStrAppDir.EndsWith("\"), "", "\")
