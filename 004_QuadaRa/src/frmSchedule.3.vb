@@ -83,6 +83,11 @@ Partial Public Class frmSchedule : Inherits System.Windows.Forms.Form
 
             LObj_RsCriteria = MObjGlobal.OpenQuery("Select * from tblCriteria where TaskName=" & MObjGlobal.Quotes(LStrTaskName) & " and ReportName = " & MObjGlobal.Quotes(MStrRepName) & " and TabName = " & MObjGlobal.Quotes(MStrTabName), LObj_RsReportName)
 
+            If LObj_RsCriteria Is Nothing Then
+                MObjGlobal.Log_Error("Schedule skipped due to error in retrieving criteria details.")
+                GoTo NextSchedule
+            End If
+
             Do While Not LObj_RsCriteria.Eof
 
                 MStrUrl = LObj_RsCriteria("URL").value.ToString
@@ -218,6 +223,7 @@ NextCriteria:
             LObj_RsCriteria.Close()
             LObj_RsCriteria = Nothing
 
+NextSchedule:
             ' The bar steps once per schedule row, not once per criterion.
             GProgress.PerformStep()
 
