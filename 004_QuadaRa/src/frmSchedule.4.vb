@@ -92,7 +92,7 @@ Partial Public Class frmSchedule
 
 			RSTab = MObjGlobal.OpenQuery("Select * from tblCriteria where TaskName=" & MObjGlobal.Quotes(LStrTaskName) & " and ReportName = " & MObjGlobal.Quotes(MStrRepName) & " and TabName = " & MObjGlobal.Quotes(MStrTabName), FetchDB)          '## Open recordset of the details
 
-			Do While Not RSTab.Eof
+			Do While RSTab IsNot Nothing AndAlso Not RSTab.Eof
 
 				BResult = False
 				MBlnPrinted = False
@@ -123,6 +123,8 @@ Partial Public Class frmSchedule
 26:						RSUrl = MObjGlobal.OpenQuery("Select * from tblReportHdr where ReportName=" & MObjGlobal.Quotes(MStrReportName), FetchDB)
 27:						If Not RSUrl.Eof Then
 							MStrReportKey = RSUrl("SrcReportKey").value.ToString
+						Else
+							MStrReportKey = ""
 						End If
 						MBIsCustom = True
 						RSUrl.Close()
@@ -313,7 +315,7 @@ Partial Public Class frmSchedule
 						'   Export the spreadsheet for each report
 						'------------------------------------------------------------------
 
-						If MBPrint = True Or MStrPublishFormat = "HTML" Then
+						If MStrPublishURL = "" Or MStrPublishFormat = "HTML" Then
 							' An exporter is created here only for HTML publishing. Printing alone
 							' reuses whatever MObjExporter already holds.
 							If MStrPublishFormat = "HTML" Then
@@ -358,7 +360,7 @@ Partial Public Class frmSchedule
 				RSTab.MoveNext()
 			Loop
 
-			If BBurst Then
+			If BBurst AndAlso RSTab IsNot Nothing Then
 				RSTab.Close()
 				RSTab = Nothing
 			End If
