@@ -38,9 +38,9 @@ Partial Public Class frmSchedule
                     MObjExporter.AddTabs(LObjRs.Fields("URL").Value.ToString)
                     LObjRs.MoveNext()
                 Loop
+                LObjRs.Close()
+                LObjRs = Nothing
             End If
-            LObjRs.Close()
-            LObjRs = Nothing
             LObjCn.Close()
             LObjCn = Nothing
         End If
@@ -56,6 +56,7 @@ Partial Public Class frmSchedule
         On Error GoTo ErrHandler
         Dim blnExportPerformance As Boolean = True 'setting variable to true by default to execute export
         Dim LObjRs As Object
+        objRs = Nothing
 
         ' ExportFullPath is ByVal, so the value returned here is seen only inside this method and
         ' the calls it makes.
@@ -184,6 +185,12 @@ ErrHandler:
         ' on), which is why those labels sit in the body. Any error lands here, is logged, and the
         ' method returns, so the ByRef flags keep whatever they held at that point.
         MObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
+        If Not objRs Is Nothing Then objRs.close()
+        If Not LObjRs Is Nothing Then LObjRs.Close()
+        If MBExport AndAlso Not MObjExporter Is Nothing Then
+            MObjExporter.CloseExport()
+            MObjExporter = Nothing
+        End If
     End Sub
 
     ''' <summary>
