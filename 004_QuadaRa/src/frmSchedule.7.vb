@@ -53,15 +53,15 @@ Partial Public Class frmSchedule
                 ' "00010101000000" and one second later gives "00010101000001". Every occurrence
                 ' in the column list is replaced.
                 AStrCols = Replace(AStrCols, "[Last Compilation]", "iif(Format([Last Compilation], 'yyyyMMddHHmmss')= " & MObjGlobal.Quotes(Format(Date.MinValue.AddSeconds(1), "yyyyMMddHHmmss")) & _
-                                       "'Not applicable'" & ",iif(Format([Last Compilation], 'yyyyMMddHHmmss')= " & _
+                                       ",'Not applicable'" & ",iif(Format([Last Compilation], 'yyyyMMddHHmmss')= " & _
                                         MObjGlobal.Quotes(Format(Date.MinValue, "yyyyMMddHHmmss")) & _
-                                        "'Not compiled', [Last Compilation])) as [Last Compilation]")
+                                        ",'Not compiled', [Last Compilation])) as [Last Compilation]")
             End If
             If InStr(AStrCols, "[Last Rule Update]") > 0 Then
                 AStrCols = Replace(AStrCols, "[Last Rule Update]", "iif(Format([Last Rule Update], 'yyyyMMddHHmmss')= " & MObjGlobal.Quotes(Format(Date.MinValue.AddSeconds(1), "yyyyMMddHHmmss")) & _
-                                       "'Not applicable'" & ",iif(Format([Last Rule Update], 'yyyyMMddHHmmss')= " & _
+                                       ",'Not applicable'" & ",iif(Format([Last Rule Update], 'yyyyMMddHHmmss')= " & _
                                         MObjGlobal.Quotes(Format(Date.MinValue, "yyyyMMddHHmmss")) & _
-                                        "'Not compiled', [Last Rule Update])) as [Last Rule Update]")
+                                        ",'Not compiled', [Last Rule Update])) as [Last Rule Update]")
             End If
             ' An empty or all-blank column list selects every column.
             GetPortalQuery = "SELECT " & IIf(AStrCols.Trim() <> "", AStrCols, "*") & " From " & MStrTableName
