@@ -148,6 +148,7 @@ Partial Public Class frmSchedule
             Case "Web Parts"
                 Return "Select [Web URL]" & IIf(VB.InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & IIf(VB.InStr(AStrCols, "[Web Part Title]") > 0, ", [Web Part Title]", "") & IIf(VB.InStr(AStrCols, "[Web Part Name]") > 0, ", [Web Part Name]", "") & IIf(VB.InStr(AStrCols, "[Parent Folder]") > 0, ", [Parent Folder]", "") & IIf(VB.InStr(AStrCols, "[Author]") > 0, ", [Author]", "") & IIf(VB.InStr(AStrCols, "[Created On]") > 0, ", [Created On]", "") & IIf(VB.InStr(AStrCols, "[Last Modified]") > 0, ", [Last Modified]", "") & IIf(VB.InStr(AStrCols, "[Size (in KB)]") > 0, ", [Size (in KB)]", "") & " From " & MStrTableName & " " & SubQuery(CInt(AStrConnectionType))
         End Select
+        Exit Function
 PROC_ERR:
         ' The form name, method name, Erl, error number and description are logged. The error is
         ' not rethrown to the caller.
