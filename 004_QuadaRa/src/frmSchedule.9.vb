@@ -281,13 +281,13 @@ Partial Public Class frmSchedule
                 ' The List Visits query already ends in its Where(...) join condition, so its
                 ' filter is appended with AND rather than WHERE. The same holds for connection
                 ' types 2 and 3.
-                strQuery = strQuery & " AND ([ListName]=" & MObjGlobal.Quotes(MStrListName) & " AND  [SiteName] =" & MObjGlobal.Quotes(MStrUrl) & " OR" & " [SiteName] =" & MObjGlobal.Quotes(MStrUrl & "/") & ")"
+                strQuery = strQuery & " AND ([ListName]=" & MObjGlobal.Quotes(MStrListName) & " AND ([SiteName] =" & MObjGlobal.Quotes(MStrUrl) & " OR" & " [SiteName] =" & MObjGlobal.Quotes(MStrUrl & "/") & "))"
             ElseIf MStrTabName = "List Hits Summary" Then
-                strQuery = strQuery & " WHERE ([ListName]=" & MObjGlobal.Quotes(MStrListName) & " AND  [SiteName] =" & MObjGlobal.Quotes(MStrUrl) & " OR" & " [SiteName] =" & MObjGlobal.Quotes(MStrUrl & "/") & ")"
+                strQuery = strQuery & " WHERE ([ListName]=" & MObjGlobal.Quotes(MStrListName) & " AND ([SiteName] =" & MObjGlobal.Quotes(MStrUrl) & " OR" & " [SiteName] =" & MObjGlobal.Quotes(MStrUrl & "/") & "))"
             ElseIf MStrTabName = "Last Deleted Items" Or MStrTabName = "Last Deleted Items (Library only)" Then
-                strQuery = strQuery & " WHERE ([ListName]=" & MObjGlobal.Quotes(MStrListName) & " AND [Item URL] LIKE " & MObjGlobal.Quotes(MStrUrl & "/%") & " OR" & " [Item URL] LIKE " & MObjGlobal.Quotes(MStrUrl & "/%") & ")"
+                strQuery = strQuery & " WHERE ([ListName]=" & MObjGlobal.Quotes(MStrListName) & " AND ([Item URL] LIKE " & MObjGlobal.Quotes(MStrUrl & "/%") & " OR" & " [Item URL] LIKE " & MObjGlobal.Quotes(MStrUrl & "/%") & "))"
             Else
-                strQuery = strQuery & " WHERE [ListName]=" & MObjGlobal.Quotes(MStrListName) & " AND  [SiteName] =" & MObjGlobal.Quotes(MStrUrl) & " OR" & " [SiteName] =" & MObjGlobal.Quotes(MStrUrl & "/")
+                strQuery = strQuery & " WHERE [ListName]=" & MObjGlobal.Quotes(MStrListName) & " AND ([SiteName] =" & MObjGlobal.Quotes(MStrUrl) & " OR" & " [SiteName] =" & MObjGlobal.Quotes(MStrUrl & "/") & ")"
             End If
 
             'Date : 2008/10/7, Issue : 1385
@@ -330,7 +330,7 @@ Partial Public Class frmSchedule
                 If Not strListType = "All" Then
                     strListType = ARKSPSupport.clsInfo.GetListTemplate(MStrUrl, strListType)
                     'SV 30
-                    strQuery = strQuery & " WHERE " & strWhere & " [Web URL] =" & MObjGlobal.Quotes(MStrUrl) & " OR [Web URL] " & " Like " & MObjGlobal.Quotes(MStrUrl & "/%") & " and [Base Template]=" & MObjGlobal.Quotes(strListType) & ")"
+                    strQuery = strQuery & " WHERE " & strWhere & " ([Web URL] =" & MObjGlobal.Quotes(MStrUrl) & " OR [Web URL] " & " Like " & MObjGlobal.Quotes(MStrUrl & "/%") & ") and [Base Template]=" & MObjGlobal.Quotes(strListType) & ")"
 
                 Else
                     ' LIKE MStrUrl & "/%" adds every URL below the site to the exact match on the
@@ -362,7 +362,7 @@ Partial Public Class frmSchedule
                 ' Val reads only the leading number of the second group-by line, so "10" gives top
                 ' 10 and text with no leading digits gives 0.
                 strQuery = strQuery & " And [Size (in MB)] in (select top " & Val(strTemp1) & " [Size (in MB)] from " & MStrTableName & " group by [Size (in MB)] order by [Size (in MB)] Desc) And [Size (in MB)] <> 0"
-            Case "Version History"
+            Case "Version History", "Version History (Library only)"
                 ' Version History keeps documents whose version count is among the top N distinct
                 ' counts. Unlike the two tabs above, zero is not excluded.
                 strQuery = strQuery & " And [Number of Versions] in (select top " & Val(strTemp1) & " [Number of Versions] from " & MStrTableName & " group by [Number of Versions] order by [Number of Versions] Desc)"
