@@ -185,7 +185,7 @@ ErrorHandler:
                            IIf(InStr(AStrCols, "[Page Hits]") > 0, ", B.[Page Hits]", "") & _
                           IIf(InStr(AStrCols, "[Client IP Address]") > 0, ", A.[Client IP Address]", "") & _
                           " from " & MStrTableName & " A, (select [Virtual Server], [Visited Date], [User], [Page URL], count([Page URL]) as [Page Hits] from " & MStrTableName & " Group by [Virtual Server], [Visited Date], User, [Page URL]) B " & _
-                          " Where (A.[Page URL] = B.[Page URL] and Format(A.[Visited Date], 'yyyyMMddHHmmss') = Format(B.[Visited Date], 'yyyyMMddHHmmss') " & _
+                          " Where (A.[Page URL] = B.[Page URL] and A.[User] = B.[User] and Format(A.[Visited Date], 'yyyyMMddHHmmss') = Format(B.[Visited Date], 'yyyyMMddHHmmss') " & _
                           " and A.[Virtual Server] = B.[Virtual Server])"
                 ' Matches the site URL both with and without a trailing slash. This branch returns
                 ' early, so the Maximum Alerts and time-out rewrites below never apply to it.
