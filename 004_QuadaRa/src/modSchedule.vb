@@ -173,7 +173,9 @@ CheckWss_Error:
             Return True
         End If
 
-        MObjGlobal.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
+        If Not IsNothing(MObjGlobal) Then
+            MObjGlobal.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
+        End If
         MObjWssKey.Close()
         Return True
 
