@@ -511,6 +511,7 @@ L0:
 
             If LObj_Grid.Rows = 1 Then
                 .WriteLine("No data is available.")
+                .WriteLine("</Report>")
 4:
             Else
 5:              With LObj_Grid
@@ -627,7 +628,7 @@ L0:
     End Function
 
     Function DblQuotes(ByVal Data As Object) As String
-        DblQuotes = """" & Data & """"
+        DblQuotes = """" & Replace(Data, """", """""") & """"
     End Function
 
     Private Function JetName(ByVal AStr_Name As String) As String
@@ -677,6 +678,7 @@ L0:
 
         adoCatalog = Nothing
         adoTable = Nothing
+        adoConn.Close()
         adoConn = Nothing
 
     End Function
