@@ -98,7 +98,7 @@ Partial Public Class List
                             MObj_Rs.fields("Created Date") = web.RegionalSettings.TimeZone.UTCToLocalTime(ASPFile.TimeCreated)
                             MObj_Rs.fields("Modified By") = AspVersion.CreatedBy.LoginName
                             MObj_Rs.fields("Modified Date") = web.RegionalSettings.TimeZone.UTCToLocalTime(AspVersion.Created)
-                            MObj_Rs.fields("Size (in MB)") = Format(AspVersion.Size / 1048576, "#.00")
+                            MObj_Rs.fields("Size (in MB)") = Format(AspVersion.Size / 1048576, "#.000")
                             MObj_Rs.Update()
                         Next
                     End If
