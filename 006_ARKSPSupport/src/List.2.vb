@@ -89,15 +89,16 @@ Partial Public Class List
 4:
             For Each subweb In web.Webs
                 If Me.processCancelRequest = True Then
+                    subweb.Dispose()
                     Exit For
                 End If
 5:
                 subListCollection = subweb.Lists
-                processCount = subListCollection.Count
+                processCount = processIndex + subListCollection.Count
 6:
                 ' processIndex is passed by reference, so the running count carries across
-                ' sub-sites. processCount is passed by value and holds only this sub-site's
-                ' list count.
+                ' sub-sites. processCount is passed by value and holds the running index plus
+                ' this sub-site's list count.
                 EnumerateListsForSummaryReport(subweb, subListCollection, processCount, processIndex)
                 ' Each sub-site from web.Webs is closed and disposed once its whole subtree is
                 ' done, so only the current branch of SPWeb objects stays open.
@@ -221,9 +222,9 @@ ErrHandler:
         Dim processCount As Integer
         Dim processIndex As Integer
 
-        ' The index starts at 1 and is raised before each report, so the first list already
-        ' reports 2 of processCount.
-        processIndex = 1
+        ' The index starts at 0 and is raised before each report, so the first list
+        ' reports 1 of processCount.
+        processIndex = 0
         If MB_IsConnectedListOnly Then
             ' A single connected list counts as the whole job.
             processCount = 1
@@ -293,7 +294,7 @@ ErrHandler:
                 End If
 5:
                 subListCollection = subweb.Lists
-                processCount = subListCollection.Count
+                processCount = processIndex + subListCollection.Count
 6:
                 EnumerateListsForGeneralReport(subweb, subListCollection, processCount, processIndex)
                 subweb.Close()
