@@ -81,7 +81,7 @@ ErrHandler:
         On Error GoTo ErrHandler
         Dim listCollection As SPListCollection
         Dim listCount As Integer
-        Dim index As Integer = 1
+        Dim index As Integer = 0
 
         If MB_IsConnectedListOnly Then
             listCount = 1
@@ -100,8 +100,8 @@ ErrHandler:
         Resume Next
     End Sub
     ''' <summary>
-    ''' processIndex is ByRef, so the running count continues across recursion into subsites, while
-    ''' processCount is the list count of the web being walked.
+    ''' processIndex is ByRef and restarts at zero for each subsite, so it counts against
+    ''' processCount, the list count of the web being walked.
     ''' </summary>
     Private Sub EnumerateListsForColumnReport(ByVal web As SPWeb, ByVal listcollection As SPListCollection, ByVal processCount As Integer, ByRef processIndex As Integer)
         On Error GoTo ErrHandler
@@ -148,11 +148,14 @@ ErrHandler:
 4:
             For Each childWeb In web.Webs
                 If processCancelRequest = True Then
+                    childWeb.Close()
+                    childWeb.Dispose()
                     Exit For
                 End If
 5:
                 collList = childWeb.Lists
                 processCount = collList.Count
+                processIndex = 0
 6:
                 EnumerateListsForColumnReport(childWeb, collList, processCount, processIndex)
                 ' Each child web is closed and disposed once its subtree is done, so a deep site
@@ -239,7 +242,7 @@ ErrHandler:
         On Error GoTo ErrHandler
         Dim listCollection As SPListCollection
         Dim listCount As Integer
-        Dim index As Integer = 1
+        Dim index As Integer = 0
 
         If MB_IsConnectedListOnly Then
             listCount = 1
@@ -299,6 +302,7 @@ ErrHandler:
 5:
                 collList = childWeb.Lists
                 processCount = collList.Count
+                processIndex = 0
 6:
                 EnumerateListsForViewReport(childWeb, collList, processCount, processIndex)
                 childWeb.Close()
