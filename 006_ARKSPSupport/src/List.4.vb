@@ -61,11 +61,14 @@ next_list1:
         ' site.
         If MB_IsConnectedListOnly = False And MB_IsListInConnectedSite = False Then
 4:          For Each WebNew In web.Webs
-                If processCancelRequest Then Exit For
+                If processCancelRequest Then
+                    WebNew.Dispose()
+                    Exit For
+                End If
 5:              CollNew = WebNew.Lists
-                ' processCount becomes this subsite's list count. processIndex is passed ByRef, so
-                ' it keeps counting across all webs.
-                processCount = CollNew.Count
+                ' processCount becomes the index reached so far plus this subsite's list count.
+                ' processIndex is passed ByRef, so it keeps counting across all webs.
+                processCount = processIndex + CollNew.Count
 6:              Call EnumerateListsForFileTypesReport(WebNew, CollNew, processCount, processIndex)
                 ' Only subwebs opened from web.Webs are closed and disposed here. The web passed
                 ' in belongs to the caller.
@@ -213,9 +216,9 @@ PROC_ERR:
 
         Dim WebListsCollection As SPListCollection
         Dim lngListsCount As Integer
-        ' The index starts at 1 and is incremented before each report, so the first list reports 2
+        ' The index starts at 0 and is incremented before each report, so the first list reports 1
         ' / count.
-        Dim processIndex As Integer = 1
+        Dim processIndex As Integer = 0
         If (Me.MB_IsConnectedListOnly = True) Then
             ' Only the connected list is processed, so the total is 1.
             lngListsCount = 1
@@ -277,9 +280,12 @@ next_list1:     Next
 
         If MB_IsConnectedListOnly = False And MB_IsListInConnectedSite = False Then
 4:          For Each WebNew In web.Webs
-                If processCancelRequest Then Exit For
+                If processCancelRequest Then
+                    WebNew.Dispose()
+                    Exit For
+                End If
 5:              CollNew = WebNew.Lists
-                processCount = CollNew.Count
+                processCount = processIndex + CollNew.Count
 
 6:              Call EnumerateListsForAllFolderItemsReport(WebNew, CollNew, processCount, processIndex)
                 WebNew.Close()
@@ -436,7 +442,10 @@ next_list1:
 
         If MB_IsConnectedListOnly = False And MB_IsListInConnectedSite = False Then
 4:          For Each WebNew In web.Webs
-                If processCancelRequest Then Exit For
+                If processCancelRequest Then
+                    WebNew.Dispose()
+                    Exit For
+                End If
 5:              CollNew = WebNew.Lists
                 ' processCount becomes this subsite's list count while processIndex keeps
                 ' accumulating.
