@@ -135,7 +135,7 @@ Err_Renamed:
 52:     MObj_Rs.Fields("Last Modified Date").value = clsInfo.StripMilliSeconds(web.RegionalSettings.TimeZone.UTCToLocalTime(list.LastItemModifiedDate))
         ' DateDiff counts the day boundaries crossed, so a change on the 1st read on the 11th
         ' gives 10.
-        MObj_Rs.Fields("Not Used (in days)").value = DateDiff(DateInterval.Day, list.LastItemModifiedDate, Now())
+        MObj_Rs.Fields("Not Used (in days)").value = DateDiff(DateInterval.Day, web.RegionalSettings.TimeZone.UTCToLocalTime(list.LastItemModifiedDate), web.RegionalSettings.TimeZone.UTCToLocalTime(DateTime.UtcNow))
 
 55:     MObj_Rs.Update()
         Exit Sub
@@ -147,7 +147,7 @@ Err_Renamed:
     Private Sub GetListUsersDetails()
         On Error GoTo Err_Renamed
         Dim processCount As Integer
-        Dim processIndex As Integer = 1
+        Dim processIndex As Integer = 0
         ' A connected list is reported alone with a count of 1, and no other lists or subsites are
         ' walked.
         If MB_IsConnectedListOnly = True Then
@@ -199,10 +199,14 @@ Err_Renamed:
         ' list inside a connected site.
         If MB_IsConnectedListOnly = False And MB_IsListInConnectedSite = False Then
 4:          For Each subsite As SPWeb In web.Webs
-                If processCancelRequest Then Exit For
+                If processCancelRequest Then
+                    subsite.Dispose()
+                    Exit For
+                End If
 5:              Dim subsitelists As SPListCollection = subsite.Lists
 
                 processCount = subsitelists.Count
+                processIndex = 0
 6:              EnumerateListsForUsersReport(subsite, subsitelists, processCount, processIndex)
                 ' Each SPWeb taken from web.Webs is opened by the enumeration, so it is closed and
                 ' disposed here once its lists are done.
