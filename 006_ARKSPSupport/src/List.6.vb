@@ -289,6 +289,8 @@ EventExitSub:
 
 
                 If (processCancelRequest) Then
+                    subweb.Close()
+                    subweb.Dispose()
                     Exit For
                 End If
 5:
