@@ -66,10 +66,10 @@ Partial Public Class List
 4:              For Each subWeb In web.Webs
                 If processCancelRequest Then Exit For
 5:                  subListCollection = subWeb.Lists
-                ' processIndex keeps counting across the whole walk because it is passed
-                ' ByRef, while processCount holds only the current subweb's list count.
+                ' Each subweb starts its own index at zero, because processCount holds only
+                ' the current subweb's list count.
                 processCount = subListCollection.Count
-6:                  EnumerateListsForTopFolderFileReport(subWeb, subListCollection, processCount, processIndex)
+6:                  EnumerateListsForTopFolderFileReport(subWeb, subListCollection, processCount, 0)
                 ' Each subweb is closed and disposed only after its whole subtree has been
                 ' reported. The web passed in is not disposed here; the caller owns it.
                 subWeb.Close()
@@ -142,9 +142,9 @@ ErrHandler:
         Dim adminSPSiteCollection As SPSiteCollection
         Dim adminSPVirtualServer As SPVirtualServer
         Dim sitescount As Integer
-        ' Sitecount starts at 1 and is incremented before each update, so with 4 site
-        ' collections the values reported are 50, 75, 100 and 125.
-        Dim Sitecount As Integer = 1
+        ' Sitecount starts at 0 and is incremented before each update, so with 4 site
+        ' collections the values reported are 25, 50, 75 and 100.
+        Dim Sitecount As Integer = 0
         Dim adminSPGlobalAdmin As SPGlobalAdmin
         Dim blnIgnoreErrors As Boolean = False
 
@@ -174,6 +174,7 @@ ErrHandler:
                 Else
                     modFunctions.SetStatus(PObj_Status, "Retrieving list templates information for '" & adminSPWeb.Url & "'")
                 End If
+                blnIgnoreErrors = False
 
 6:                  For i = 0 To adminSPWeb.ListTemplates.Count - 1
                     If processCancelRequest = True Then Exit For
@@ -209,6 +210,8 @@ ErrHandler:
 28:                     MObj_Rs.Fields("Is Custom Template").value = objListTemplate.IsCustomTemplate
 29:                     MObj_Rs.update()
 30:                 Next
+                adminSPWeb.Site.Dispose()
+                adminSPWeb = Nothing
 31:             End If
 32:         Next
 
@@ -228,7 +231,11 @@ ErrHandler:
         If Err.Erl = 6 Then
             blnIgnoreErrors = True
         End If
-        MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, adminSPVirtualServer.Url.ToString() & " - " & adminSPSite.Url.ToString())
+        Dim strErrContext As String = ""
+        If adminSPVirtualServer IsNot Nothing Then strErrContext = adminSPVirtualServer.Url.ToString()
+        strErrContext = strErrContext & " - "
+        If adminSPSite IsNot Nothing Then strErrContext = strErrContext & adminSPSite.Url.ToString()
+        MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, strErrContext)
         Resume Next
     End Sub
 
