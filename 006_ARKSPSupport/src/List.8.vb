@@ -209,6 +209,7 @@ ErrHandler:
 3:      If Not objIIS.LogType = 1 Then
 4:          MObj_Global.Log_Error("Logging not enabled")
             ' Any LogType other than 1 is logged as logging not enabled, and no files are read.
+            If MObj_AdminSite IsNot Nothing Then MObj_AdminSite.Dispose()
             Exit Sub
 5:      End If
 
@@ -228,17 +229,19 @@ ErrHandler:
             ' The status for a file is posted before the cancel check, so the last file shown may
             ' not have been read.
             If Me.processCancelRequest = True Then
+                If MObj_AdminSite IsNot Nothing Then MObj_AdminSite.Dispose()
                 Exit Sub
             End If
 9:          Fldr = arrf
 10:         CollectLogDetails(MObj_VirtualServer, Fldr, objIIS, MLng_VirtualServerInstanceId)
 11:     Next
+        If MObj_AdminSite IsNot Nothing Then MObj_AdminSite.Dispose()
         Exit Sub
 Errhandler:
         MObj_Global.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description, "")
-        ' Resume Next continues after the failing statement, so one failure can be followed by
-        ' further logged errors.
-        Resume Next
+        ' A failure is logged once and the remaining steps are skipped.
+        If MObj_AdminSite IsNot Nothing Then MObj_AdminSite.Dispose()
+        Exit Sub
     End Sub
 
     Private Function ShadowToDocUrl(ByVal strUrl As String) As String
