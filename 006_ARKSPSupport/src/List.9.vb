@@ -22,6 +22,7 @@ Partial Public Class List
         Dim _listItem As SPListItem
         Dim _listItems As SPListItemCollection
         Dim _query As New SPQuery
+        Dim _fetchingPage As Boolean
         ' Recursive scope also returns items inside subfolders, not only those at the list root.
         _query.ViewAttributes = "Scope='Recursive'"
         ' Items are fetched in pages of 1000; the loop below follows each page's position until
@@ -45,7 +46,9 @@ Partial Public Class List
         If list.BaseTemplate = SPListTemplateType.Links Then
 
             Do
+                _fetchingPage = True
                 _listItems = list.GetItems(_query)
+                _fetchingPage = False
 
                 For Each _listItem In _listItems
                     ' Items modified in the last MI_ListItems days are kept, as days are counted
@@ -80,7 +83,9 @@ Partial Public Class List
 
             Do
 
+                _fetchingPage = True
                 _listItems = list.GetItems(_query)
+                _fetchingPage = False
                 For Each _listItem In _listItems
                     If DateDiff(DateInterval.Day, CDate(_listItem("Modified")), Now()) < MI_ListItems And _listItem("Modified") <= Now Then
                         If Not MBlnScheduleReportType Then
@@ -108,7 +113,9 @@ Partial Public Class List
 
             Do
 
+                _fetchingPage = True
                 _listItems = list.GetItems(_query)
+                _fetchingPage = False
                 For Each _listItem In _listItems
                     If DateDiff(DateInterval.Day, CDate(_listItem("Modified")), Now()) < MI_ListItems And _listItem("Modified") <= Now Then
                         If Not MBlnScheduleReportType Then
@@ -142,6 +149,9 @@ Partial Public Class List
 
 ErrHandler:
         MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, CStr(Err.Erl), CStr(Err.Number), Err.Description, "")
+        If _fetchingPage Then
+            Exit Sub
+        End If
         Resume Next
     End Sub
 
@@ -177,6 +187,7 @@ ErrHandler:
         Dim objVirtualServer As SPVirtualServer = objGlobalAdmin.OpenVirtualServer(New System.Uri(parentLevelWeb.Url))
         Dim objVirtualServerID As Guid = objVirtualServer.VirtualServerId
         Dim strVirtualServerID As String = objVirtualServerID.ToString
+        objGlobalAdmin.Dispose()
         objGlobalAdmin = Nothing
         objVirtualServer = Nothing
 
