@@ -252,10 +252,10 @@ ErrHandler:
                                                             " from " & MStr_TableName & _
                                                             " Group By [Item URL]", TempCn)
 
-                    ' Ends the whole method when the grouped query gives no open recordset; ADO
-                    ' state 1 means open.
-                    If TempRs Is Nothing Then Exit Sub
-                    If TempRs.State <> 1 Then Exit Sub
+                    ' Leaves the collection, releasing the web, when the grouped query gives no open
+                    ' recordset; ADO state 1 means open.
+                    If TempRs Is Nothing Then TempCn.Close() : GoTo ReleaseWeb
+                    If TempRs.State <> 1 Then TempCn.Close() : GoTo ReleaseWeb
 
                     Do While TempRs.EOF = False
                         If TempRs.Fields("Item URL").value.ToString <> "" Then
@@ -271,8 +271,8 @@ ErrHandler:
                                             MStr_TableName & " A," & _
                                             "(select [Accessed By], count([Accessed By]) as UserHits, [SiteName] from " & MStr_TableName & " Group by [Accessed By], [SiteName]) B " & _
                                             " Where(A.[SiteName] = B.[SiteName] and A.[Accessed By] = B.[Accessed By])", TempCn)
-                    If TempRs Is Nothing Then Exit Sub
-                    If TempRs.State <> 1 Then Exit Sub
+                    If TempRs Is Nothing Then TempCn.Close() : GoTo ReleaseWeb
+                    If TempRs.State <> 1 Then TempCn.Close() : GoTo ReleaseWeb
 
                     ' The join repeats each user and site pair once per matching row, so the same
                     ' UPDATE runs several times; a user with 4 rows on one site gets User Hits =
@@ -290,8 +290,8 @@ ErrHandler:
                                            MStr_TableName & " A," & _
                                            "(select [Accessed Date], count([Accessed Date]) as DateHits, [SiteName] from " & MStr_TableName & " Group by [Accessed Date], [SiteName]) B " & _
                                            " Where(A.[SiteName] = B.[SiteName] and A.[Accessed Date] = B.[Accessed Date])", TempCn)
-                    If TempRs Is Nothing Then Exit Sub
-                    If TempRs.State <> 1 Then Exit Sub
+                    If TempRs Is Nothing Then TempCn.Close() : GoTo ReleaseWeb
+                    If TempRs.State <> 1 Then TempCn.Close() : GoTo ReleaseWeb
 
                     ' Same scheme per date and site; 5 rows on one date for a site each get Date
                     ' Hits = 5.
@@ -307,8 +307,8 @@ ErrHandler:
                     TempRs = MObj_Global.OpenQuery("Select [List URL], count([List URL]) as Hits" & _
                                                                 " from " & MStr_TableName & " Group By [List URL]", TempCn)
 
-                    If TempRs Is Nothing Then Exit Sub
-                    If TempRs.State <> 1 Then Exit Sub
+                    If TempRs Is Nothing Then TempCn.Close() : GoTo ReleaseWeb
+                    If TempRs.State <> 1 Then TempCn.Close() : GoTo ReleaseWeb
 
                     Do While TempRs.EOF = False
                         If TempRs.Fields("List URL").value.ToString <> "" Then
@@ -328,8 +328,11 @@ ErrHandler:
                 GetListFileVersionAndSizeDetails()
         End Select
         ' The web is released here, so an instance collects once; a later call has no web to read.
+ReleaseWeb:
+        Dim M_Site As SPSite = M_Web.Site
         M_Web.Close()
         M_Web.Dispose()
+        M_Site.Dispose()
         M_Web = Nothing
         System.GC.Collect()
 
