@@ -117,8 +117,12 @@ Public Class Portal
         ' Where 1=2 returns no rows but the full column set. MObj_Rs is therefore an empty
         ' recordset that every collector appends to. State 1 is adStateOpen.
         MObj_Rs = MObj_Global.OpenQuery("select * from " & LStr_TableName & " Where 1=2", MObj_Cn)
-        If MObj_Rs Is Nothing Then Exit Sub
+        If MObj_Rs Is Nothing Then
+            MObj_Cn.Close()
+            Exit Sub
+        End If
         If MObj_Rs.State <> 1 Then
+            MObj_Cn.Close()
             Exit Sub
         End If
 
@@ -180,7 +184,9 @@ Public Class Portal
                     End Select
                 End If
 
+                LObj_SPTopLevelweb.Close()
                 LObj_SPTopLevelweb = Nothing
+                LObj_SPSite.Close()
 
                 If MBlnScheduleReportType = False Then
                     LInt_Cnt = LInt_Cnt + 1
@@ -248,7 +254,8 @@ Err_Renamed:
 3:
         Dim Isfirst As Short
         Dim LWeb As SPWeb
-        LWeb = New SPSite(AStr_PortalURL).OpenWeb
+        Dim LSite As New SPSite(AStr_PortalURL)
+        LWeb = LSite.OpenWeb
 4:
         For Each LAudiance In LAudianceColl
             If processCancelRequest = True Then
@@ -316,6 +323,7 @@ Err_Renamed:
 
         LWeb.Close()
         LWeb = Nothing
+        LSite.Close()
 28:
         LObj_AudianceMngr = Nothing
 29:
@@ -721,8 +729,10 @@ Err_Renamed:
                     EnumWeb(LObj_SPWeb, ASPVirtualServer, AStrURL)
                 End If
 9:
+                LObj_SPWeb.Close()
             Next LObj_SPWeb
             LObj_SPWebCollection = Nothing
+            LObj_SPSite.Close()
 10:
         Next LObj_SPSite
         LObj_SPVirtualServer = Nothing
@@ -836,7 +846,6 @@ err_Renamed:
                 " And [Portal URL]= " & MObj_Global.Quotes(AStrURL) & _
                 " And [Login Name]=" & MObj_Global.Quotes(LObj_SecurityUser.LoginName)
 8:
-                MObj_Rs.Requery()
 9:
                 If MObj_Rs.Eof() Then
 10:
@@ -910,7 +919,6 @@ Err_Renamed:
 
 
 9:
-            MObj_Rs.Requery()
 10:
             If MObj_Rs.Eof() Then
 11:
@@ -967,8 +975,12 @@ Err_Renamed:
         LObj_OpenDb = MObj_Global.OpenConnection(MStr_DBPath)
         If LObj_OpenDb Is Nothing Then Exit Sub
         LObj_OpenRs = MObj_Global.OpenQuery("select * from tblPortal_UsersProfile", LObj_OpenDb)
-        If LObj_OpenRs Is Nothing Then Exit Sub
+        If LObj_OpenRs Is Nothing Then
+            LObj_OpenDb.Close()
+            Exit Sub
+        End If
         If LObj_OpenRs.State <> 1 Then
+            LObj_OpenDb.Close()
             Exit Sub
         End If
 
@@ -1017,6 +1029,10 @@ Err_Renamed:
             MObj_Rs("Portal URL").value = AStrPortalUrl
 7:
             MObj_Rs.Update()
+            LObj_OpenRs.Close()
+            LObj_OpenRs = Nothing
+            LObj_OpenDb.Close()
+            LObj_OpenDb = Nothing
         Else
 8:
             For Each LObj_UP In LObj_profilemngr
@@ -1115,6 +1131,7 @@ Err_Renamed:
 16:
             End If
             LBln_NewAdd = False
+            LObj_SpSite.Close()
 17:
         Next
         ' A placeholder row is written only when the virtual server has no site collections at
