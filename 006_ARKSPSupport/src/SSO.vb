@@ -91,10 +91,19 @@ Public Class SSO
       If MObj_Cn Is Nothing Then Exit Sub
 
 3:    MObj_Rs = MObj_Global.OpenQuery("Select * from " & MStr_TableName, MObj_Cn)
-      If MObj_Rs Is Nothing Then Exit Sub
+      If MObj_Rs Is Nothing Then
+         MObj_Cn.Close()
+         MObj_Cn = Nothing
+         Exit Sub
+      End If
 
       ' Rows are added only when the recordset reports State 1.
-      If MObj_Rs.State <> 1 Then Exit Sub
+      If MObj_Rs.State <> 1 Then
+         MObj_Rs = Nothing
+         MObj_Cn.Close()
+         MObj_Cn = Nothing
+         Exit Sub
+      End If
 
       If Not MBlnScheduleReportType Then
          processStatusUpdater.OnProcessStatusUpdate("Retrieving " & MStr_TabName & "...")
@@ -215,10 +224,16 @@ Err_Handler:
       ' and also resumed, so one failing application or field does not end the loop.
       If Err.Number = 3265 Then Resume Next
 
-      MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, lobjSSOManager.GlobalProperties.SSODatabaseConnectionString.Server)
+      MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, GetSSOServerName(lobjSSOManager))
       Resume Next
 
    End Sub
+
+   Private Function GetSSOServerName(ByVal AObj_Manager As Microsoft.SharePoint.Portal.Topology.TopologyManager) As String
+      On Error Resume Next
+      GetSSOServerName = ""
+      GetSSOServerName = AObj_Manager.GlobalProperties.SSODatabaseConnectionString.Server
+   End Function
 
    ''' <summary>
    ''' Writes a fixed set of property and value rows describing the Single Sign-On server
@@ -345,7 +360,7 @@ Err_Handler:
 
       Exit Sub
 Err_Handler:
-      MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, lobjSSOManager.GlobalProperties.SSODatabaseConnectionString.Server)
+      MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, GetSSOServerName(lobjSSOManager))
       Resume Next
 
    End Sub
