@@ -69,7 +69,7 @@ Partial Public Class SiteArea
             If processCancelRequest = True Then
                 Exit For
             End If
-            ' From here on errors no longer reach Err_Handler. Reading Member as a User fails when
+            ' Until the member type is known, errors do not reach Err_Handler. Reading Member as a User fails when
             ' the member is a role, and that error is what selects the role branch below.
             On Error Resume Next
             LUser = LPermission.Member
@@ -77,7 +77,10 @@ Partial Public Class SiteArea
 
             If Err.Number <> 0 Then
                 Err.Clear()
+                On Error GoTo Err_Handler
+                LRole = Nothing
                 LRole = LPermission.Member
+                If LRole Is Nothing Then Continue For
                 For Each GRole In RoleCol
                     If processCancelRequest = True Then
                         Exit For
@@ -148,7 +151,7 @@ Err_Handler:
         Dim GSPVirtualserver As SPVirtualServer
         ' Passed by reference as the running index; each reported web increments it, while LCount
         ' is the total.
-        Dim processCount = 1
+        Dim processCount = 0
 
         ' Covers every site collection on the virtual server, or only the single site held in
         ' MObj_Site.
@@ -164,12 +167,16 @@ Err_Handler:
 
                 ' Only the top-level web of each site collection is read for cross-site groups;
                 ' file usage below walks every web.
-                MSPWeb = New SPSite(MSPSite.Url.ToString()).OpenWeb()
+                Dim LSite As SPSite = New SPSite(MSPSite.Url.ToString())
+                MSPWeb = LSite.OpenWeb()
 
                 LoadCrossSitegroup(MSPWeb, LCount, processCount)
                 MSPWeb.Close()
                 MSPWeb.Dispose()
                 MSPWeb = Nothing
+                LSite.Close()
+                LSite.Dispose()
+                LSite = Nothing
                 MSPSite.Close()
                 MSPSite.Dispose()
                 MSPSite = Nothing
