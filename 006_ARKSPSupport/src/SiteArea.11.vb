@@ -142,8 +142,8 @@ errHandler:
 #Region "Visited User Methods"
     Private Sub CollectForVisitedUsers()
         Dim processCount As Integer
-        ' Starting at 1 means the first web reported is already index 2.
-        Dim processIndex As Integer = 1
+        ' Starting at 0 means the first web reported is index 1.
+        Dim processIndex As Integer = 0
         '1. Go through the Site Collections one by one
         '2. Then go through each Web in the Site Collection and load to the Database
         'Load Recursively
@@ -192,6 +192,7 @@ errHandler:
             Next
 
             VirtualServer = Nothing
+            objGlobalAdmin.Dispose()
             objGlobalAdmin = Nothing
 
         Else
