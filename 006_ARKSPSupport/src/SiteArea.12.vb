@@ -209,7 +209,7 @@ Partial Public Class SiteArea
                            L_List.BaseTemplate <> 111 And _
                            L_List.BaseTemplate <> 114 And _
                            L_List.BaseTemplate <> 113 Then
-                    If L_List.Items.Count > 1 Then
+                    If L_List.Items.Count > 0 Then
                         ' Use function on SPList to extract datatable 
                         ' this extracts all the metadata about the list items (including file name and id)
                         Dim L_dataTable As DataTable = L_List.Items.GetDataTable()
@@ -226,9 +226,11 @@ Partial Public Class SiteArea
 5:
                             For Each dr In adrList
                                 If processCancelRequest Then Exit For
+                                L_File = Nothing
                                 ' Use id to access the WEBFILE file itself
 6:
                                 L_File = L_List.GetItemById(CInt(dr("ID"))).File
+                                If L_File Is Nothing Then Continue For
 
                                 Dim webParts As SPWebPartCollection
 
@@ -352,13 +354,15 @@ Err_Trap:
             For Each L_Site In L_Site_Collection
                 If processCancelRequest Then Exit For
                 ' Only the root web of each site collection is passed in.
-                L_Web = (New SPSite(L_Site.Url.ToString)).OpenWeb
+                Dim L_RootSite As New SPSite(L_Site.Url.ToString)
+                L_Web = L_RootSite.OpenWeb
 
                 GetWebParts(L_Web, L_nProcessCount, L_nProcessIndex)
 
                 L_Web.Close()
                 L_Web.Dispose()
                 L_Web = Nothing
+                L_RootSite.Dispose()
 
                 L_Site.Close()
                 L_Site.Dispose()
