@@ -88,6 +88,7 @@ ReloadSites:
             MObj_Rs.update()
 
         End If
+        oSPSite.Dispose()
         oSPSite = Nothing
 
         System.GC.Collect()
@@ -104,9 +105,9 @@ ErrHandler:
         Dim VirWeb As SPVirtualServer
         Dim sitecoll As SPSiteCollection
         Dim myWeb As SPWeb
-        ' This starts at 1 and GetSiteTemplates adds 1 before reporting, so with 10 webs the first
-        ' site reports 20 percent.
-        Dim lngCount As Integer = 1
+        ' This starts at 0 and GetSiteTemplates adds 1 before reporting, so with 10 webs the first
+        ' site reports 10 percent.
+        Dim lngCount As Integer = 0
         Dim MVS_WebsCount As Integer
 
         Dim objSP As New SPGlobalAdmin
@@ -120,7 +121,7 @@ ErrHandler:
 
             ' Templates are read from the root web of each site collection only, and sub-sites are
             ' not visited.
-            myWeb = (New SPSite(site.Url.ToString)).OpenWeb
+            myWeb = site.OpenWeb
 
             GetSiteTemplates(myWeb, MVS_WebsCount, lngCount)
 
@@ -160,7 +161,7 @@ ErrHandler:
 
         Dim ws As Microsoft.SharePoint.SPWeb
         Dim site As New SPSite(Web.Url)
-        ws = New SPSite(Web.Url).OpenWeb
+        ws = site.OpenWeb
         Dim sitecollout As Microsoft.SharePoint.SPWebTemplateCollection
         ' Templates are filtered by the web's language. Both the site definitions and the custom
         ' templates are written, and each row carries its IsCustomTemplate flag.
@@ -200,13 +201,14 @@ ErrHandler:
             ws.Close()
             ws = Nothing
         End If
+        site.Dispose()
         site = Nothing
 
         System.GC.Collect()
 
         Exit Sub
 Err_Handler:
-        MObj_Global.Log_Error(Name, MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, ws.Url.ToString())
+        MObj_Global.Log_Error(Name, MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, Web.Url.ToString())
         Resume Next
 
     End Sub
