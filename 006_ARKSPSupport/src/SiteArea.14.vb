@@ -101,10 +101,10 @@ Partial Public Class SiteArea
             If processCancelRequest = True Then
                 Exit For
             End If
-            ' In the condition below, And binds before Or: (BaseTemplate <> -1 And BaseType < 200)
-            ' Or BaseType > 1000.
+            ' In the condition below, And binds before Or: (BaseTemplate <> -1 And BaseTemplate < 200)
+            ' Or BaseTemplate > 1000.
             If blnErrorList = False Then
-2:              If oList.BaseTemplate <> -1 And oList.BaseType < 200 Or oList.BaseType > 1000 Then
+2:              If oList.BaseTemplate <> -1 And oList.BaseTemplate < 200 Or oList.BaseTemplate > 1000 Then
 3:                  Dim strListInternalName As String = clsInfo.GetLibInternalName(MObj_Global, oList)
                     ' A list with no internal name adds nothing to the size.
                     If strListInternalName = "" Then
@@ -226,6 +226,7 @@ L0:
                     AreaSiteGroups(objWeb, objspsWeb, A_Ara, processCount, processIndex)
                     objWeb.Close()
                     objWeb.Dispose()
+                    obpsSite.Dispose()
                     objWeb = Nothing
                     System.GC.Collect()
                     If MB_IsVS = False And MB_IsConnected = False Then
@@ -239,12 +240,19 @@ L0:
                     End If
 
             End Select
+            objspsWeb.Close()
+            objspsWeb.Dispose()
+            objspsSite.Dispose()
         End If
 
         System.GC.Collect()
         Exit Sub
 L0:
-        MObj_Global.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description, objspsWeb.Url)
+        Dim strErrUrl As String = ""
+        If Not objspsWeb Is Nothing Then
+            strErrUrl = objspsWeb.Url
+        End If
+        MObj_Global.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description, strErrUrl)
         Resume Next
     End Sub
 
@@ -291,6 +299,7 @@ L0:
             End If
             objspsWeb.Close()
             objspsWeb.Dispose()
+            objspsSite.Dispose()
             objspsWeb = Nothing
             System.GC.Collect()
 
@@ -304,6 +313,9 @@ L0:
                 Exit For
             End If
 6:          If clsInfo.IsKeyWordItem(ObjArea) Then
+                Continue For
+            End If
+            If ObjArea.Web Is Nothing Then
                 Continue For
             End If
 
@@ -321,6 +333,9 @@ L0:
                 Next
 10:             EnumAreaCount(ObjArea, dblCount)
             End If
+            objspsWeb.Close()
+            objspsWeb.Dispose()
+            objspsSite.Dispose()
             ObjArea = Nothing
 
         Next
@@ -422,12 +437,19 @@ L0:
 4:      objSPVirtualServer = Nothing
 5:      objSPSWeb.Close()
         objSPSWeb.Dispose()
+        objSPSSite.Dispose()
 6:      objSPSWeb = Nothing
 7:      objSPGlobalAdmin = Nothing
         System.GC.Collect()
 
         Exit Sub
 L0:
+        If Not objSPSWeb Is Nothing Then
+            objSPSWeb.Dispose()
+        End If
+        If Not objSPSSite Is Nothing Then
+            objSPSSite.Dispose()
+        End If
 
         MObj_Global.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description, MStr_Url)
         Exit Sub
