@@ -90,6 +90,8 @@ Partial Public Class SiteArea
                         End If
                     Next
 next1:
+                    mWeb.Dispose()
+                    mParentSite.Dispose()
                     mParentSite = Nothing
                 End If
                 ' The size is divided by 1024 before saving, for example 2560 gives "2.50". A
@@ -204,6 +206,8 @@ next1:
                             mParentWeb.Dispose()
                             mParentWeb = Nothing
                             mCollWebs = Nothing
+                            mWeb.Dispose()
+                            mParentSite.Dispose()
                             mParentSite = Nothing
                             System.GC.Collect()
                         End If
@@ -259,6 +263,8 @@ Err_Renamed:
             For Each A_SubWeb In A_Web.Webs
                 If processCancelRequest Then
                     ' On cancel, the partial sum gathered so far is returned.
+                    A_SubWeb.Close()
+                    A_SubWeb.Dispose()
                     Return GetWebSize
                 End If
                 ' A failing subweb is logged and adds nothing. Its siblings are still summed.
