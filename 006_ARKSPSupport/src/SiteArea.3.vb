@@ -77,7 +77,7 @@ ErrorHandler:
         Dim LngProcessIndex As Int32
 
         LngProcessCount = GetSubAreaCount(MObj_Area)
-        LngProcessIndex = 1
+        LngProcessIndex = 0
         GetAreaSummary(MObj_Area, True, LngProcessCount, LngProcessIndex)
     End Sub
 
@@ -88,9 +88,11 @@ ErrorHandler:
     ''' </summary>
     Private Sub GetAreaSummary(ByVal AObj_Ara As Area, ByVal BlnIncludeSubAreas As Boolean, ByVal processCount As Int32, ByRef processIndex As Int32)
         Dim CurrentAreaWebSite As SPWeb
+        Dim CurrentAreaSite As SPSite
         On Error GoTo ErrorHandler
         'open the area in a web site object
-        CurrentAreaWebSite = New SPSite(AObj_Ara.Web.Url).OpenWeb
+        CurrentAreaSite = New SPSite(AObj_Ara.Web.Url)
+        CurrentAreaWebSite = CurrentAreaSite.OpenWeb
         If CurrentAreaWebSite Is Nothing Then Exit Sub
 
         'check whether the web site exists or not "exists in config db"
@@ -137,8 +139,13 @@ ErrorHandler:
                 MObj_Rs.Fields("Number of Site Groups").value = GetAreaRoleCount(AObj_Ara) - GetUserCount(CurrentAreaWebSite)
                 MObj_Rs.Update()
             End If
-            CurrentAreaWebSite = Nothing
         End If
+        CurrentAreaWebSite.Close()
+        CurrentAreaWebSite.Dispose()
+        CurrentAreaWebSite = Nothing
+        CurrentAreaSite.Close()
+        CurrentAreaSite.Dispose()
+        CurrentAreaSite = Nothing
         ' In virtual-server or connected mode only this area is summarised and sub-areas are not
         ' visited.
         If Not Me.MB_IsVS And Not Me.MB_IsConnected Then
@@ -253,6 +260,8 @@ ErrorHandler:
                 GC.Collect()
             Next
             O_VirtualServer = Nothing
+            O_GlobalAdmin.Close()
+            O_GlobalAdmin.Dispose()
             O_GlobalAdmin = Nothing
         Else
             lngSubWebs = GetWebCount(MObj_Site)
@@ -311,6 +320,8 @@ ErrorHandler:
                 GC.Collect()
             Next
             O_VirtualServer = Nothing
+            O_GlobalAdmin.Close()
+            O_GlobalAdmin.Dispose()
             O_GlobalAdmin = Nothing
         Else
             ' A single area is reported with its sub-area tree as the progress total.
