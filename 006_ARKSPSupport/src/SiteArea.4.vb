@@ -227,7 +227,13 @@ MyErrorHandler:
             MObj_Rs.Fields("Template").value = A_Ara.AreaTemplate
 
             MObj_Rs.Update()
+            AreaWeb.Dispose()
+            AreaWeb.Site.Dispose()
          End If
+      End If
+      If Not LObj_Web Is Nothing Then
+         LObj_Web.Dispose()
+         LObj_Web.Site.Dispose()
       End If
       If MB_IsVS = False And MB_IsConnected = False Then
          For Each SubArea In A_Ara.Areas
@@ -297,10 +303,16 @@ MyErrorHandler:
          LObj_SiteCollection = LObj_VirtualServer.Sites
          processCount = VSWebsCount()
          For Each LObj_Site In LObj_SiteCollection
-            If processCancelRequest Then Exit For
+            If processCancelRequest Then
+               LObj_Site.Dispose()
+               Exit For
+            End If
             LObj_WebCollection = LObj_Site.AllWebs
             For Each LObj_Web In LObj_WebCollection
-               If processCancelRequest Then Exit For
+               If processCancelRequest Then
+                  LObj_Web.Dispose()
+                  Exit For
+               End If
                LoadSiteAlerts(LObj_Web, processCount, processIndex)
                LObj_Web.Close()
                LObj_Web.Dispose()
@@ -313,6 +325,7 @@ MyErrorHandler:
             GC.Collect()
          Next
          LObj_VirtualServer = Nothing
+         LObj_SPGlobalAdmin.Dispose()
          LObj_SPGlobalAdmin = Nothing
       Else
          processCount = GetWebCount(MObj_Site)
