@@ -136,11 +136,14 @@ Err_Renamed:
                                 MObj_Rs.Fields("Alert State").Value = IIf(O_alert.Active, "Active", "Deactivated")
                                 ' Drops the first six characters, then keeps the text before
                                 ' the first "<". For example, "abcdefDaily<br>" becomes
-                                ' "Daily<br>" and then "Daily". With no "<", the length is -1
-                                ' and Mid raises an error. The handler logs it and the field
-                                ' stays unset.
+                                ' "Daily<br>" and then "Daily". With no "<", the remaining
+                                ' text is kept whole.
                                 MStr_Desc = CStr(Mid(O_alert.DeliveryText, 7))
-                                MObj_Rs.Fields("Delivery Text").Value = Mid(MStr_Desc, 1, InStr(MStr_Desc, "<") - 1)
+                                If InStr(MStr_Desc, "<") > 0 Then
+                                    MObj_Rs.Fields("Delivery Text").Value = Mid(MStr_Desc, 1, InStr(MStr_Desc, "<") - 1)
+                                Else
+                                    MObj_Rs.Fields("Delivery Text").Value = MStr_Desc
+                                End If
                                 MObj_Rs.Fields("Conditional Text").Value = O_alert.ConditionText
                                 MObj_Rs.Fields("User").Value = o_user.Item("Accountname").ToString ' BUG 503
                                 MObj_Rs.Fields("E-mail").Value = Nvl(o_user.Item("WorkEmail"))
