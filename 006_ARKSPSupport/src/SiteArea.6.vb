@@ -58,6 +58,8 @@ ErrHandler:
                 Exit For
             End If
 10:         EnumWebAlertsCount(wobjWeb, dblCount)
+            wobjWeb.Close()
+            wobjWeb.Dispose()
 11:     Next wobjWeb
 
         Exit Sub
