@@ -154,7 +154,11 @@ ErrHandler:
                 If processCancelRequest Then Exit For
                 objWebs = ObjSite.AllWebs
                 For Each ObjWeb In objWebs
-                    If processCancelRequest Then Exit For
+                    If processCancelRequest Then
+                        ObjWeb.Close()
+                        ObjWeb.Dispose()
+                        Exit For
+                    End If
                     EnumurateWeb(ObjWeb, processCount, processIndex)
                     ObjWeb.Close()
                     ObjWeb.Dispose()
@@ -191,7 +195,7 @@ ErrHandler:
 
         Dim processIndex As Integer
         Dim processCount As Double
-1:      processIndex = 1
+1:      processIndex = 0
 
         Dim iVsSites As SPSiteCollection
         Dim ObjVS As SPGlobalAdmin
@@ -348,9 +352,9 @@ ErrHandler:
             ' virtual-server mode the server-wide total is kept so progress stays continuous.
             processCount = CInt(permissionquota)
         End If
-        ' The storage quota is read from the site collection of MObj_Site, not from the area
-        ' passed in.
-        EnumArea(AObj_Area, MObj_Site.Site.Quota.StorageMaximumLevel, processCount, processIndex)
+        ' The storage quota is read from the site collection of the web passed in, not from the
+        ' area passed in.
+        EnumArea(AObj_Area, AObj_Web.Site.Quota.StorageMaximumLevel, processCount, processIndex)
 #End If
     End Sub
 
