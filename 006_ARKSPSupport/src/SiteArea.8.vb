@@ -87,7 +87,7 @@ Partial Public Class SiteArea
 21:
                 Next
 
-22:             StrRoleStr = Mid(StrRoleStr, 1, Len(StrRoleStr) - 1)
+22:             If StrRoleStr <> "" Then StrRoleStr = Mid(StrRoleStr, 1, Len(StrRoleStr) - 1)
 
 29:             MObj_Rs.Fields("Member Of").value = StrRoleStr
                 MObj_Rs.Fields("Permissions").value = ""
@@ -195,7 +195,7 @@ ErrorHandler:
             If processCancelRequest = True Then Exit For
             ' System areas produce no rows.
             If Obj_Area.System = False Then
-                Dim Obj_User As User ' Holds the names of USers/Groups which has Permission on Area.
+                Dim Obj_User As User = Nothing ' Holds the names of USers/Groups which has Permission on Area.
 33:             On Error Resume Next
 34:             Obj_User = Obj_Permission.Member
 
@@ -296,12 +296,20 @@ ErrorHandler:
 7:
 12:         processCount = VSWebsCount()
 8:          For Each objSite In objSPSiteCollection
-                If processCancelRequest = True Then Exit For
+                If processCancelRequest = True Then
+                    objSite.Close()
+                    objSite.Dispose()
+                    Exit For
+                End If
 9:              objSPWebCollection = objSite.AllWebs
 10:             For Each objWeb In objSPWebCollection
                     ' This Exit For only leaves the current site. The outer check stops the
                     ' remaining sites.
-                    If processCancelRequest = True Then Exit For
+                    If processCancelRequest = True Then
+                        objWeb.Close()
+                        objWeb.Dispose()
+                        Exit For
+                    End If
 13:                 EnumurateWeb(objWeb, processCount, i)
                     ' Each web and site is closed and disposed once it is done, so its resources
                     ' are released before the next one opens.
