@@ -46,14 +46,23 @@ Partial Public Class SiteArea
             WebCount = VSWebsCount()
 
             siteEnumerator = Obj_VSSites.GetEnumerator
+            If siteEnumerator Is Nothing Then Exit Sub
             While siteEnumerator.MoveNext
                 Obj_Site = CType(siteEnumerator.Current, SPSite)
-                If processCancelRequest = True Then Exit While
+                If processCancelRequest = True Then
+                    Obj_Site.Close()
+                    Obj_Site.Dispose()
+                    Exit While
+                End If
                 webCollection = Obj_Site.AllWebs
                 webEnumerator = webCollection.GetEnumerator
                 While webEnumerator.MoveNext
                     Obj_Web = CType(webEnumerator.Current, SPWeb)
-                    If processCancelRequest = True Then Exit While
+                    If processCancelRequest = True Then
+                        Obj_Web.Close()
+                        Obj_Web.Dispose()
+                        Exit While
+                    End If
                     ' Areas and the portal are reported from portal area security; every other web
                     ' is reported from its site groups.
                     If clsInfo.IsArea(MObj_Global, Obj_Web.Url) Or _
@@ -253,7 +262,7 @@ ErrorHandler:
                 Dim l_user As Microsoft.SharePoint.Portal.Security.User
                 Dim l_Role As Microsoft.SharePoint.Portal.Security.Role
 33:
-                ' From here to the end of the method, errors no longer jump to ErrorHandler and
+                ' Until the cast below has been checked, errors no longer jump to ErrorHandler and
                 ' are not logged; each failing statement is skipped silently.
                 On Error Resume Next
 34:
@@ -266,6 +275,7 @@ ErrorHandler:
                     If Err.Number <> 0 Then
 36:
                         Err.Clear()
+                        On Error GoTo ErrorHandler
 37:
                         l_Role = CType(Objpermission.member, Microsoft.SharePoint.Portal.Security.Role)
 38:
