@@ -43,6 +43,8 @@ Partial Public Class SiteArea
 
     Private MStr_Url As String
 
+    Private MObj_SiteCollection As SPSite
+
     Private IsVS As Boolean
 
     Private dblSize As Double
@@ -234,6 +236,13 @@ Partial Public Class SiteArea
         MObj_Rs = Nothing
         MObj_Cn.Close
         MObj_Cn = Nothing
+        If Not MObj_Site Is Nothing Then MObj_Site.Close()
+        MObj_Site = Nothing
+        If Not MObj_SiteCollection Is Nothing Then
+            MObj_SiteCollection.Close()
+            MObj_SiteCollection.Dispose()
+            MObj_SiteCollection = Nothing
+        End If
 
         Exit Sub
 
@@ -287,7 +296,8 @@ L0:
 
         ' MObj_Site holds the SPWeb returned by OpenWeb, not an SPSite. InitObject runs on every
         ' collection, so it replaces any value a previous run cleared.
-        MObj_Site = New SPSite(MStr_Url).OpenWeb()
+        MObj_SiteCollection = New SPSite(MStr_Url)
+        MObj_Site = MObj_SiteCollection.OpenWeb()
 
         If MBln_IsArea Then
             InitArea()
@@ -303,6 +313,7 @@ L0:
         Dim MObj_Web As SPWeb
         Dim MObj_TopologyMgr As TopologyManager
         Dim MObj_PortalSites As Object
+        Dim ObjSite As SPSite
 
 1:      ObjUri = New Uri(MStr_Url)
 
@@ -310,7 +321,8 @@ L0:
 
 3:      MObj_PortalSites = MObj_TopologyMgr.PortalSites
 
-4:      MObj_Web = New SPSite(MStr_Url).OpenWeb
+4:      ObjSite = New SPSite(MStr_Url)
+        MObj_Web = ObjSite.OpenWeb
 
 5:      MObj_Ctx = GetCntxt(MStr_Url)
 
@@ -322,6 +334,8 @@ L0:
         ' has been looked up.
         MObj_Web.Close()
         MObj_Web.Dispose()
+        ObjSite.Close()
+        ObjSite.Dispose()
 9:      MObj_Web = Nothing
     End Sub
 
@@ -332,6 +346,7 @@ L0:
         On Error Resume Next
         Dim MObj_Web As SPWeb
         Dim ObjID As Guid
+        Dim ObjSite As SPSite
         Dim MObj_TopologyMgr As TopologyManager
         Dim ObjUri As Uri
 
@@ -339,7 +354,8 @@ L0:
 
 2:      MObj_TopologyMgr = New TopologyManager()
 
-4:      MObj_Web = New SPSite(AStr_Url).OpenWeb
+4:      ObjSite = New SPSite(AStr_Url)
+        MObj_Web = ObjSite.OpenWeb
 
 5:      MObj_Ctx = GetCntxt(AStr_Url)
 
@@ -347,6 +363,10 @@ L0:
 
 7:      ObjUri = Nothing
 8:      MObj_TopologyMgr = Nothing
+        MObj_Web.Close()
+        MObj_Web.Dispose()
+        ObjSite.Close()
+        ObjSite.Dispose()
 9:      MObj_Web = Nothing
 10:     GetArea = AreaManager.GetArea(MObj_Ctx, ObjID)
     End Function
@@ -478,6 +498,7 @@ L0:
 
 
 13:     Call GetSiteSummary(MObj_Site, MI_WebsCount, MI_WebCounter)
+        MObj_Site.Close()
 14:     MObj_Site = Nothing
 15:     Exit Sub
 
@@ -539,13 +560,18 @@ L0:
 21:     Else
             MI_WebsCount = GetWebCount(MObj_Site)
 23:         GetSiteSummary_SPS(MObj_Site, MI_WebsCount, MI_WebCounter)
+            MObj_Site.Close()
 24:         MObj_Site = Nothing
 25:     End If
         GC.Collect()
 26:     Exit Sub
 
 L0:
-        MObj_Global.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, MObj_Web.Url)
+        If MObj_Web Is Nothing Then
+            MObj_Global.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
+        Else
+            MObj_Global.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, MObj_Web.Url)
+        End If
         Resume Next
     End Sub
 #End Region
