@@ -103,10 +103,11 @@ Public Class VirtualServer
             ' data and skip collection if the table already has rows.
             ClearAllTables(MObj_Global, MStr_DBPath)
         Else
-            ' These three tabs can be limited to one virtual server, so only rows for that
-            ' server's URL count as existing data. Other tabs check the whole table.
-            If MStr_TabName = "Site Collection Summary" Or MStr_TabName = "Page Visits" Or MStr_TabName = "Disk Quota Limits and Usage" Then
-                If MObj_Global.HasData("Select * From " & MStr_TableName & " where [Site url]=" & MObj_Global.Quotes(MStrVirtualServerURL), MStr_DBPath) Then
+            ' These three tabs can be limited to one virtual server, so only rows under that
+            ' server's URL count as existing data. Other tabs, and the all-servers scope, check
+            ' the whole table.
+            If Not MBIsAllVirtualServer And (MStr_TabName = "Site Collection Summary" Or MStr_TabName = "Page Visits" Or MStr_TabName = "Disk Quota Limits and Usage") Then
+                If MObj_Global.HasData("Select * From " & MStr_TableName & " where [Site url]=" & MObj_Global.Quotes(Left(MStrVirtualServerURL, Len(MStrVirtualServerURL) - 1)) & " Or [Site url] Like " & MObj_Global.Quotes(MStrVirtualServerURL & "%"), MStr_DBPath) Then
                     Exit Sub
                 End If
             Else
@@ -114,10 +115,10 @@ Public Class VirtualServer
             End If
         End If
 2:      MObj_Cn = MObj_Global.OpenConnection(MStr_DBPath) : If MObj_Cn Is Nothing Then Exit Sub
-3:      MObj_Rs = MObj_Global.OpenQuery("select * from " & MStr_TableName & " Where 1=2", MObj_Cn) : If MObj_Rs Is Nothing Then Exit Sub
+3:      MObj_Rs = MObj_Global.OpenQuery("select * from " & MStr_TableName & " Where 1=2", MObj_Cn) : If MObj_Rs Is Nothing Then MObj_Cn.Close() : Exit Sub
         ' A state of 1 is ADO's open state. The Where 1=2 query returns no rows; the recordset is
         ' only used to add new rows.
-        If MObj_Rs.State <> 1 Then Exit Sub
+        If MObj_Rs.State <> 1 Then MObj_Cn.Close() : Exit Sub
 4:      MObj_GlobalAdmin = New Microsoft.SharePoint.Administration.SPGlobalAdmin
 5:      MObj_VServers = MObj_GlobalAdmin.VirtualServers
 6:      GStr_PermError = ""
@@ -493,9 +494,13 @@ L0:     MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMetho
         On Error GoTo L0
         ' The permission check runs against the server's root web. A failing server is appended to
         ' GStr_PermError with a trailing comma, and its site collections are still enumerated.
-        If HasSitePermission(MObj_Global, MCStr_RepName, MStr_TabName, New Microsoft.SharePoint.SPSite(Vserver.Url.ToString).OpenWeb) <> "" Then
+        Dim LObj_RootSite As New Microsoft.SharePoint.SPSite(Vserver.Url.ToString)
+        Dim LObj_RootWeb As Microsoft.SharePoint.SPWeb = LObj_RootSite.OpenWeb
+        If HasSitePermission(MObj_Global, MCStr_RepName, MStr_TabName, LObj_RootWeb) <> "" Then
             GStr_PermError &= Vserver.Description & ","
         End If
+        LObj_RootWeb.Dispose()
+        LObj_RootSite.Dispose()
         Dim LObj_Sites As Microsoft.SharePoint.Administration.SPSiteCollection = Vserver.Sites
         Dim LObj_Site As Microsoft.SharePoint.SPSite, LObj_web As Microsoft.SharePoint.SPWeb, intSubWebs As Integer
 2:      For Each LObj_Site In LObj_Sites
@@ -531,11 +536,11 @@ L0:     MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMetho
 16:                             MObj_Rs.Fields("Secondary Owner Display Name").value = LObj_Site.SecondaryContact.Name
 17:                             MObj_Rs.Fields("Secondary Owner E-mail").value = LObj_Site.SecondaryContact.Email
 18:                         End If
-19:                         MObj_Rs.Fields("Time Zone").value = LObj_Site.OpenWeb.RegionalSettings.TimeZone.Description
+19:                         MObj_Rs.Fields("Time Zone").value = LObj_web.RegionalSettings.TimeZone.Description
 20:                         MObj_Rs.Fields("Sub Webs").value = intSubWebs.ToString
-21:                         MObj_Rs.Fields("Site Groups").value = LObj_Site.OpenWeb.Roles.Count.ToString
-22:                         MObj_Rs.Fields("Alerts").value = LObj_Site.OpenWeb.Alerts.Count.ToString
-23:                         MObj_Rs.Fields("Inherits Security").value = IIf(LObj_Site.OpenWeb.Permissions.Inherited, "Yes", "No")
+21:                         MObj_Rs.Fields("Site Groups").value = LObj_web.Roles.Count.ToString
+22:                         MObj_Rs.Fields("Alerts").value = LObj_web.Alerts.Count.ToString
+23:                         MObj_Rs.Fields("Inherits Security").value = IIf(LObj_web.Permissions.Inherited, "Yes", "No")
                         ' Quota and usage values are in bytes and are divided by 1024*1024 for MB.
                         ' 524288000 bytes gives "500.00". With the "#.00" format, half a megabyte
                         ' shows as ".50" and zero as ".00".
@@ -624,9 +629,9 @@ L0:     MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMetho
         End If
 
 
-        ' Unlike the keys above, this one is read without a ContainsKey check, and its value goes
-        ' through CBool.
-        If CBool(LObj_PropertyBag.Item("securityvalidation-expire")) Then
+        ' Like the keys above, this one is checked with ContainsKey, and its value goes through
+        ' CBool.
+        If LObj_PropertyBag.ContainsKey("securityvalidation-expire") AndAlso CBool(LObj_PropertyBag.Item("securityvalidation-expire")) Then
             MObj_Rs.Fields("Security Validation Time-out (mins)").value = LObj_PropertyBag.Item("securityvalidation-timeout")
         Else
             MObj_Rs.Fields("Security Validation Time-out (mins)").value = 50001
@@ -794,6 +799,7 @@ L0:     MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMetho
         On Error GoTo L0
         Dim LObj_Vserver As Microsoft.SharePoint.Administration.SPVirtualServer, LInt_Count As Integer = 0, LInt_TotalItems As Integer = MObj_VServers.Count
         Dim LObj_Web As Microsoft.SharePoint.SPWeb, LObj_Settings As Microsoft.SharePoint.SPDataRetrievalServicesSettings, LStr_Data As String = ""
+        Dim LObj_Site As Microsoft.SharePoint.SPSite
 
 2:      For Each LObj_Vserver In MObj_VServers
             If Not MBlnScheduleReportType Then
@@ -809,7 +815,7 @@ L0:     MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMetho
 8:              MObj_Rs.Update()
 9:          Else
 10:             LStr_Data = ""
-11:             LObj_Web = New Microsoft.SharePoint.SPSite(LObj_Vserver.Url.ToString).OpenWeb
+11:             LObj_Site = New Microsoft.SharePoint.SPSite(LObj_Vserver.Url.ToString) : LObj_Web = LObj_Site.OpenWeb
 12:             LObj_Settings = LObj_Web.DataRetrievalServicesSettings
 13:             If Not LObj_Settings Is Nothing Then
                     ' Each enabled OLE DB provider is followed by a line break, so two providers
@@ -831,6 +837,8 @@ L0:     MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMetho
 26:                 MObj_Rs.Fields("Update Support Enabled") = IIf(LObj_Settings.UpdateAllowed, "Yes", "No")
 27:                 MObj_Rs.Update()
                 End If
+                LObj_Web.Close() : LObj_Web.Dispose() : LObj_Web = Nothing
+                LObj_Site.Dispose() : LObj_Site = Nothing
 28:         End If
             If Not MBlnScheduleReportType Then
                 LInt_Count = LInt_Count + 1
@@ -964,7 +972,7 @@ L0:     MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMetho
 4:          MObj_Global.Log_Error("Logging not enabled")
             Exit Sub
 5:      Else
-6:          strLogFolder = GetIISLogPath(iVirtualServerInstanceId) & "\W3SVC" & CStr(iVirtualServerInstanceId)
+6:          strLogFolder = System.Environment.ExpandEnvironmentVariables(GetIISLogPath(iVirtualServerInstanceId)) & "\W3SVC" & CStr(iVirtualServerInstanceId)
 7:          LArrStrFiles = System.IO.Directory.GetFiles(strLogFolder)
 8:          For Each LStrFile In LArrStrFiles
                 If processCancelRequest Then Exit Sub
@@ -1098,7 +1106,7 @@ L0:     MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMetho
         Dim LSpWeb As Microsoft.SharePoint.SPWeb
 1:      If _SPWeb.WebTemplate <> "SPSBWEB" Then intCount += 1
 2:      For Each LSpWeb In _SPWeb.Webs
-3:          If Not LSpWeb Is Nothing Then SubWebs(LSpWeb, intCount)
+3:          If Not LSpWeb Is Nothing Then SubWebs(LSpWeb, intCount) : LSpWeb.Dispose()
 4:      Next
         GC.Collect()
         Exit Sub
@@ -1135,13 +1143,20 @@ L0:     MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMetho
         On Error GoTo L0
         Dim objWeb As Microsoft.SharePoint.SPWeb
         Dim objSettings As Microsoft.SharePoint.SPDataRetrievalServicesSettings
-        objWeb = New Microsoft.SharePoint.SPSite(Vserver.Url.ToString).OpenWeb
+        Dim objSite As Microsoft.SharePoint.SPSite
+        objSite = New Microsoft.SharePoint.SPSite(Vserver.Url.ToString)
+        objWeb = objSite.OpenWeb
         objSettings = objWeb.DataRetrievalServicesSettings
-        ' The site object created above is not kept in a variable, so only the web is closed here.
+        ' The web is closed and the site disposed before returning.
         objWeb.Close()
         objWeb = Nothing
+        objSite.Dispose()
+        objSite = Nothing
         Return True
-L0:     objWeb = Nothing
+L0:     If Not objWeb Is Nothing Then objWeb.Dispose()
+        objWeb = Nothing
+        If Not objSite Is Nothing Then objSite.Dispose()
+        objSite = Nothing
         Return False
     End Function
 End Class
