@@ -134,6 +134,7 @@ PROC_ERR:
 
         ObjAdox = Nothing
         ObjTable = Nothing
+        ObjCn.Close()
         ObjCn = Nothing
 
         Exit Function
@@ -141,6 +142,9 @@ PROC_ERR:
         Call AObjGlobal.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
         ObjAdox = Nothing
         ObjTable = Nothing
+        If Not ObjCn Is Nothing Then
+            If ObjCn.State <> 0 Then ObjCn.Close()
+        End If
         ObjCn = Nothing
     End Function
 
