@@ -61,6 +61,8 @@ Partial Public Class clsInfo
         Return LStr_RetValue
 ErrProc:
         AObj_Global.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description)
+        If Not objRs Is Nothing Then objRs.Close()
+        If Not ObjCn Is Nothing Then ObjCn.close()
         Return ""
     End Function
 
@@ -231,9 +233,15 @@ ErrProc:
         Dim objRs As Object
 
         ObjCn = AObj_Global.OpenConnection(AStr_Path)
+        If ObjCn Is Nothing Then Return ""
 
 
         objRs = AObj_Global.OpenQuery("Select SrcReportKey from tblReportHdr where ReportName =" & AObj_Global.Quotes(AStrReportName), ObjCn)
+        If objRs Is Nothing Then
+            ObjCn.Close()
+            ObjCn = Nothing
+            Return ""
+        End If
         Dim LStr_RetValue As String
         If (objRs.Eof = False) Then
             LStr_RetValue = objRs("SrcReportKey").value.ToString
@@ -301,6 +309,9 @@ ErrProc:
                         ' Leaving here skips the remaining virtual servers and leaves
                         ' MUserProfileFields unchanged.
                         If IsNothing(spCntxt) Then
+                            spWeb.Close()
+                            spWeb.Dispose()
+                            spWeb.Site.Dispose()
                             Exit Sub
                         End If
 
@@ -323,7 +334,7 @@ ErrProc:
                                     ' Names already present after a "|" are skipped, comparing in
                                     ' lower case, so a property shared by several portals is
                                     ' listed once.
-                                    If InStr(LCase$(strUserProps), "|" & LCase$(spProp.Name)) = 0 Then
+                                    If InStr("|" & LCase$(strUserProps) & "|", "|" & LCase$(spProp.Name) & "|") = 0 Then
                                         strUserProps = strUserProps & IIf(strUserProps = "", spProp.Name, "|" & spProp.Name)
                                     End If
                             End Select
@@ -355,6 +366,10 @@ ErrProc:
         Dim sWeb As SPWeb
         sWeb = New SPSite(Area.Web.Url).OpenWeb
         strQuery = strQuery & " OR [SiteName] =" & AObjGlobal.Quotes(sWeb.Url)
+        sWeb.Close()
+        sWeb.Dispose()
+        sWeb.Site.Dispose()
+        sWeb = Nothing
         Dim subarea As Microsoft.SharePoint.Portal.SiteData.Area
         For Each subarea In Area.Areas
             If (Not subarea.IsKeywordItem And Not subarea.System) Or subarea.Web.WebTemplate.ToUpper = "SPS" Then
@@ -380,6 +395,11 @@ ErrProc:
         Exit Function
 ErrProc:
         AObjGlobal.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AStrUrl)
+        If Not LObj_Web Is Nothing Then
+            LObj_Web.Close()
+            LObj_Web.Dispose()
+            LObj_Web.Site.Dispose()
+        End If
     End Function
     ''' <summary>
     ''' Splits the URL into web and library: "site/Lists/Tasks" gives web "site" and name "Tasks"; a
@@ -395,10 +415,10 @@ ErrProc:
         Dim LObj_WebApp As SPWeb = New SPSite(LStr_WebUrl).OpenWeb
         Dim LObj_List As SPList = GetListByInternalName(AObj_Global, LObj_WebApp, LStr_LibName)
         ' A missing list returns False.
-        If LObj_List Is Nothing Then Return False
-        CheckForLibrary = IsLibrary(LObj_List)
+        If LObj_List Is Nothing Then CheckForLibrary = False Else CheckForLibrary = IsLibrary(LObj_List)
         LObj_WebApp.Close()
         LObj_WebApp.Dispose()
+        LObj_WebApp.Site.Dispose()
         LObj_WebApp = Nothing
         GC.Collect()
     End Function
@@ -451,17 +471,17 @@ ErrProc:
             ' Compares the root folder name ignoring case and returns the list's Title; "" when
             ' none matches or on error.
             If String.Compare(sList.RootFolder.Name, AStrLibDisplayName, True) = 0 Then
-                colDesLists = Nothing
-                sWeb = Nothing
-                Return sList.Title
+                sRetVal = sList.Title
+                Exit For
             End If
         Next
         colDesLists = Nothing
         sWeb.Close()
         sWeb.Dispose()
+        sWeb.Site.Dispose()
         sWeb = Nothing
         GC.Collect()
-        Return ""
+        Return sRetVal
 ErrProc:
         AObjGlobal.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description)
         Return ""
