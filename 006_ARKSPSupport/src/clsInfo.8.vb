@@ -17,8 +17,8 @@ Partial Public Class clsInfo
     ''' </summary>
     Public Shared Function IsValidUrl(ByVal AObjGlobal As JalreNo.clsGlobal, ByVal AStrUrl As String) As String
         'Handles normalization of url
-        Dim _SPWeb As SPWeb
-        Dim _SpSite As SPSite
+        Dim _SPWeb As SPWeb = Nothing
+        Dim _SpSite As SPSite = Nothing
         If AStrUrl.EndsWith("/") Then AStrUrl = Mid(AStrUrl, 1, Len(AStrUrl) - 1)
         Try
 1:          _SpSite = New SPSite(AStrUrl)
@@ -35,6 +35,9 @@ Partial Public Class clsInfo
         Catch ex As Exception
             AObjGlobal.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AStrUrl)
             Return ex.Message
+        Finally
+            If Not _SPWeb Is Nothing Then _SPWeb.Dispose()
+            If Not _SpSite Is Nothing Then _SpSite.Dispose()
         End Try
     End Function
 
@@ -51,8 +54,8 @@ Partial Public Class clsInfo
         Dim Byt_TMID As System.Guid
         Dim objTopMngr As TopologyManager
         Dim _Area As Area
-        Dim _SpSite As SPSite
-        Dim WebObj As SPWeb
+        Dim _SpSite As SPSite = Nothing
+        Dim WebObj As SPWeb = Nothing
         Arr_Url = Str_Url.Split("/")
 2:      If UBound(Arr_Url) = 2 Then Return False
 3:      If Ubound(Arr_Url) = 3 And Trim(Arr_Url(3)) = "" Then Return False
@@ -62,16 +65,20 @@ Partial Public Class clsInfo
 6:      _SpSite = New SPSite(Url)
         ' A web using the "SPS" template counts as an area without asking the area manager.
         WebObj = _SpSite.OpenWeb
-7:      If WebObj.WebTemplate = "SPS" Then Return True
+7:      If WebObj.WebTemplate = "SPS" Then WebObj.Dispose() : _SpSite.Dispose() : Return True
 8:      GetCntxt(AObj_Global, Str_Context)
 9:      objTopMngr = New TopologyManager
 10:     Byt_TMID = WebObj.ID
         _Area = Nothing
 11:     _Area = AreaManager.GetArea(GetCntxt(AObj_Global, Str_Context), Byt_TMID)
+        WebObj.Dispose()
+        _SpSite.Dispose()
 12:     Return True
 ' Reaching the end of the area lookup without an error is what makes a web an area; a failed
 ' lookup lands here.
 ErrLabel:
+        If Not WebObj Is Nothing Then WebObj.Dispose()
+        If Not _SpSite Is Nothing Then _SpSite.Dispose()
         Return False
     End Function
 
@@ -208,9 +215,13 @@ Errlabel:
         AObj_SSite = New SPSite(AStrUrl)
         AObj_Web = AObj_SSite.OpenWeb()
         If GB_IsWss = False And AObj_Web.WebTemplate = "SPS" Then
+            AObj_Web.Dispose()
+            AObj_SSite.Dispose()
             AObj_Web = Nothing
             Return True
         End If
+        AObj_Web.Dispose()
+        AObj_SSite.Dispose()
         AObj_Web = Nothing
         Return False
     End Function
@@ -264,15 +275,20 @@ Errlabel:
         On Error GoTo Errlabel
 1:
         Dim Str_Url As String
-        Dim AObj_Web As SPWeb
-        AObj_Web = New SPSite(AObj_Vserver.Url.ToString).OpenWeb
+        Dim AObj_Web As SPWeb = Nothing
+        Dim AObj_Site As SPSite = Nothing
+        AObj_Site = New SPSite(AObj_Vserver.Url.ToString)
+        AObj_Web = AObj_Site.OpenWeb
 2:      Str_Url = AObj_Web.Url
 3:      AObj_Web.Dispose()
+        AObj_Site.Dispose()
 4:      AObj_Web = Nothing
 5:      GC.Collect()
 6:      Return True
 Errlabel:
         AObj_Global.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AObj_Vserver.Url.ToString)
+        If Not AObj_Web Is Nothing Then AObj_Web.Dispose()
+        If Not AObj_Site Is Nothing Then AObj_Site.Dispose()
         Return False
     End Function
 
@@ -282,18 +298,23 @@ Errlabel:
     ''' </summary>
     Public Shared Function IsWebSiteInConfigDB(ByVal AObj_Global As JalreNo.clsGlobal, ByVal AStr_URL As String, ByRef AStr_InvalidWebs As String) As Boolean
         On Error GoTo Errlabel
-        Dim AObj_Web As SPWeb
+        Dim AObj_Web As SPWeb = Nothing
+        Dim AObj_Site As SPSite = Nothing
         Dim Url As String
-        AObj_Web = New SPSite(AStr_URL).OpenWeb
+        AObj_Site = New SPSite(AStr_URL)
+        AObj_Web = AObj_Site.OpenWeb
         Url = AObj_Web.Url
         AObj_Web.Close()
         AObj_Web.Dispose()
+        AObj_Site.Dispose()
         AObj_Web = Nothing
         System.GC.Collect()
         Return True
 Errlabel:
         AObj_Global.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AStr_URL)
         If InStr(AStr_InvalidWebs, AStr_URL) <= 0 Then AStr_InvalidWebs &= AStr_URL & ","
+        If Not AObj_Web Is Nothing Then AObj_Web.Dispose()
+        If Not AObj_Site Is Nothing Then AObj_Site.Dispose()
         Return False
     End Function
 
@@ -313,18 +334,21 @@ Errlabel:
         objReadStream = System.IO.File.OpenRead(srcFile + "\" + FileName)
 2:      lngLength = objReadStream.Length
 3:      ReDim bytFileContent(lngLength - 1)
-4:      objReadStream.Read(bytFileContent, 0, lngLength - 1)
-        bytFileContent(lngLength - 1) = 13
+4:      objReadStream.Read(bytFileContent, 0, lngLength)
 5:      objReadStream.Close()
 6:      Dim objSPWeb As SPWeb
+        Dim objSPSite As SPSite
         Dim objSPFolder As SPFolder
         ' siteURL both opens the web and names the destination folder: a folder inside that site,
         ' or the site itself, whose root folder has an empty Url, so its files take no leading "/".
-        objSPWeb = (New SPSite(siteURL)).OpenWeb
+        objSPSite = New SPSite(siteURL)
+        objSPWeb = objSPSite.OpenWeb
 7:      objSPFolder = objSPWeb.GetFolder(siteURL)
         Dim strFolderUrl As String = IIf(objSPFolder.Url = "", "", objSPFolder.Url + "/")
 8:      If objSPFolder.Exists = False Then
 9:          AObjGlobal.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, "Unable to find the destination Folder. Ensure the folder exists.", siteURL)
+            objSPWeb.Dispose()
+            objSPSite.Dispose()
 10:         Exit Sub
 11:     End If
 
@@ -356,12 +380,17 @@ Errlabel:
 35:             End If
 36:     End Select
         objSPWeb.Close()
+        objSPSite.Dispose()
         objSPWeb = Nothing
         Exit Sub
 ErrLabel:
         AObjGlobal.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "Publish - " & siteURL)
-        ' Execution resumes after each logged failure, so later steps, including closing the web,
-        ' still run.
+        If Err.Erl <= 4 Then
+            If Not objReadStream Is Nothing Then objReadStream.Close()
+            Exit Sub
+        End If
+        ' Execution resumes after each logged failure past reading the source file, so later
+        ' steps, including closing the web, still run.
         Resume Next
     End Sub
 
