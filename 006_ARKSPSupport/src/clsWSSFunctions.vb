@@ -205,6 +205,8 @@ Public Class clsWSSFunctions
                         Next
 24:
                     End If
+                    objSPAdmin.Close()
+                    objSPAdmin.Dispose()
 25:
                 End If
 26:
@@ -225,6 +227,8 @@ Public Class clsWSSFunctions
                     Next
 34:
                 End If
+                objSPAdmin.Close()
+                objSPAdmin.Dispose()
 35:
             End If
 36:         Return lsql
