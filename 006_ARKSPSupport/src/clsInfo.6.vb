@@ -200,6 +200,9 @@ LocalError:
         ' strQuery is ByRef and grows through the recursion. Every term starts with " OR ", so the
         ' caller's starting text must already hold the first condition.
         strQuery = strQuery & " OR [Site] =" & AObj_Global.Quotes(objSite.Url)
+        objSite.Close()
+        objSite.Dispose()
+        objSite.Site.Dispose()
 
         For Each objArea In Area.Areas
             ' Not binds before And, and And binds before Or. A child with an "SPS" template is
