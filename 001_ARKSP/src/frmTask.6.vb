@@ -141,6 +141,7 @@ PROC_ERR:
         Dim strRow As String = ""
         If IntForLoop < grdSiteUrl.Rows Then strRow = grdSiteUrl.TextMatrix(IntForLoop, 0) & "         " & grdSiteUrl.TextMatrix(IntForLoop, 2)
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, strRow)
+        If Not (objCon Is Nothing) AndAlso objCon.State = 1 Then objCon.Close()
     End Sub
 
     ''' <summary>
@@ -180,6 +181,7 @@ PROC_ERR:
         Dim strRow As String = ""
         If IntForLoop < GrdListUrl.Rows Then strRow = GrdListUrl.TextMatrix(IntForLoop, 0) & "         " & GrdListUrl.TextMatrix(IntForLoop, 2)
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, strRow)
+        If Not (objCon Is Nothing) AndAlso objCon.State = 1 Then objCon.Close()
     End Sub
 
 #End Region
