@@ -169,9 +169,9 @@ ErrSubB:
             End If
             objRs.Close()
             objRs = Nothing
+            objConn.Close()
+            objConn = Nothing
         End If
-        objConn.Close()
-        objConn = Nothing
         Exit Sub
 
 ErrSubB:
