@@ -23,9 +23,7 @@ Partial Public Class frmTask
 
         Dim LStrReportAnalyzerPath As String
         Dim LStrScheduleApp As String
-        ' The executable is looked up in the current working directory at call time, not the
-        ' program's own folder.
-        LStrReportAnalyzerPath = Environment.CurrentDirectory
+        LStrReportAnalyzerPath = Application.StartupPath
         LStrScheduleApp = LStrReportAnalyzerPath + "\QuadaRa.Exe"
 
         LObjTask = LObjService.EditTask(TxtTaskName.Text.Trim)
