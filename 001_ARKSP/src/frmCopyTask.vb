@@ -412,9 +412,8 @@ LocalErr:
         ' flags are cleared so CopyTask writes none of them.
         Select Case lObjSchedule.ScheduleType
             Case 0, 1, 2, 3, 4
-                ATaskInfo.GStrStartDate = Format(lObjSchedule.StartDate, "MM/dd/yyyy")
-                ' The scheduler gives the end date as text; Format needs it as a date (Mono returns the pattern itself).
-                ATaskInfo.GStrEndDate = Format(CDate(lObjSchedule.EndDate), "MM/dd/yyyy")
+                ATaskInfo.GStrStartDate = lObjSchedule.StartDate
+                ATaskInfo.GStrEndDate = lObjSchedule.EndDate
                 ATaskInfo.GStrStartTime = lObjSchedule.StartTime
                 ' An empty EndDate means the job has no end date. This flag decides whether
                 ' CopyTask writes one.

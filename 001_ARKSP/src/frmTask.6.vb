@@ -37,7 +37,7 @@ Partial Public Class frmTask
 14:     cboday.SelectedIndex = 0
 15:     DtpOnce.Value = Now
 16:     UDMin.Value = 10
-17:     GTaskInfo.GStrStartDate = VB6.Format(Today, "MM/dd/yyyy")
+17:     GTaskInfo.GStrStartDate = Today
 18:     GTaskInfo.GBEndDate = False
 19:     GTaskInfo.GBRepeat = False
 20:     GTaskInfo.GStrMonthsSel = ""
