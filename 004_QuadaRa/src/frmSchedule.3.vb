@@ -70,10 +70,11 @@ Partial Public Class frmSchedule : Inherits System.Windows.Forms.Form
                     'Database is opened for Report configuration
                     LObj_SchCriteria = MObjGlobal.OpenQuery("Select * from tblReportHdr where ReportName=" & MObjGlobal.Quotes(MStrReportName), LObj_RsReportName)
 
-                    ' If no header row matches, MStrReportKey keeps its value from the previous
-                    ' schedule row.
+                    ' If no header row matches, MStrReportKey is cleared, so nothing is collected.
                     If Not LObj_SchCriteria.Eof Then
                         MStrReportKey = LObj_SchCriteria("SrcReportKey").value.ToString
+                    Else
+                        MStrReportKey = ""
                     End If
 
                     LObj_SchCriteria.close()

@@ -200,6 +200,7 @@ ErrHandler:
     Private Sub PublishDetails(ByVal LObjCn As Object, ByVal objRs As Object, ByVal StrURL As String, ByVal LStrCriteria As String, ByVal LStrGroupBy As String, ByVal LStrDispCriteria As String, ByVal LStrScope As String, ByVal strApplicable As String, ByVal blnIsArea As Boolean, ByVal blnIsLibrary As Boolean, ByVal LObjRsCriteria As Object, ByVal LStrQuery As String, ByVal ExportSettings As String, ByVal ExportFullPath As String, ByVal ReportName As String, ByRef blnProceed As Boolean, ByRef blnPublished As Boolean, ByRef blnWriteToDatabase As Boolean, ByVal Format As String, ByVal strListType As String)
         On Error GoTo ErrHandler
         Dim LObjRs As Object
+        objRs = Nothing
 
 80:
         If MStrFileOption = "SINGLE FILE" Then
@@ -312,6 +313,8 @@ ErrHandler:
         Exit Sub
 ErrHandler:
         MObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
+        If Not objRs Is Nothing Then objRs.close()
+        If Not LObjRs Is Nothing Then LObjRs.Close()
     End Sub
 
 End Class
