@@ -278,6 +278,7 @@ Public Class frmMain
                     objfrm.Refresh()
                     BuildQuery()
                 End If
+                ObjfrmCustom.Dispose()
             Case "Error Alert"
                 mnuErrAlert.Checked = Not mnuErrAlert.Checked
                 CanShowDialog = mnuErrAlert.Checked
@@ -285,6 +286,7 @@ Public Class frmMain
             Case "Error Report"
                 Dim reportform As New frmErrorReport
                 reportform.ShowDialog()
+                reportform.Dispose()
             Case "Preview", "Print"
 7:
                 PreparePrintPreview(AButtonText)
@@ -299,6 +301,7 @@ Public Class frmMain
                 objfrmExportOptions.MObjGrid = objfrm.VSFlexGrd
 9:
                 objfrmExportOptions.ShowDialog()
+                objfrmExportOptions.Dispose()
             Case "Publish"
                 Dim objfrmPublish As frmPublish
                 objfrmPublish = New frmPublish
@@ -306,6 +309,7 @@ Public Class frmMain
                 objfrmPublish.MStrURL = objfrm.Path
                 objfrmPublish.MObjGrid = objfrm.VSFlexGrd
                 objfrmPublish.ShowDialog()
+                objfrmPublish.Dispose()
             Case "Power Reports"
                 Dim objresult As Object
                 Dim objfrmschedule As frmSchedule
@@ -325,6 +329,7 @@ Public Class frmMain
                 objfrmschedule = New frmSchedule
 11:
                 objfrmschedule.ShowDialog()
+                objfrmschedule.Dispose()
             Case "Custom Reports"
                 Dim blnIsCustomMenu As Boolean
                 Dim objfrmReportMenu As frmreportmenu
@@ -332,7 +337,7 @@ Public Class frmMain
                 objfrmReportMenu = New frmreportmenu
                 objfrmReportMenu.Prepare(blnIsCustomMenu)
                 objfrmReportMenu.ShowDialog()
-                objfrmReportMenu = Nothing
+                objfrmReportMenu.Dispose()
                 blnIsCustomMenu = False
 
             Case "Help"

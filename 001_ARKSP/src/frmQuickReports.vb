@@ -1054,6 +1054,7 @@ L3:
             cmbVirtualServer.Text = GObjInputInfo.Input
 
         End If
+        LObjFrmConnect.Dispose()
 
         Cursor.Current = Cursors.Default
 
@@ -1099,6 +1100,7 @@ L3:
         If LObjFrmConnect.ShowDialog() = Windows.Forms.DialogResult.OK Then
             cmbSiteURL.Text = GObjInputInfo.Input
         End If
+        LObjFrmConnect.Dispose()
 
         Cursor.Current = Cursors.Default
 
@@ -1140,6 +1142,7 @@ L3:
             cmbListURL.Text = GObjInputInfo.Input
 
         End If
+        LObjFrmConnect.Dispose()
 
         Cursor.Current = Cursors.Default
 

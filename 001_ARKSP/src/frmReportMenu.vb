@@ -62,8 +62,8 @@ Public Class frmreportmenu
         ' The tree is reloaded only when the dialog returns OK.
         If objReportSelection.ShowDialog() = DialogResult.OK Then
             Prepare(True)
-            objReportSelection = Nothing
         End If
+        objReportSelection.Dispose()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
 
@@ -74,7 +74,7 @@ Public Class frmreportmenu
         If objDialogUI.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             Prepare(True)
         End If
-        objDialogUI = Nothing
+        objDialogUI.Dispose()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
 

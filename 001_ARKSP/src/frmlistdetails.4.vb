@@ -250,7 +250,7 @@ Partial Public Class frmlistdetails
             objfrmError = New frmErrorReport
             objfrmError.ShowDialog()
             Cursor.Current = Cursors.Default
-            objfrmError = Nothing
+            objfrmError.Dispose()
         End If
         objfrmErrMsg = Nothing
         EndActivity()
