@@ -290,6 +290,7 @@ ErrHandler:
 4:
             For Each subweb In web.Webs
                 If Me.processCancelRequest = True Then
+                    subweb.Dispose()
                     Exit For
                 End If
 5:

@@ -64,7 +64,10 @@ Partial Public Class List
         ' connected site.
         If MB_IsConnectedListOnly = False And MB_IsListInConnectedSite = False Then
 4:              For Each subWeb In web.Webs
-                If processCancelRequest Then Exit For
+                If processCancelRequest Then
+                    subWeb.Dispose()
+                    Exit For
+                End If
 5:                  subListCollection = subWeb.Lists
                 ' Each subweb starts its own index at zero, because processCount holds only
                 ' the current subweb's list count.
