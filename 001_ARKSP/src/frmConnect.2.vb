@@ -12,12 +12,14 @@ Partial Public Class frmConnect
     Private Sub AddLibraries(ByVal e As System.Windows.Forms.TreeViewCancelEventArgs)
         On Error GoTo Err_Renamed
         Dim web As Microsoft.SharePoint.SPWeb
+        Dim site As Microsoft.SharePoint.SPSite
         Dim list As Microsoft.SharePoint.SPList
         Dim tvNode As FennodexTreeNode
         Dim strUrl As String
         Dim i As Integer
         If e.Node.Tag.ToString = "DocLib" Then Exit Sub
-1:      web = New Microsoft.SharePoint.SPSite(Mid(e.Node.Tag.ToString, 2)).OpenWeb
+1:      site = New Microsoft.SharePoint.SPSite(Mid(e.Node.Tag.ToString, 2))
+        web = site.OpenWeb
 2:      web.Lists.IncludeRootFolder = True
 3:      For Each list In web.Lists
             If list.Hidden Then Continue For
@@ -42,6 +44,7 @@ Partial Public Class frmConnect
         Next
         web.Close()
         web.Dispose()
+        site.Dispose()
         web = Nothing
         System.GC.Collect()
         Exit Sub
