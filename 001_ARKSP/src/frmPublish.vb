@@ -281,9 +281,7 @@ ErrExport:
         Dim fileLen As Long
 2:      fileLen = fs.Length
 3:      ReDim myData(fileLen - 1)
-4:      fs.Read(myData, 0, fileLen - 1) 'Start from the first byte. Last parameter is zero based
-        ' A 10-byte file gives indices 0..9. Read fills 0..8 and index 9 is set to 13.
-        myData(fileLen - 1) = 13 'Replace last character CRLF with CR. This is because the CRLF incorporated by the Binary Editor.
+4:      fs.Read(myData, 0, fileLen)
 5:      fs.Close()
 6:      Dim web As SPWeb = New SPSite(siteURL).OpenWeb()
         Dim Folder As SPFolder
