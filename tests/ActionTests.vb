@@ -111,6 +111,8 @@ Public Class ActionTests
             End Using
             Dim LFile As String = Directory.GetFiles(Path.Combine(MFarmDir, "content"), "Site_Site Summary.HTML", SearchOption.AllDirectories).Single()
             Assert.Contains("http://localhost/hr", File.ReadAllText(LFile))
+            ' The file is uploaded whole, its last line break too.
+            Assert.EndsWith("</Html>" & Environment.NewLine, File.ReadAllText(LFile))
         End Sub)
     End Sub
 

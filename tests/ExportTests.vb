@@ -58,14 +58,7 @@ Public Class ExportTests
         CallModule("modFunctions", "FillGrid", frm.vsFlexgrd, "SELECT [Web URL], [Web Title] FROM tblSite_Summary")
         Assert.Equal(13, frm.vsFlexgrd.Rows)
 
-        ' As frmExportOptions calls it in an evaluation: the licensed flag False, then criteria,
-        ' scope and other options.
-        Dim exporter As New ARKSPExporter.clsExporter("ARKSP", "4.5", Path.Combine(MDir, "ARKSPErrorLog.txt"), "http://localhost", "Site", MDir, "Sites", AFormat, frm.vsFlexgrd, False, "Site Summary", "Sites")
-        Assert.True(exporter.OpenExport(Nothing))
-        Assert.True(exporter.Export("Site Summary", "", "None", "Connected site and its sub-sites", "None"))
-        Assert.True(exporter.CloseExport())
-
-        Dim file As String = Path.Combine(MDir, "Sites." & AFormat)
+        Dim file As String = ExportGrid(frm, AFormat)
         Dim urls As New List(Of String)
         Select Case AFormat
             Case "HTML"
@@ -101,6 +94,31 @@ Public Class ExportTests
                 cn.Close()
         End Select
         Assert.Equal(Enumerable.Range(1, 10).Select(AddressOf WebUrl).ToArray(), urls.ToArray())
+        frm.Dispose()
+    End Sub
+
+    ' As frmExportOptions calls it in an evaluation: the licensed flag False, then criteria,
+    ' scope and other options.
+    Private Function ExportGrid(ByVal AFrm As ARKSP.frmsitesareasummary, ByVal AFormat As String) As String
+        Dim exporter As New ARKSPExporter.clsExporter("ARKSP", "4.5", Path.Combine(MDir, "ARKSPErrorLog.txt"), "http://localhost", "Site", MDir, "Sites", AFormat, AFrm.vsFlexgrd, False, "Site Summary", "Sites")
+        Assert.True(exporter.OpenExport(Nothing))
+        Assert.True(exporter.Export("Site Summary", "", "None", "Connected site and its sub-sites", "None"))
+        Assert.True(exporter.CloseExport())
+        Return Path.Combine(MDir, "Sites." & AFormat)
+    End Function
+
+    <Fact>
+    Public Sub EmptyGridGivesWholeXmlAndCsvDoublesQuotes()
+        Dim cn As Object = MGlobal.OpenConnection(NewDataDB())
+        cn.Execute("Update tblSite_Summary Set [Web Title] = 'Web ""Q""' Where [Web URL] = 'http://localhost/w01'")
+        cn.Close()
+        Dim frm As New ARKSP.frmsitesareasummary
+        SetGlobal("Objfrm", frm)
+        CallModule("modFunctions", "FillGrid", frm.vsFlexgrd, "SELECT [Web URL], [Web Title] FROM tblSite_Summary")
+        Assert.Contains("'http://localhost/w01','Web ''Q'''".Replace("'", """"), File.ReadAllLines(ExportGrid(frm, "CSV")))
+        ' A grid whose query returned nothing, as QuadaRa's FillGrid leaves it: the header alone.
+        frm.vsFlexgrd.Rows = 1
+        Assert.Contains("No data is available.", XDocument.Load(ExportGrid(frm, "XML")).Root.Element("Report").Value)
         frm.Dispose()
     End Sub
 

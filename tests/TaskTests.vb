@@ -108,7 +108,8 @@ Public Class TaskTests
         UseGlobalDb(LDir)
         Dim name As String = "TaskTests Weekly " & Path.GetFileName(LDir)
         Using New OutGuard({"ScheduledTasks.xml"}, {})
-            SaveSchedule(name, "Weekly", Sub(f)
+            ' Typed with a leading space, which the task's name loses.
+            SaveSchedule(" " & name, "Weekly", Sub(f)
                                              Ctl(f, "UDWeek").Value = 2
                                              Dim days As Object = Ctl(f, "chkday")
                                              For i As Integer = 0 To days.UBound
