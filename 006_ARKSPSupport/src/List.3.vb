@@ -375,7 +375,7 @@ ErrHandler:
         On Error GoTo ErrHandler
         Dim listCollection As SPListCollection
         Dim listCount As Integer
-        Dim index As Integer = 1
+        Dim index As Integer = 0
 
         If MB_IsConnectedListOnly Then
             listCount = 1

@@ -350,7 +350,7 @@ PROC_ERR:
         On Error GoTo PROC_ERR
         Dim WebListsCollection As SPListCollection
         Dim lngListsCount As Integer
-        Dim processIndex As Integer = 1
+        Dim processIndex As Integer = 0
 
         Select Case MStr_TabName
             ' Unused and stale reports always enumerate every list in the web, even in
@@ -447,9 +447,8 @@ next_list1:
                     Exit For
                 End If
 5:              CollNew = WebNew.Lists
-                ' processCount becomes this subsite's list count while processIndex keeps
-                ' accumulating.
-                processCount = CollNew.Count
+                ' processCount becomes the index reached so far plus this subsite's list count.
+                processCount = processIndex + CollNew.Count
 6:              Call EnumerateListsUnusedReport(WebNew, CollNew, processCount, processIndex)
                 ' Only subwebs opened here are closed and disposed; the caller's web is left open.
                 WebNew.Close()

@@ -210,8 +210,8 @@ EventExitSub:
         On Error GoTo ErrHandler
         Dim ListCollection As SPListCollection
         Dim ProcessCount As Integer
-        ' The index starts at 1 and is incremented before each status message is shown.
-        Dim ProcessIndex As Integer = 1
+        ' The index starts at 0 and is incremented before each status message is shown.
+        Dim ProcessIndex As Integer = 0
 
         'Get the Total Number of Items for Process Status
 2:
@@ -296,9 +296,8 @@ EventExitSub:
 5:
                 listcollection = subweb.Lists
 
-                ' The progress total is replaced by this sub-web's list count, while processIndex
-                ' keeps running from the parent.
-                processCount = listcollection.Count
+                ' The progress total is the index reached so far plus this sub-web's list count.
+                processCount = processIndex + listcollection.Count
 6:
                 EnumerateFrequentlyAccessedListsReport(subweb, listcollection, processCount, processIndex)
 
@@ -396,7 +395,7 @@ EventExitSub:
         On Error GoTo ErrHandler
         Dim ListCollection As SPListCollection
         Dim ProcessCount As Integer
-        Dim ProcessIndex As Integer = 1
+        Dim ProcessIndex As Integer = 0
 
         'Get the Total Number of Items for Process Status
 2:

@@ -284,7 +284,7 @@ ErrHandler:
         End If
 
 
-        processIndex = 1
+        processIndex = 0
         M_Web.Lists.IncludeRootFolder = True
 
         ' Outside connected-list mode this method collects nothing.

@@ -383,11 +383,11 @@ ErrHandler:
 
     ''' <summary>
     ''' A connected list counts as one list; otherwise every list in the web is enumerated, with the
-    ''' count and a counter starting at 1 passed on.
+    ''' count and a counter starting at 0 passed on.
     ''' </summary>
     Private Sub GetListSummaryDetails()
         On Error GoTo ErrHandler
-        Dim MCounter As Integer = 1
+        Dim MCounter As Integer = 0
         Dim MNoOfLists As Integer
 
         If MB_IsConnectedListOnly = True Then

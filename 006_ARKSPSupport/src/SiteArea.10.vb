@@ -269,7 +269,7 @@ Err_Handler:
         Dim MSPSite As SPSite
         Dim GSPGlobalAdmin As SPGlobalAdmin
         Dim GSPVirtualserver As SPVirtualServer
-        Dim processCount = 1
+        Dim processCount = 0
 
         If MB_IsVS = True Then
             GSPGlobalAdmin = New SPGlobalAdmin

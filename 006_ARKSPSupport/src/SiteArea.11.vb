@@ -49,8 +49,8 @@ Partial Public Class SiteArea
 
         If MBlnScheduleReportType = False Then
             ' processIndex is passed ByRef, so the count carries across the recursion. It starts
-            ' at 1 and is raised before each report. With processCount 4, the first web shows
-            ' CInt(2 / 4 * 100) = 50 percent.
+            ' at 0 and is raised before each report. With processCount 4, the first web shows
+            ' CInt(1 / 4 * 100) = 25 percent.
             processIndex += 1
             processStatusUpdater.OnProcessStatusUpdate("Retrieving File Usage information for '" & a_web.Url & "'", CInt(processIndex / processCount * 100))
         Else
@@ -297,7 +297,7 @@ errHandler:
 #Region "Site Hits Summary"
     Private Sub CollectForSiteHitsSummary()
         Dim processCount As Integer
-        Dim processIndex As Integer = 1
+        Dim processIndex As Integer = 0
         '1. Go through the Site Collections one by one
         '2. Then go through each Web in the Site Collection and load to the Database
         'Load Recursively

@@ -337,8 +337,7 @@ Err_Trap:
 
     Private Sub CollectForWebParts()
         Dim L_nProcessCount As Integer
-        ' The index starts at 1 here, unlike the 0 used for web pages.
-        Dim L_nProcessIndex As Integer = 1
+        Dim L_nProcessIndex As Integer = 0
         If MB_IsVS Then
             Dim L_Web As SPWeb
             Dim L_VS As New SPGlobalAdmin

@@ -223,7 +223,7 @@ ErrorHandler:
     Private Sub CollectConfigForWSS()
         On Error GoTo ErrorHandler
         Dim lngSubWebs As Integer
-        Dim LngProcessIndex As Int32 = 1
+        Dim LngProcessIndex As Int32 = 0
 
         If MB_IsVS = True Then
             'get the parent sites
@@ -278,7 +278,7 @@ ErrorHandler:
     Private Sub CollectConfigForSPS()
         On Error GoTo ErrorHandler
         Dim lngSubWebs As Integer
-        Dim LngProcessIndex As Int32 = 1
+        Dim LngProcessIndex As Int32 = 0
 
         If MB_IsVS = True Then
             'get the parent sites
@@ -342,7 +342,7 @@ ErrorHandler:
 
     Private Sub CollectConfigForArea()
         Dim lngSubWebs As Integer
-        Dim LngProcessIndex As Int32 = 1
+        Dim LngProcessIndex As Int32 = 0
         ' The progress total is the sub-area count, matching how CollectAreaSummary sizes its
         ' progress.
         lngSubWebs = GetSubAreaCount(MObj_Area)

@@ -292,8 +292,7 @@ MyErrorHandler:
       Dim LObj_Web As SPWeb
       Dim LObj_WebCollection As SPWebCollection
       Dim processCount As Integer
-      ' processIndex starts at 1 here, while the collection routines add one before each report.
-      Dim processIndex As Integer = 1
+      Dim processIndex As Integer = 0
 
       ' In virtual server mode, every web of every site collection is visited. The total from
       ' VSWebsCount is the denominator for progress.
@@ -345,7 +344,7 @@ MyErrorHandler:
       Dim LObj_Web As SPWeb
       Dim LObj_WebCollection As SPWebCollection
       Dim processCount As Integer
-      Dim processIndex As Integer = 1
+      Dim processIndex As Integer = 0
 
       On Error GoTo MyErrorHandler
       If MB_IsVS = True Then

@@ -138,7 +138,7 @@ ErrHandler:
         Dim StrUsername As String
         Dim processIndex As Integer
         Dim processCount As Double
-        processIndex = 1
+        processIndex = 0
 
         If MB_IsVS Then
             ObjVS = New SPGlobalAdmin

@@ -280,7 +280,7 @@ ErrorHandler:
         Dim count As Double
         On Error GoTo ErrorHandler
         Dim processCount As Integer
-        Dim i As Integer = 1
+        Dim i As Integer = 0
 2:      If MB_IsVS = True Then
             Dim objSPWebCollection As SPWebCollection
             Dim objSPGlobalAdmin As SPGlobalAdmin

@@ -35,7 +35,7 @@ Partial Public Class SiteArea
         Dim webEnumerator As IEnumerator
         Dim siteEnumerator As IEnumerator
         Dim WebCount As Integer
-        Dim processIndex As Integer = 1
+        Dim processIndex As Integer = 0
 
         If MB_IsVS Then
             Dim Obj_SiteAdm As New SPGlobalAdmin

@@ -445,7 +445,7 @@ L0:
         On Error GoTo L0
 
         Dim MI_WebsCount As Integer
-        Dim MI_WebCounter As Integer = 1
+        Dim MI_WebCounter As Integer = 0
 
         If MB_IsVS Then
             Dim MObj_GlobalAdmin As SPGlobalAdmin
@@ -511,7 +511,7 @@ L0:
     Private Sub CollectSummaryForSPS()
         On Error GoTo L0
         Dim MI_WebsCount As Integer
-        Dim MI_WebCounter As Integer = 1
+        Dim MI_WebCounter As Integer = 0
         Dim MObj_Web As SPWeb
         If MB_IsVS Then
             Dim MObj_GlobalAdmin As SPGlobalAdmin
