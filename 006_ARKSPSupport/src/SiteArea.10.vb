@@ -187,6 +187,7 @@ Err_Handler:
 
             Next
             GSPVirtualserver = Nothing
+            GSPGlobalAdmin.Dispose()
             GSPGlobalAdmin = Nothing
         Else
             LCount = GetWebCount(MObj_Site)
@@ -304,6 +305,7 @@ Err_Handler:
 
             Next
             GSPVirtualserver = Nothing
+            GSPGlobalAdmin.Dispose()
             GSPGlobalAdmin = Nothing
         Else
             LCount = GetWebCount(MObj_Site)

@@ -341,6 +341,7 @@ errHandler:
             Next
 
             VirtualServer = Nothing
+            objGlobalAdmin.Dispose()
             objGlobalAdmin = Nothing
 
         Else

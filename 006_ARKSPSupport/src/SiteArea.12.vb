@@ -123,6 +123,7 @@ Partial Public Class SiteArea
 
             L_VirtualServer = Nothing
 
+            L_VS.Dispose()
             L_VS = Nothing
 
         Else
@@ -371,6 +372,7 @@ Err_Trap:
 
             L_VirtualServer = Nothing
 
+            L_VS.Dispose()
             L_VS = Nothing
         Else
             L_nProcessCount = GetWebCount(MObj_Site)

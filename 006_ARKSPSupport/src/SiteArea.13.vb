@@ -135,6 +135,7 @@ ErrHandler:
         Next
 
         VirWeb = Nothing
+        objSP.Dispose()
         objSP = Nothing
 
     End Sub

@@ -439,6 +439,7 @@ L0:
         objSPSWeb.Dispose()
         objSPSSite.Dispose()
 6:      objSPSWeb = Nothing
+        objSPGlobalAdmin.Dispose()
 7:      objSPGlobalAdmin = Nothing
         System.GC.Collect()
 

@@ -383,6 +383,7 @@ MyErrorHandler:
             GC.Collect()
          Next
          LObj_VirtualServer = Nothing
+         LObj_SPGlobalAdmin.Dispose()
          LObj_SPGlobalAdmin = Nothing
          ' Exit Sub keeps the single-site branch below from running after a virtual server pass.
          Exit Sub

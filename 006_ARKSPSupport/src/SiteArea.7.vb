@@ -171,6 +171,7 @@ ErrHandler:
                 GC.Collect()
             Next
             objVirtual = Nothing
+            ObjVS.Dispose()
             ObjVS = Nothing
         Else
             ' Webs are counted before the walk so that the progress total is known in advance.
@@ -239,6 +240,7 @@ ErrHandler:
 21:
             Next
             objVirtual = Nothing
+            ObjVS.Dispose()
             ObjVS = Nothing
 22:
         Else

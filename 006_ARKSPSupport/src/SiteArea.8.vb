@@ -327,6 +327,7 @@ ErrorHandler:
             Next
 
             objSPVirtualServer = Nothing
+            objSPGlobalAdmin.Dispose()
             objSPGlobalAdmin = Nothing
 16:
         Else

@@ -93,6 +93,7 @@ Partial Public Class SiteArea
             End If
 
             Obj_VS = Nothing
+            Obj_SiteAdm.Dispose()
             Obj_SiteAdm = Nothing
         Else
             ' The count is assigned to an Integer below, so it is rounded to the nearest whole

@@ -404,6 +404,7 @@ L0:
         Next
 
         objUri = Nothing
+        objGlobalAdmin.Dispose()
         objGlobalAdmin = Nothing
         objTopologyMgr = Nothing
         objVirtualServer = Nothing
@@ -488,6 +489,7 @@ L0:
 9:          Next
 
 10:         MObj_VirtualServer = Nothing
+            MObj_GlobalAdmin.Dispose()
             MObj_GlobalAdmin = Nothing
 11:         Exit Sub
         End If
@@ -550,6 +552,7 @@ L0:
 15:         Next
 
 16:         MObj_VirtualServer = Nothing
+            MObj_GlobalAdmin.Dispose()
             MObj_GlobalAdmin = Nothing
 17:         Exit Sub
         End If
