@@ -350,6 +350,7 @@ ErrHandler:
 
             For Each childWeb In web.Webs
                 If processCancelRequest Then
+                    childWeb.Dispose()
                     Exit For
                 End If
 

@@ -289,6 +289,8 @@ Err_Handler:
                 ' Each web from AllWebs is closed and disposed before the next is opened.
                 For Each MSPWeb In MSPWebCollection
                     If processCancelRequest = True Then
+                        MSPWeb.Close()
+                        MSPWeb.Dispose()
                         Exit For
                     End If
                     Call LoadFileUsage(MSPWeb, LCount, processCount)

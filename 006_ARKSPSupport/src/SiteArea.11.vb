@@ -173,7 +173,11 @@ errHandler:
                 WebCol = oSPSite.AllWebs
                 For Each oSPWeb In WebCol
                     'Cancel action 
-                    If processCancelRequest Then Exit For
+                    If processCancelRequest Then
+                        oSPWeb.Close()
+                        oSPWeb.Dispose()
+                        Exit For
+                    End If
                     LoadUsers(oSPWeb, processCount, processIndex)
 
                     ' These webs come from AllWebs and are disposed here, after LoadUsers returns.
@@ -324,7 +328,11 @@ errHandler:
                 WebCol = oSPSite.AllWebs
                 For Each oSPWeb In WebCol
                     'Cancel action 
-                    If processCancelRequest Then Exit For
+                    If processCancelRequest Then
+                        oSPWeb.Close()
+                        oSPWeb.Dispose()
+                        Exit For
+                    End If
                     LoadUsageSummary(oSPWeb, processCount, processIndex)
 
                     oSPWeb.Close()

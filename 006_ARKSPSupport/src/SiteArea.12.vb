@@ -102,7 +102,11 @@ Partial Public Class SiteArea
                 ' web, list, page or web part.
                 If processCancelRequest Then Exit For
                 For Each L_Web In L_Site.AllWebs
-                    If processCancelRequest Then Exit For
+                    If processCancelRequest Then
+                        L_Web.Close()
+                        L_Web.Dispose()
+                        Exit For
+                    End If
 
                     LoadWebPages(L_Web, L_nProcessCount, L_nProcessIndex)
 

@@ -113,6 +113,8 @@ nextsite:
                 ' Cancellation is checked before each subweb. A subtree already started
                 ' finishes its own current step first.
                 If processCancelRequest Then
+                    A_SubWeb.Close()
+                    A_SubWeb.Dispose()
                     Exit For
                 End If
                 Call GetSiteSummary(A_SubWeb, processCount, processIndex)
@@ -229,6 +231,8 @@ nextsite:
             Dim A_SubWeb As SPWeb
             For Each A_SubWeb In A_Web.Webs
                 If processCancelRequest Then
+                    A_SubWeb.Close()
+                    A_SubWeb.Dispose()
                     Exit For
                 End If
                 ' Area subwebs are summarised as areas. All other subwebs recurse through this

@@ -246,7 +246,11 @@ ErrorHandler:
                 Dim Mobj_sitenew As SPWeb
                 objWebs = objSite.AllWebs
                 For Each Mobj_sitenew In objWebs
-                    If processCancelRequest Then Exit For
+                    If processCancelRequest Then
+                        Mobj_sitenew.Close()
+                        Mobj_sitenew.Dispose()
+                        Exit For
+                    End If
                     WebConfiguration(Mobj_sitenew, lngSubWebs, LngProcessIndex)
                     ' Each web is released after configuration so only one is held open at a time.
                     Mobj_sitenew.Close()
@@ -298,7 +302,11 @@ ErrorHandler:
                 Dim Mobj_sitenew As SPWeb
                 objWebs = objSite.AllWebs
                 For Each Mobj_sitenew In objWebs
-                    If processCancelRequest Then Exit For
+                    If processCancelRequest Then
+                        Mobj_sitenew.Close()
+                        Mobj_sitenew.Dispose()
+                        Exit For
+                    End If
                     ' Webs not in the configuration database are skipped but still disposed.
                     If clsInfo.IsWebSiteInConfigDB(MObj_Global, Mobj_sitenew.Url, GStr_ConfigDBError) Then
                         ' Areas and the portal go through AreaConfiguration; other webs use

@@ -359,7 +359,11 @@ MyErrorHandler:
             If processCancelRequest Then Exit For
             LObj_WebCollection = LObj_Site.AllWebs
             For Each LObj_Web In LObj_WebCollection
-               If processCancelRequest Then Exit For
+               If processCancelRequest Then
+                  LObj_Web.Close()
+                  LObj_Web.Dispose()
+                  Exit For
+               End If
                ' Webs not found in the config DB produce no alerts.
                If clsInfo.IsWebSiteInConfigDB(MObj_Global, LObj_Web.Url, GStr_ConfigDBError) Then
                   ' Area and portal webs go through the area alert path. Other webs load their

@@ -219,7 +219,11 @@ ErrHandler:
                 If processCancelRequest Then Exit For
 11:             objWebs = ObjSite.AllWebs
 12:             For Each ObjWeb In objWebs
-                    If processCancelRequest Then Exit For
+                    If processCancelRequest Then
+                        ObjWeb.Close()
+                        ObjWeb.Dispose()
+                        Exit For
+                    End If
 14:                 If clsInfo.IsArea(MObj_Global, ObjWeb.Url) Or clsInfo.IsPortal(ObjWeb.Url) Then
 15:                     CollectSiteUsersForArea(ObjWeb, GetArea(ObjWeb.Url), processCount, processIndex)
 16:

@@ -472,6 +472,8 @@ L0:
 
 6:              For Each MObj_Web In MObj_Webcoll
                     If processCancelRequest Then
+                        MObj_Web.Close()
+                        MObj_Web.Dispose()
                         Exit For
                     End If
 7:                  Call GetSiteSummary(MObj_Web, MI_WebsCount, MI_WebCounter)
@@ -533,7 +535,11 @@ L0:
 5:              MObj_Webcoll = MObj_SPSite.AllWebs
 
 6:              For Each MObj_Web In MObj_Webcoll
-                    If processCancelRequest Then Exit For
+                    If processCancelRequest Then
+                        MObj_Web.Close()
+                        MObj_Web.Dispose()
+                        Exit For
+                    End If
 7:                  If clsInfo.IsArea(MObj_global,MObj_Web.Url) Or clsInfo.IsPortal(MObj_Web.Url) Then
 8:                      GetAreaSummary(GetArea(MObj_Web.Url), False, MI_WebsCount, MI_WebCounter)
 9:                  Else
