@@ -244,7 +244,11 @@ Err_Renamed:
                                     .Fields("Alert Url").Value = O_alert.ObjectUrl
                                     .Fields("Alert State").Value = IIf(O_alert.Active, "Active", "Deactivated")
                                     MStr_Desc = CStr(Mid(O_alert.DeliveryText, 7))
-                                    .Fields("Delivery Text").Value = Mid(MStr_Desc, 1, InStr(MStr_Desc, "<") - 1)
+                                    If InStr(MStr_Desc, "<") > 0 Then
+                                        .Fields("Delivery Text").Value = Mid(MStr_Desc, 1, InStr(MStr_Desc, "<") - 1)
+                                    Else
+                                        .Fields("Delivery Text").Value = MStr_Desc
+                                    End If
                                     .Fields("Conditional Text").Value = O_alert.ConditionText
                                     .Fields("User").Value = o_user.Item("Accountname").ToString
                                     .Fields("E-mail").Value = Nvl(o_user.Item("WorkEmail"))
