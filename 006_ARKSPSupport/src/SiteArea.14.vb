@@ -177,7 +177,7 @@ L0:
 ' a child call are handled in that child.
 L0:
 
-        MObj_Global.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description, AObj_Ara.Web.Url)
+        MObj_Global.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description, AObj_Ara.WebUrl)
     End Function
     '*********************************************************************************************************
     '*  FUNCTION NAME       :   EnumArea (ByVal A_Ara As SharePoint.Portal.SiteData.Area)

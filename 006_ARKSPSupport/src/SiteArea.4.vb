@@ -248,7 +248,7 @@ MyErrorHandler:
       Exit Sub
 
 MyErrorHandler:
-      MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, A_Ara.Web.Url)
+      MObj_Global.Log_Error(Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, A_Ara.WebUrl)
       ' Resume Next keeps walking the sub areas after a logged fault in one area.
       Resume Next
    End Sub
