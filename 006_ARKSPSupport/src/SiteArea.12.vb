@@ -238,9 +238,11 @@ Partial Public Class SiteArea
                                 If L_File Is Nothing Then Continue For
 
                                 Dim webParts As SPWebPartCollection
+                                webParts = Nothing
 
 7:
                                 webParts = L_File.GetWebPartCollection(Microsoft.SharePoint.WebPartPages.Storage.Shared)
+                                If webParts Is Nothing Then Continue For
 
 8:
                                 ' One row is written per shared web part, so a page with no web
