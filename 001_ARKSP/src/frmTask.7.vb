@@ -9,7 +9,6 @@ Partial Public Class frmTask
         On Error GoTo ErrSubB
         Dim objConn As Object
         Dim objRs As Object
-        Dim StrArray As String
         Dim StrReportName As String
         Dim StrTabName As String
         Dim I As Integer
@@ -26,18 +25,18 @@ Partial Public Class frmTask
 
                     objRs.addnew()
                     objRs("TaskName").Value = Trim(TxtTaskName.Text)
-                    ' Column 0 reads "name (tab)". LastIndexOf finds the last " (", so names such
+                    ' Column 0 reads "tab (report)". LastIndexOf finds the last " (", so names such
                     ' as "Version History (Library only)" stay whole. For "Site Users (Sheet1)"
                     ' the index is 10, so Mid(s, 13) gives "Sheet1)", and dropping the last
                     ' character leaves "Sheet1".
-                    StrArray = Mid(grdCriteria.TextMatrix(I, 0), grdCriteria.TextMatrix(I, 0).LastIndexOf(" (") + 3)
-                    StrArray = Mid(StrArray, 1, Len(StrArray) - 1)
+                    StrReportName = Mid(grdCriteria.TextMatrix(I, 0), grdCriteria.TextMatrix(I, 0).LastIndexOf(" (") + 3)
+                    StrReportName = Mid(StrReportName, 1, Len(StrReportName) - 1)
                     ' Without " (" the index is -1, so Mid gets length -1, raises, and the error
                     ' is logged.
-                    StrReportName = Mid(grdCriteria.TextMatrix(I, 0), 1, grdCriteria.TextMatrix(I, 0).LastIndexOf(" ("))
+                    StrTabName = Mid(grdCriteria.TextMatrix(I, 0), 1, grdCriteria.TextMatrix(I, 0).LastIndexOf(" ("))
 
-                    objRs("ReportName").Value = StrArray
-                    objRs("TabName").Value = StrReportName
+                    objRs("ReportName").Value = StrReportName
+                    objRs("TabName").Value = StrTabName
 
                     objRs("URL").Value = grdCriteria.TextMatrix(I, 1)
 
@@ -46,10 +45,10 @@ Partial Public Class frmTask
 
                     objRs("Criteria").Value = grdCriteria.TextMatrix(I, 2)
 
-                    ' An empty filter cell gets a per-report default. The parts are joined by
+                    ' An empty filter cell gets a per-tab default. The parts are joined by
                     ' CRLF, and unlisted names get "".
                     If grdCriteria.TextMatrix(I, 3) = "" Then
-                        Select Case StrReportName
+                        Select Case StrTabName
                             Case "Stale Lists" : objRs("Filter").value = "Web URL" & vbCrLf & ">=" & vbCrLf & "30"
                             Case "Top List Size", "Top List Items" : objRs("Filter").value = "Web URL" & vbCrLf & "10"
 
