@@ -154,9 +154,7 @@ ErR:
                 ' A grid with only row 0 passes, because the loop does not run.
                 IblnIsURLExist = True
                 'Check for no url specified entry for all the reports.
-                '28/Sep/2007 Fix for CASP-1556 Start
                 For IIntRow = 1 To grdVirtualServer.Rows - 1
-                    '28/Sep/2007 Fix for CASP-1556 End
                     If grdVirtualServer.get_TextMatrix(IIntRow, 1) = "" Then
                         IblnIsURLExist = False
                         Exit For
@@ -219,7 +217,6 @@ ErR:
             Case 5
                 cmdNext.Enabled = True
                 For IIntRow = 1 To GrdListUrl.Rows - 1
-                    '28/Sep/2007 Fix for CASP-1556
                     If GrdListUrl.get_TextMatrix(IIntRow, 1) = "" Then
                         intVirtualServerCount = intVirtualServerCount + 1
                     End If
@@ -270,10 +267,7 @@ ErR:
                     ' been filled in above. In Create mode the dialog is then shown again.
                     If GStrMode = "Create" AndAlso GTaskInfo.GStrPassword = "" Then
                         If GTaskInfo.GStrPassword = "" Then
-                            '09/Nov/2007 Fix For CASP-1743
-                            '06/Sep/2007 Fix for CASP-1517 Start
                             frmPassword.DefInstance.ShowDialog()
-                            '06/Sep/2007 Fix for CASP-1517 End
                             frmPassword.DefInstance.Dispose()
                             frmPassword.DefInstance = Nothing
                         End If
@@ -316,9 +310,7 @@ ErR:
                     MessageBox.Show(GStrEvalMsg & "This evaluation copy exports only 10 records and print feature is disabled.", "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End If
 
-                '05/Jun/2008 Fix For CASP-2702 start 
                 MDIform.InitiateProgressBar(GrdExport.Rows + grdCriteria.Rows)
-                '05/Jun/2008 Fix For CASP-2702 end
 
                 SetStatus("Saving task details")
                 ' The progress bar above is sized to export rows plus criteria rows, so 4 export
@@ -565,7 +557,6 @@ ErR:
         ifrmSpecifyUrl = New frmSpecifyURL
         ' The dialog reaches this form through MObjFrmTask.
         ifrmSpecifyUrl.MObjFrmTask = Me
-        '06/Aug/2007 Fix for CASP-1418 start 
         If pnlVirtualServer.Visible = True Then
             ' Row 0, or no selection, falls back to the first data row so that column 0 gives a
             ' report name.
@@ -591,7 +582,6 @@ ErR:
             End If
 
         End If
-        '06/Aug/2007 Fix for CASP-1418 end 
 
         ifrmSpecifyUrl.ShowDialog()
         ifrmSpecifyUrl.Dispose()
@@ -611,7 +601,6 @@ ErR:
         frmPassword.DefInstance = Nothing
         LblNoPassword.Visible = False
         cboScheduleTask.Focus()
-        '09/Aug/2007 Fix for casp-1405 start 
 
         'If (username is not same) and If (password of account isnt valid) then
         If MStrUserName <> "" Then
@@ -624,7 +613,6 @@ ErR:
             End If
         End If
         'If password is not valid
-        '18/Oct/2007 Fix for CASP-1571 Start 
         If (Trim(GTaskInfo.GStrPassword) = "" And GStrMode <> "Edit") Or GTaskInfo.GBIsAccoutError = True Then
             ' Outside Edit mode a blank or all-space password is rejected. In Edit mode a blank
             ' one is accepted unless an account error is flagged.
@@ -637,7 +625,6 @@ ErR:
             LblNoPassword.Visible = False
             MBlnParameterNameChanged = False
         End If
-        '18/Oct/2007 Fix for CASP-1571 End 
     End Sub
 
     Private Sub cmdMonths_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdMonths.Click
