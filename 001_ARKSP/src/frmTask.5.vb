@@ -75,7 +75,7 @@ PROC_ERR:
     ''' </summary>
     Private Sub ReloadCriteria(ByVal AObjCn As Object, ByVal AStrTaskName As String)
         On Error GoTo PROC_ERR
-        Dim LStrTmp As String
+        Dim LStrTabName As String
         Dim i As Integer
         Dim LStrCriteria() As String
         Dim LObjRs As Object
@@ -83,8 +83,8 @@ PROC_ERR:
         Dim LStrSelected As String
         Dim LStrFilter() As String
         Dim LStrURL As String, lStrGroupBy As String
-        Dim LStrSelectedTmp As String
-        Dim LStrBoolLast30 As String = ""
+        Dim LStrReportName As String
+        Dim LStrFilterText As String = ""
         Dim LBoolLast30 As String = False
 
 1:      LObjRs = GObjGlobal.OpenQuery("Select * from tblCriteria where TaskName =" & GObjGlobal.Quotes(AStrTaskName), AObjCn)
@@ -93,13 +93,13 @@ PROC_ERR:
             ' These strings are built by appending, so they are cleared for every record to keep a
             ' row from inheriting the previous record's text.
             lStrGroupBy = ""
-            LStrBoolLast30 = ""
+            LStrFilterText = ""
             LBoolLast30 = False
 
 3:          LStrCriteria1 = LObjRs("Criteria").Value.ToString()
-4:          LStrSelectedTmp = LObjRs("ReportName").Value.ToString()
+4:          LStrReportName = LObjRs("ReportName").Value.ToString()
 5:          LStrURL = LObjRs("URL").Value.ToString()
-6:          LStrTmp = LObjRs("TabName").Value.ToString()
+6:          LStrTabName = LObjRs("TabName").Value.ToString()
 
 7:          LStrFilter = Split(LObjRs("Filter").Value.ToString(), vbCrLf)
 
@@ -111,7 +111,7 @@ PROC_ERR:
             Next
 
 16:         For i = 0 To UBound(LStrFilter)
-17:             LStrBoolLast30 = IIf(LStrBoolLast30 = "", LStrFilter(i), LStrBoolLast30 & vbCrLf & LStrFilter(i))
+17:             LStrFilterText = IIf(LStrFilterText = "", LStrFilter(i), LStrFilterText & vbCrLf & LStrFilter(i))
             Next
             ' Grid layout is applied only once, before the first criteria row is added.
             If grdCriteria.Rows = 0 Then
@@ -120,33 +120,33 @@ PROC_ERR:
             grdCriteria.AddItem("")
             ' Column 0 reads "TabName (ReportName)", and the StartsWith tests below match its
             ' TabName part.
-            grdCriteria.TextMatrix(grdCriteria.Rows - 1, 0) = LStrTmp & " (" & LStrSelectedTmp & ")"
+            grdCriteria.TextMatrix(grdCriteria.Rows - 1, 0) = LStrTabName & " (" & LStrReportName & ")"
             grdCriteria.TextMatrix(grdCriteria.Rows - 1, 1) = LStrURL
 
             grdCriteria.TextMatrix(grdCriteria.Rows - 1, 2) = lStrGroupBy
             If LBoolLast30 Then grdCriteria.Cell(VSFlex7U.CellPropertySettings.flexcpForeColor, grdCriteria.Rows - 1, 2) = RGB(255, 0, 0)
-            grdCriteria.TextMatrix(grdCriteria.Rows - 1, 3) = LStrBoolLast30
+            grdCriteria.TextMatrix(grdCriteria.Rows - 1, 3) = LStrFilterText
 
             grdCriteria.TextMatrix(grdCriteria.Rows - 1, 4) = LObjRs("Scope").Value.ToString()
             grdCriteria.TextMatrix(grdCriteria.Rows - 1, 5) = LObjRs("List Template").Value.ToString()
             Dim lStrSubject As String = ""
 
-            If LStrTmp.StartsWith("Last Modified Items") Or LStrTmp.StartsWith("Newly Added Items") Or LStrTmp.StartsWith("List Visits") Or LStrTmp.StartsWith("Last Deleted Items") Then
+            If LStrTabName.StartsWith("Last Modified Items") Or LStrTabName.StartsWith("Newly Added Items") Or LStrTabName.StartsWith("List Visits") Or LStrTabName.StartsWith("Last Deleted Items") Then
                 For i = 0 To UBound(LStrFilter)
                     lStrSubject = "Group By: " & LStrFilter(0) & vbCrLf & vbCrLf & "In Last " & LStrFilter(1) & " Days"
                     Exit For
                 Next
                 grdCriteria.TextMatrix(grdCriteria.Rows - 1, 6) = lStrSubject
-            ElseIf LStrTmp.StartsWith("List Hits Summary") Then
+            ElseIf LStrTabName.StartsWith("List Hits Summary") Then
                 ' Here the whole Filter field, not its first line, is taken as the day count.
                 grdCriteria.TextMatrix(grdCriteria.Rows - 1, 6) = "In Last " & LObjRs("Filter").Value.ToString() & " Days"
-            ElseIf LStrTmp.StartsWith("Version History") Or LStrTmp.StartsWith("Top List Items") Or LStrTmp.StartsWith("Top List Size") Then
+            ElseIf LStrTabName.StartsWith("Version History") Or LStrTabName.StartsWith("Top List Items") Or LStrTabName.StartsWith("Top List Size") Then
                 For i = 0 To UBound(LStrFilter)
                     lStrSubject = "Group By: " & LStrFilter(0) & vbCrLf & vbCrLf & "Top " & LStrFilter(1) & " Records"
                     Exit For
                 Next
                 grdCriteria.TextMatrix(grdCriteria.Rows - 1, 6) = lStrSubject
-            ElseIf LStrTmp.StartsWith("Stale Lists") Then
+            ElseIf LStrTabName.StartsWith("Stale Lists") Then
                 For i = 0 To UBound(LStrFilter)
                     ' Stale Lists reads three lines: the group-by field, then two values placed
                     ' between "Stale Lists" and "Days".
@@ -155,10 +155,10 @@ PROC_ERR:
                 Next
                 grdCriteria.TextMatrix(grdCriteria.Rows - 1, 6) = lStrSubject
             Else
-                If (LStrBoolLast30 = "") Then
+                If (LStrFilterText = "") Then
                     grdCriteria.TextMatrix(grdCriteria.Rows - 1, 6) = ""
                 Else
-                    grdCriteria.TextMatrix(grdCriteria.Rows - 1, 6) = "Group By: " & LStrBoolLast30
+                    grdCriteria.TextMatrix(grdCriteria.Rows - 1, 6) = "Group By: " & LStrFilterText
                 End If
             End If
 
@@ -199,16 +199,16 @@ PROC_ERR:
         Dim LBoolFlag As Boolean = False
         Dim LStrpos As String
         Dim LINc As Integer = 0
-        Dim LStrTmp As Object, LStrTmp1 As String, LStrTmp2 As String, LStrTmp3 As String, LStrTmp4 As String, LStrTmp5 As String
+        Dim LStrTmp As Object, LStrTmp1 As String, LStrTmp2 As String, LStrFileName As String, LStrPublishType As String, LStrReportName As String
 
 1:      If Not AObjCn Is Nothing Then
 2:          LObjRs = GObjGlobal.OpenQuery("Select * from tblSchedule where TaskName = " & GObjGlobal.Quotes(AStrTaskName), AObjCn)
 3:          While Not LObjRs.EOF
 4:              LStrTmp1 = LObjRs("ReportName").value.ToString()
-5:              LStrTmp5 = Mid(LStrTmp1, LStrTmp1.LastIndexOf(" (") + 3)
-6:              LStrTmp5 = Mid(LStrTmp5, 1, Len(LStrTmp5) - 1)
+5:              LStrReportName = Mid(LStrTmp1, LStrTmp1.LastIndexOf(" (") + 3)
+6:              LStrReportName = Mid(LStrReportName, 1, Len(LStrReportName) - 1)
 
-7:              LStrCategory = GetReportCategory(LStrTmp5)
+7:              LStrCategory = GetReportCategory(LStrReportName)
 
 
 8:              If LObjRs("ExportType").Value.ToString() = "" Or LObjRs("ExportPath").Value.ToString() = "" Then
@@ -223,13 +223,13 @@ PROC_ERR:
 
 12:             LStrPublish = LObjRs("Publish to").value.ToString()
 13:             LStrPublishOption = LObjRs("Publish Option").value.ToString()
-14:             LStrTmp3 = LObjRs("File Name").value.ToString()
-                LStrTmp4 = LObjRs("Publish Type").value.ToString()
+14:             LStrFileName = LObjRs("File Name").value.ToString()
+                LStrPublishType = LObjRs("Publish Type").value.ToString()
 
                 ' Publish details appear only when a target URL is stored. Publish Option is still
                 ' written to its own column either way.
                 If LStrPublish <> "" Then
-                    LStrPublishPath = "Publish as: " & LStrTmp4 & vbCrLf & vbCrLf & "URL: " & LStrPublish & vbCrLf & vbCrLf & "File Option: " & LStrPublishOption
+                    LStrPublishPath = "Publish as: " & LStrPublishType & vbCrLf & vbCrLf & "URL: " & LStrPublish & vbCrLf & vbCrLf & "File Option: " & LStrPublishOption
                 Else
                     LStrPublishPath = ""
                 End If
@@ -241,8 +241,8 @@ PROC_ERR:
                 grdTempExport.TextMatrix(grdTempExport.Rows - 1, 3) = LStrPublishOption
                 grdTempExport.TextMatrix(grdTempExport.Rows - 1, 4) = LStrPrinter
                 grdTempExport.TextMatrix(grdTempExport.Rows - 1, 5) = LStrFileOption
-                grdTempExport.TextMatrix(grdTempExport.Rows - 1, 6) = LStrTmp3
-                grdTempExport.TextMatrix(grdTempExport.Rows - 1, 7) = LStrTmp4
+                grdTempExport.TextMatrix(grdTempExport.Rows - 1, 6) = LStrFileName
+                grdTempExport.TextMatrix(grdTempExport.Rows - 1, 7) = LStrPublishType
 
 
                 MDIform.UpdateProgressBar()
