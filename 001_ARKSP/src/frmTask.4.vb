@@ -23,7 +23,7 @@ Partial Public Class frmTask
         TxtTaskName.BackColor = System.Drawing.Color.FromKnownColor(System.Drawing.KnownColor.Control)
         Dim lblnError As Boolean
         Dim ll As Short
-        Dim lobjModule, lobjSchedule, lvartemp, lvartemp1, lvartemp2, lvartemp3, lvartemp6 As Object
+        Dim lobjModule, lobjSchedule, lvartemp, lvartemp1, lvartemp2, lvartemp3, lvarSchedule As Object
         Dim lStrTaskName As String
         lStrTaskName = AStrTaskName
         'Creating com object for task manager
@@ -41,7 +41,7 @@ Partial Public Class frmTask
         lobjSchedule = lobjModule.Job(lStrTaskName)
 
         'To access object reference
-        lvartemp6 = lobjSchedule.Schedule(1)
+        lvarSchedule = lobjSchedule.Schedule(1)
 
         TxtTaskName.Text = lStrTaskName
         MStrAccount = ""
@@ -66,15 +66,15 @@ Partial Public Class frmTask
         MStrApplicationName = lobjSchedule.ApplicationName
         'To call the function that shows the day ,week or the month field depending on the schedule mode selection
 
-        cboScheduleTask.SelectedIndex = IIf(lvartemp6.ScheduleType < 3, lvartemp6.ScheduleType, lvartemp6.ScheduleType - 1)
+        cboScheduleTask.SelectedIndex = IIf(lvarSchedule.ScheduleType < 3, lvarSchedule.ScheduleType, lvarSchedule.ScheduleType - 1)
 
         'check with schedule type to know if the task is a daily,weekly,monthly,one time,at idle,continously repeated task.
         Select Case cboScheduleTask.Text
             Case "Daily"
-                lvartemp6.GetDaysInterval(lvartemp)
+                lvarSchedule.GetDaysInterval(lvartemp)
                 UdDay.Value = lvartemp
             Case "Weekly"
-                lvartemp6.GetWeekInfo(lvartemp, lvartemp1)
+                lvarSchedule.GetWeekInfo(lvartemp, lvartemp1)
                 UDWeek.Value = lvartemp
                 'To check and set the weekdays checkboxes
                 For ll = 0 To chkday.UBound
@@ -84,14 +84,14 @@ Partial Public Class frmTask
                 Next
             Case "Monthly"
                 'After "Monthly" Option          
-                If lvartemp6.ScheduleType = 2 Then
+                If lvarSchedule.ScheduleType = 2 Then
                     'Day option for Monthly(eg:15th of every 2 Months)
                     OptDay.Checked = True
                     ' Called directly so the dependent fields update even when the option was
                     ' already checked and no CheckedChanged event fires.
                     OptDay_CheckedChanged(OptDay, New System.EventArgs)
 
-                    lvartemp6.GetMonthlyDateInfo(lvartemp, lvartemp2)
+                    lvarSchedule.GetMonthlyDateInfo(lvartemp, lvartemp2)
                     If lvartemp2.ToString.Trim <> "" Then
                         GTaskInfo.GStrMonthsSel = lvartemp2
                     End If
@@ -103,7 +103,7 @@ Partial Public Class frmTask
                     OptThe_CheckedChanged(OptThe, New System.EventArgs)
                     'Options to select the Day of the Week combo box.
 
-                    lvartemp6.GetMonthlyDOWInfo(lvartemp3, lvartemp1, lvartemp2)
+                    lvarSchedule.GetMonthlyDOWInfo(lvartemp3, lvartemp1, lvartemp2)
                     If lvartemp2.ToString.Trim <> "" Then
                         GTaskInfo.GStrMonthsSel = lvartemp2
                     End If
@@ -114,7 +114,7 @@ Partial Public Class frmTask
                 End If
             'Options to select the Interval options in the Monthday and Monthweek combo boxes
             Case "Once"
-                DtpOnce.Value = lvartemp6.StartDate
+                DtpOnce.Value = lvarSchedule.StartDate
             Case "At System startup"
             Case "At Logon"
             Case "When idle"
@@ -129,12 +129,12 @@ Partial Public Class frmTask
             Case 0, 1, 2
                 ' if Once/Daily/Weekly/specific date /monthly
 
-                GTaskInfo.GStrStartDate = lvartemp6.StartDate
+                GTaskInfo.GStrStartDate = lvarSchedule.StartDate
                 ' Set through Value: Mono's picker rejects any text, which left the start time at now.
-                dtpStartTime.Value = Date.Parse(lvartemp6.StartTime)
-                GTaskInfo.GBEndDate = IIf(lvartemp6.EndDate = "", False, True)
-                GTaskInfo.GStrEndDate = lvartemp6.EndDate
-                lvartemp6.GetRepeatTask(GTaskInfo.GLRepeatCnt, GTaskInfo.GLRepeatDur, GTaskInfo.GURepeatFlag)
+                dtpStartTime.Value = Date.Parse(lvarSchedule.StartTime)
+                GTaskInfo.GBEndDate = IIf(lvarSchedule.EndDate = "", False, True)
+                GTaskInfo.GStrEndDate = lvarSchedule.EndDate
+                lvarSchedule.GetRepeatTask(GTaskInfo.GLRepeatCnt, GTaskInfo.GLRepeatDur, GTaskInfo.GURepeatFlag)
                 ' Not binds looser than "=", so repeat is on only when both count and duration are
                 ' non-zero.
                 GTaskInfo.GBRepeat = Not GTaskInfo.GLRepeatCnt = 0 And Not GTaskInfo.GLRepeatDur = 0
@@ -146,7 +146,7 @@ Partial Public Class frmTask
 
         'Cleaning ODC Objects
 
-        lvartemp6 = Nothing
+        lvarSchedule = Nothing
         lobjSchedule = Nothing
         lobjModule = Nothing
 
@@ -187,21 +187,21 @@ LblChk:
         lobjCon = GObjGlobal.OpenConnection(GStrFilterDBName)
 
         If Not lobjCon Is Nothing Then
-            Dim lobjReport, lStrReportType, lStrSingleReportName As Object
+            Dim lobjReport, lStrReportType, lStrTabName As Object
             'Query to check if there are any reports related to the selected task.
             lobjReport = GObjGlobal.OpenQuery("Select ReportName from tblSchedule where TaskName =" & GObjGlobal.Quotes(AStrTaskName), lobjCon)
-            Dim lStrRTypeECL As String
+            Dim lStrReportName As String
             Do While Not lobjReport.Eof
                 'To get the report type.
                 lStrReportType = lobjReport("ReportName").Value.ToString
                 ' For "Usage (Site)", LastIndexOf gives 5 (0-based), Mid starts at 8 (1-based) and
                 ' returns "Site)", and the next line drops the ")" to leave "Site".
                 lStrReportType = Mid(lStrReportType, lStrReportType.LastIndexOf(" (") + 3)
-                lStrRTypeECL = Mid(lStrReportType, 1, Len(lStrReportType) - 1)
-                'To get the report name.
-                lStrSingleReportName = Trim(Replace(lobjReport("ReportName").Value.ToString, "(" & lStrRTypeECL & ")", ""))
+                lStrReportName = Mid(lStrReportType, 1, Len(lStrReportType) - 1)
+                'To get the tab name.
+                lStrTabName = Trim(Replace(lobjReport("ReportName").Value.ToString, "(" & lStrReportName & ")", ""))
 
-                Call SelectReportAndTab(lStrRTypeECL, lStrSingleReportName)
+                Call SelectReportAndTab(lStrReportName, lStrTabName)
                 lobjReport.MoveNext()            'moves to the next record if avaliable
             Loop
             'Closing and cleaning the reporting object

@@ -33,17 +33,17 @@ Partial Public Class frmTask
         Dim iRow As Integer
         Dim StrURLs As String = ""
         RemoveURLsFromCriteriaGrid(AObjGrd)
-        Dim js As Boolean
+        Dim blnUrlIsNA As Boolean
         For iRow = 1 To AObjGrd.Rows - 1
 
             ' "NA" in column 2 becomes "All". The same value is the URL key for the lookup below
             ' and for the ChangeReports match, so both must see it.
             If CBool((AObjGrd.TextMatrix(iRow, 2) = "NA")) Then
-                js = True
+                blnUrlIsNA = True
             Else
-                js = False
+                blnUrlIsNA = False
             End If
-            Dim TempURL As String = IIf(js, "All", AObjGrd.TextMatrix(iRow, 2))
+            Dim TempURL As String = IIf(blnUrlIsNA, "All", AObjGrd.TextMatrix(iRow, 2))
             Dim StrReportURL As String
             Dim scopeVal As Boolean = GetCriteriaFromGrid(CStr(AObjGrd.TextMatrix(iRow, 0)), False, StrURLs, TempURL)
             ' A row is appended only when the lookup returns False. ChangeReports still runs for
