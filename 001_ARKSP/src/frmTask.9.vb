@@ -31,7 +31,7 @@ Partial Public Class frmTask
     Private Sub AddUrlsToCriteriaGrid(ByVal AObjGrd As Object, ByVal AStrTabList As String, ByVal AStrReportName As String)
         On Error GoTo Err_Renamed
         Dim iRow As Integer
-        Dim StrURLs As String = ""
+        Dim StrCriteria As String = ""
         RemoveURLsFromCriteriaGrid(AObjGrd)
         Dim blnUrlIsNA As Boolean
         For iRow = 1 To AObjGrd.Rows - 1
@@ -44,39 +44,39 @@ Partial Public Class frmTask
                 blnUrlIsNA = False
             End If
             Dim TempURL As String = IIf(blnUrlIsNA, "All", AObjGrd.TextMatrix(iRow, 2))
-            Dim StrReportURL As String
-            Dim scopeVal As Boolean = GetCriteriaFromGrid(CStr(AObjGrd.TextMatrix(iRow, 0)), False, StrURLs, TempURL)
+            Dim StrCriteriaSummary As String
+            Dim blnCriteriaFound As Boolean = GetCriteriaFromGrid(CStr(AObjGrd.TextMatrix(iRow, 0)), False, StrCriteria, TempURL)
             ' A row is appended only when the lookup returns False. ChangeReports still runs for
             ' every source row, so existing rows get the current scope and template.
-            If scopeVal = False Then
+            If blnCriteriaFound = False Then
                 grdCriteria.AddItem("")
                 grdCriteria.TextMatrix(grdCriteria.Rows - 1, 0) = AObjGrd.TextMatrix(iRow, 0)
                 grdCriteria.TextMatrix(grdCriteria.Rows - 1, 1) = TempURL
-                grdCriteria.TextMatrix(grdCriteria.Rows - 1, 2) = StrURLs
+                grdCriteria.TextMatrix(grdCriteria.Rows - 1, 2) = StrCriteria
                 grdCriteria.TextMatrix(grdCriteria.Rows - 1, 3) = ""
                 If AObjGrd Is GrdListUrl Then
                     ' Matched by prefix in this order. An unlisted list report falls through to
                     ' plain "Group By: Web URL".
                     If AObjGrd.TextMatrix(iRow, 0).ToString.StartsWith("Top List Items") = True Or AObjGrd.TextMatrix(iRow, 0).ToString.StartsWith("Top List Size") = True Then
-                        StrReportURL = "Group By: " + "Web URL" + vbNewLine + vbNewLine + "Top 10 Records"
+                        StrCriteriaSummary = "Group By: " + "Web URL" + vbNewLine + vbNewLine + "Top 10 Records"
                     ElseIf AObjGrd.TextMatrix(iRow, 0).ToString.StartsWith("Newly Added Items") Then
-                        StrReportURL = "Group By: " + "Created Date" + vbNewLine + vbNewLine + "In Last 7 Days"
+                        StrCriteriaSummary = "Group By: " + "Created Date" + vbNewLine + vbNewLine + "In Last 7 Days"
                     ElseIf AObjGrd.TextMatrix(iRow, 0).ToString.StartsWith("Last Modified Items") Then
-                        StrReportURL = "Group By: " + "Modified Date" + vbNewLine + vbNewLine + "In Last 7 Days"
+                        StrCriteriaSummary = "Group By: " + "Modified Date" + vbNewLine + vbNewLine + "In Last 7 Days"
                     ElseIf AObjGrd.TextMatrix(iRow, 0).ToString.StartsWith("Last Deleted Items") Then
-                        StrReportURL = "Group By: " + "Deleted Date" + vbNewLine + vbNewLine + "In Last 7 Days"
+                        StrCriteriaSummary = "Group By: " + "Deleted Date" + vbNewLine + vbNewLine + "In Last 7 Days"
                     ElseIf AObjGrd.TextMatrix(iRow, 0).ToString.StartsWith("List Visits") Then
-                        StrReportURL = "Group By: " + "Item URL" + vbNewLine + vbNewLine + "In Last 7 Days"
+                        StrCriteriaSummary = "Group By: " + "Item URL" + vbNewLine + vbNewLine + "In Last 7 Days"
                     ElseIf AObjGrd.TextMatrix(iRow, 0).ToString.StartsWith("List Hits Summary") Then
-                        StrReportURL = "In Last 7 Days"
+                        StrCriteriaSummary = "In Last 7 Days"
                     ElseIf AObjGrd.TextMatrix(iRow, 0).ToString.StartsWith("Version History") Then
-                        StrReportURL = "Group By: " + "Document URL" + vbNewLine + vbNewLine + "Top 10 Records"
+                        StrCriteriaSummary = "Group By: " + "Document URL" + vbNewLine + vbNewLine + "Top 10 Records"
                     ElseIf AObjGrd.TextMatrix(iRow, 0).ToString.StartsWith("Stale Lists") Then
-                        StrReportURL = "Group By: " + "Web URL" + vbNewLine + vbNewLine + "Stale List >= 30 Days"
+                        StrCriteriaSummary = "Group By: " + "Web URL" + vbNewLine + vbNewLine + "Stale List >= 30 Days"
                     Else
-                        StrReportURL = "Group By: " + "Web URL"
+                        StrCriteriaSummary = "Group By: " + "Web URL"
                     End If
-                    grdCriteria.TextMatrix(grdCriteria.Rows - 1, 6) = StrReportURL
+                    grdCriteria.TextMatrix(grdCriteria.Rows - 1, 6) = StrCriteriaSummary
                 Else
                     If AObjGrd.TextMatrix(iRow, 0).ToString.StartsWith("Page Visits") Then
                         grdCriteria.TextMatrix(grdCriteria.Rows - 1, 6) = "Group By: " + "Virtual Server"
