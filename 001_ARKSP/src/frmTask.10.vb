@@ -345,39 +345,39 @@ ErrHandle:
         Dim StrReportName As String
         Dim ReportNode As TreeNode
 
-        Dim StrReportScope As String      'variable to retrieve the report scope
+        Dim StrTabName As String      'variable to retrieve the tab name
         Dim strSep As String = ""
-        Dim StrTemp As String
+        Dim StrCriteria As String
 
         StrReportName = AReportNode.Text
 
         ReportNode = AReportNode.Nodes(0)
-        ' The report type decides whether a scope is written straight to the criteria grid or
+        ' The report type decides whether a tab is written straight to the criteria grid or
         ' queued for URL selection.
         StrTempReportType = clsInfo.GetReportType(GObjGlobal, StrReportName, GStrFilterDBName)
 
-        StrReportScope = ""
+        StrTabName = ""
         strSep = ""
-        StrTemp = ""
+        StrCriteria = ""
 
         While Not ReportNode Is Nothing
 
-            'Report scope
+            'Tab name
             Select Case StrTempReportType
 
-                ' For a type matching none of these cases, the scope stays empty and the node adds
+                ' For a type matching none of these cases, the tab name stays empty and the node adds
                 ' nothing.
                 Case "SSO", "Single Sign-On", "PORTAL", "Portal"
-                    StrReportScope = ReportNode.Text
+                    StrTabName = ReportNode.Text
 
                 Case "VIRTUALSERVER", "Virtual Server"
-                    StrReportScope = ReportNode.Text
+                    StrTabName = ReportNode.Text
 
                 Case "SITE", "Site", "Site/Area"
-                    StrReportScope = ReportNode.Text
+                    StrTabName = ReportNode.Text
 
                 Case "LIST", "List"
-                    StrReportScope = ReportNode.Text
+                    StrTabName = ReportNode.Text
 
             End Select
             ' A grid with no rows, not even the header, needs its columns and header set up first.
@@ -386,12 +386,12 @@ ErrHandle:
             End If
 
             ' Image 16 or no image means the report is not selected, so every grid row keyed
-            ' "Scope (ReportName)" is removed. After a removal cntrow is set to 0 and then becomes
+            ' "Tab (ReportName)" is removed. After a removal cntrow is set to 0 and then becomes
             ' 1, so the scan restarts at the first data row.
             If ReportNode.ImageIndex = 16 Or ReportNode.ImageIndex = -1 Then
                 cntrow = 1
                 While cntrow <= grdCriteria.Rows - 1
-                    If grdCriteria.get_TextMatrix(cntrow, 0) = StrReportScope & " (" & StrReportName & ")" Then
+                    If grdCriteria.get_TextMatrix(cntrow, 0) = StrTabName & " (" & StrReportName & ")" Then
                         grdCriteria.RemoveItem(cntrow)
                         cntrow = 0
                     End If
@@ -399,42 +399,42 @@ ErrHandle:
                 End While
 
             ElseIf ReportNode.ImageIndex = 17 Then
-                'In case the report do not have URLs, indicate it in the grid with report name and scope
-                If Len(StrReportScope) > 0 Then
+                'In case the report do not have URLs, indicate it in the grid with report name and tab
+                If Len(StrTabName) > 0 Then
                     Select Case StrTempReportType
                         Case "SSO", "Single Sign-On", "PORTAL", "Portal"
                             ' SSO and Portal reports have no URLs: one row is added with "NA" in
                             ' the URL column, and only when GetCriteriaFromGrid finds no row with
                             ' this key yet.
-                            If GetCriteriaFromGrid(StrReportScope & " (" & StrReportName & ")", True, StrTemp, "") = False Then
+                            If GetCriteriaFromGrid(StrTabName & " (" & StrReportName & ")", True, StrCriteria, "") = False Then
                                 grdCriteria.AddItem("")
-                                grdCriteria.set_TextMatrix(grdCriteria.Rows - 1, 0, StrReportScope & " (" & StrReportName & ")")
+                                grdCriteria.set_TextMatrix(grdCriteria.Rows - 1, 0, StrTabName & " (" & StrReportName & ")")
                                 grdCriteria.set_TextMatrix(grdCriteria.Rows - 1, 1, "NA")
-                                grdCriteria.set_TextMatrix(grdCriteria.Rows - 1, 2, StrTemp)
+                                grdCriteria.set_TextMatrix(grdCriteria.Rows - 1, 2, StrCriteria)
                                 grdCriteria.set_TextMatrix(grdCriteria.Rows - 1, 3, "")
                                 grdCriteria.set_TextMatrix(grdCriteria.Rows - 1, 4, "")
                                 grdCriteria.set_TextMatrix(grdCriteria.Rows - 1, 5, "")
-                                ' Only the "Portal Users" scope gets a default grouping.
-                                If StrReportScope = "Portal Users" Then
+                                ' Only the "Portal Users" tab gets a default grouping.
+                                If StrTabName = "Portal Users" Then
                                     grdCriteria.set_TextMatrix(grdCriteria.Rows - 1, 6, "Group By: Portal URL")
                                 Else
                                     grdCriteria.set_TextMatrix(grdCriteria.Rows - 1, 6, "")
                                 End If
                             End If
                         Case "VIRTUALSERVER", "Virtual Server"
-                            ' Virtual server, site and list scopes are only collected, without
+                            ' Virtual server, site and list tabs are only collected, without
                             ' duplicates, into their list boxes. Their grid rows are added per URL
                             ' later, through URLReportDetails.
-                            If lstVirtualServer.Items.Contains(StrReportScope) = False Then
-                                lstVirtualServer.Items.Add(StrReportScope)
+                            If lstVirtualServer.Items.Contains(StrTabName) = False Then
+                                lstVirtualServer.Items.Add(StrTabName)
                             End If
                         Case "SITE", "Site", "Site/Area"
-                            If LstSite.Items.Contains(StrReportScope) = False Then
-                                LstSite.Items.Add(StrReportScope)
+                            If LstSite.Items.Contains(StrTabName) = False Then
+                                LstSite.Items.Add(StrTabName)
                             End If
                         Case "LIST", "List"
-                            If LstList.Items.Contains(StrReportScope) = False Then
-                                LstList.Items.Add(StrReportScope)
+                            If LstList.Items.Contains(StrTabName) = False Then
+                                LstList.Items.Add(StrTabName)
                             End If
                     End Select
                 End If
@@ -458,34 +458,34 @@ ErrHandle:
         Dim StrReportName As String
         Dim ReportNode As TreeNode
 
-        Dim StrReportScope As String      'variable to retrieve the report scope
+        Dim StrTabName As String      'variable to retrieve the tab name
         Dim strSep As String = ""
-        Dim StrTemp As String
+        Dim StrCriteria As String
 
         StrReportName = AReportNode.Text
 
         ReportNode = AReportNode.Nodes(0)
         StrTempReportType = clsInfo.GetReportType(GObjGlobal, StrReportName, GStrFilterDBName)
 
-        StrReportScope = ""
+        StrTabName = ""
         strSep = ""
-        StrTemp = ""
+        StrCriteria = ""
 
         While Not ReportNode Is Nothing
 
-            'Report scope
+            'Tab name
             Select Case StrTempReportType
 
-                ' SSO and Portal scopes are read here, but the second Select adds nothing for
+                ' SSO and Portal tabs are read here, but the second Select adds nothing for
                 ' them; their rows come from NonURLReportDetails.
                 Case "VIRTUALSERVER", "Virtual Server", "SSO", "Single Sign-On", "PORTAL", "Portal"
-                    StrReportScope = ReportNode.Text
+                    StrTabName = ReportNode.Text
 
                 Case "SITE", "Site", "Site/Area"
-                    StrReportScope = ReportNode.Text
+                    StrTabName = ReportNode.Text
 
                 Case "LIST", "List"
-                    StrReportScope = ReportNode.Text
+                    StrTabName = ReportNode.Text
 
             End Select
             If grdCriteria.Rows = 0 Then
@@ -495,7 +495,7 @@ ErrHandle:
             If ReportNode.ImageIndex = 16 Or ReportNode.ImageIndex = -1 Then
                 cntrow = 1
                 While cntrow <= grdCriteria.Rows - 1
-                    If grdCriteria.get_TextMatrix(cntrow, 0) = StrReportScope & " (" & StrReportName & ")" Then
+                    If grdCriteria.get_TextMatrix(cntrow, 0) = StrTabName & " (" & StrReportName & ")" Then
                         grdCriteria.RemoveItem(cntrow)
                         cntrow = 0
                     End If
@@ -503,17 +503,17 @@ ErrHandle:
                 End While
 
             ElseIf ReportNode.ImageIndex = 17 Then
-                If Len(StrReportScope) > 0 Then
+                If Len(StrTabName) > 0 Then
 
                     Select Case StrTempReportType
                         Case "VIRTUALSERVER", "Virtual Server"
-                            ' Adds one criteria row per URL chosen for this scope in the matching
+                            ' Adds one criteria row per URL chosen for this tab in the matching
                             ' URL grid.
-                            AddUrlsToCriteriaGrid(grdVirtualServer, StrReportScope, StrReportName)
+                            AddUrlsToCriteriaGrid(grdVirtualServer, StrTabName, StrReportName)
                         Case "SITE", "Site", "Site/Area"
-                            AddUrlsToCriteriaGrid(grdSiteUrl, StrReportScope, StrReportName)
+                            AddUrlsToCriteriaGrid(grdSiteUrl, StrTabName, StrReportName)
                         Case "LIST", "List"
-                            AddUrlsToCriteriaGrid(GrdListUrl, StrReportScope, StrReportName)
+                            AddUrlsToCriteriaGrid(GrdListUrl, StrTabName, StrReportName)
                     End Select
                 End If
             End If
