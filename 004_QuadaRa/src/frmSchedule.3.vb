@@ -114,7 +114,6 @@ Partial Public Class frmSchedule : Inherits System.Windows.Forms.Form
 
                 If MStrReportKey = "SITE" Then
 
-                    'Added 4.4.0
                     If GBlnIsWss Then
                         LBlnIsPortal = False
                     Else

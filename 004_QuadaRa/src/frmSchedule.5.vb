@@ -14,9 +14,6 @@ Partial Public Class frmSchedule
 
 #Region " Windows Form Designer generated code "
 
-    'Start TTS#13978
-    'End TTS#13978
-
 #End Region
 
     ''' <summary>
@@ -288,7 +285,6 @@ ErrHandler:
                 UploadFile(MObjGlobal, ExportFullPath, ReportName & "." & Format, MStrPublishURL, MStrPublishOption)
                 blnPublished = True
             End If
-            'Start TTS#13978
             If MStrPublishURL <> "" Then
                 ' The delete is recursive and removes everything under the publish folder. It runs
                 ' only when a publish URL is set.
@@ -296,18 +292,15 @@ ErrHandler:
                     Call IO.Directory.Delete(LStrPublishFolder, True)
                 End If
             End If
-            'End TTS#13978
             blnProceed = False
         Else
             'One file per report or tab
             PublishBasedOnFileOption(LStrGroupBy, LStrDispCriteria, LStrCriteria, LStrQuery, blnIsArea, blnIsLibrary, strApplicable, ExportFullPath, MStrExportPath, LObjRsCriteria, ExportSettings, MStrPrinterName, LStrScope, LObjCn, ReportName & "." & Format, MStrPublishURL, MStrPublishOption, ReportName, blnPublished, blnWriteToDatabase, Format, strListType)
-            'Start TTS#13978
             If MStrPublishURL <> "" Then
                 If IO.Directory.Exists(LStrPublishFolder) Then
                     Call IO.Directory.Delete(LStrPublishFolder, True)
                 End If
             End If
-            'End TTS#13978
 
         End If
         Exit Sub

@@ -8,14 +8,12 @@ Partial Public Class frmSchedule
     ''' unless it is "All". Declared without a return type, so the query string is returned as
     ''' Object.
     ''' </summary>
-    Private Function GetListQuery(ByVal AStrCols As String, ByVal AStrGroupBy As String, ByVal strListType As String) 'Date : 2008/10/7, Issue : 1385
-        'SV 30
+    Private Function GetListQuery(ByVal AStrCols As String, ByVal AStrGroupBy As String, ByVal strListType As String)
 
         Dim strQuery, strTemp1, strTemp3 As String
         Dim strArr() As String
         Dim iLoop As Integer
         On Error GoTo ErrHandler
-        'SV 33 and Issue No : 4998
         If MStrUrl.EndsWith("/") Then
             ' Removes one trailing slash, so "abc/" becomes "abc" while "abc//" only becomes
             ' "abc/". The filters below compare against both MStrUrl and MStrUrl & "/" to match
@@ -33,9 +31,7 @@ Partial Public Class frmSchedule
         ' These tabs may carry a second line after the group-by column. It is split off here so
         ' strAGroupBy holds only the column name that the Select Case below compares against.
         If MStrTabName = "Newly Added Items" Or MStrTabName = "Last Modified Items" Or MStrTabName = "List Visits" Or MStrTabName = "Version History (Library only)" Or MStrTabName = "Version History" Or MStrTabName = "Top List Items" Or MStrTabName = "Top List Size" Or MStrTabName = "Last Deleted Items" Or MStrTabName = "Last Deleted Items (Library only)" Then
-            'SV 213
             If InStr(AStrGroupBy, vbCrLf) > 0 Then
-                'SV 224
                 strArr = Split(AStrGroupBy, vbCrLf)
                 ' The loop body ends in Exit For, so only the first pass runs. Element 0 is the
                 ' group-by column and element 1 the number used by the top-N filters. InStr has
@@ -72,22 +68,14 @@ Partial Public Class frmSchedule
             ' bracketed name appears in AStrCols. If strAGroupBy matches no branch, strQuery stays
             ' Nothing and the result holds only the filter text.
             Case "List Summary"
-                'SV 34.1
                 If strAGroupBy = "Web URL" Then
-                    'SV 216
-                    'SV 220
                     strQuery = "SELECT [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & ", [Base Template], [List Name]" & IIf(InStr(AStrCols, "[Number of Columns]") > 0, ", [Number of Columns]", "") & IIf(InStr(AStrCols, "[Last Modified Date]") > 0, ", [Last Modified Date]", "") & IIf(InStr(AStrCols, "[Last Deleted Date]") > 0, ", [Last Deleted Date]", "") & IIf(InStr(AStrCols, "[Number of Users]") > 0, ", [Number of Users]", "") & IIf(InStr(AStrCols, "[Number of Folders]") > 0, ", [Number of Folders]", "") & IIf(InStr(AStrCols, "[Number of Items]") > 0, ", [Number of Items]", "") & IIf(InStr(AStrCols, "[Size of the List (in MB)]") > 0, ", [Size of the List (in MB)]", "") & " from " & MStrTableName
                 ElseIf strAGroupBy = "Base Template" Then
-                    'SV 217
-                    'SV 220
                     strQuery = "SELECT [Base Template], [List Name], [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & IIf(InStr(AStrCols, "[Number of Columns]") > 0, ", [Number of Columns]", "") & IIf(InStr(AStrCols, "[Last Modified Date]") > 0, ", [Last Modified Date]", "") & IIf(InStr(AStrCols, "[Last Deleted Date]") > 0, ", [Last Deleted Date]", "") & IIf(InStr(AStrCols, "[Number of Users]") > 0, ", [Number of Users]", "") & IIf(InStr(AStrCols, "[Number of Folders]") > 0, ", [Number of Folders]", "") & IIf(InStr(AStrCols, "[Number of Items]") > 0, ", [Number of Items]", "") & IIf(InStr(AStrCols, "[Size of the List (in MB)]") > 0, ", [Size of the List (in MB)]", "") & " from " & MStrTableName
                 ElseIf strAGroupBy = "List Name" Then
-                    'SV 218
-                    'SV 220
                     strQuery = "SELECT [List Name], [Base Template], [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & IIf(InStr(AStrCols, "[Number of Columns]") > 0, ", [Number of Columns]", "") & IIf(InStr(AStrCols, "[Last Modified Date]") > 0, ", [Last Modified Date]", "") & IIf(InStr(AStrCols, "[Last Deleted Date]") > 0, ", [Last Deleted Date]", "") & IIf(InStr(AStrCols, "[Number of Users]") > 0, ", [Number of Users]", "") & IIf(InStr(AStrCols, "[Number of Folders]") > 0, ", [Number of Folders]", "") & IIf(InStr(AStrCols, "[Number of Items]") > 0, ", [Number of Items]", "") & IIf(InStr(AStrCols, "[Size of the List (in MB)]") > 0, ", [Size of the List (in MB)]", "") & " from " & MStrTableName
                 End If
-            Case "List General Settings"	'Date:2008/09/16, Issue : 1048
-                'SV 34.2
+            Case "List General Settings"
                 If strAGroupBy = "Web URL" Then
                     strQuery = "SELECT [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & ", [Base Template], [List Name]" & IIf(InStr(AStrCols, "[Description]") > 0, ", [Description]", "") & IIf(InStr(AStrCols, "[Web Address]") > 0, ", [Web Address]", "") & IIf(InStr(AStrCols, "[Document Template]") > 0, ", [Document Template]", "") & IIf(InStr(AStrCols, "[Permission Inheritance]") > 0, ", [Permission Inheritance]", "") & IIf(InStr(AStrCols, "[Generate Versions]") > 0, ", [Generate Versions]", "") & IIf(InStr(AStrCols, "[Attachments Enabled]") > 0, ", [Attachments Enabled]", "") & IIf(InStr(AStrCols, "[On Quick Launch Bar]") > 0, ", [On Quick Launch Bar]", "") & IIf(InStr(AStrCols, "[Content Approval Required]") > 0, ", [Content Approval Required]", "") & IIf(InStr(AStrCols, "[Show user names in survey results]") > 0, ", [Show user names in survey results]", "") & IIf(InStr(AStrCols, "[Allow Multiple Responses]") > 0, ", [Allow Multiple Responses]", "") & IIf(InStr(AStrCols, "[Send e-Mail to person assigned to issue]") > 0, ", [Send e-Mail to person assigned to issue]", "") & IIf(InStr(AStrCols, "[Read Access]") > 0, ", [Read Access]", "") & IIf(InStr(AStrCols, "[Edit Access]") > 0, ", [Edit Access]", "") & " from " & MStrTableName
                 ElseIf strAGroupBy = "Base Template" Then
@@ -97,7 +85,6 @@ Partial Public Class frmSchedule
                 End If
 
             Case "Columns"
-                'SV 35
                 If strAGroupBy = "Web URL" Then
                     strQuery = "SELECT [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & ", [Base Template], [List Name]" & IIf(InStr(AStrCols, "[Column Name]") > 0, ", [Column Name]", "") & IIf(InStr(AStrCols, "[Type]") > 0, ", [Type]", "") & IIf(InStr(AStrCols, "[Description]") > 0, ", [Description]", "") & IIf(InStr(AStrCols, "[Required]") > 0, ", [Required]", "") & IIf(InStr(AStrCols, "[Optional Values]") > 0, ", [Optional Values]", "") & " from " & MStrTableName
                 ElseIf strAGroupBy = "Base Template" Then
@@ -106,7 +93,6 @@ Partial Public Class frmSchedule
                     strQuery = "SELECT [List Name], [Base Template], [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & IIf(InStr(AStrCols, "[Column Name]") > 0, ", [Column Name]", "") & IIf(InStr(AStrCols, "[Type]") > 0, ", [Type]", "") & IIf(InStr(AStrCols, "[Description]") > 0, ", [Description]", "") & IIf(InStr(AStrCols, "[Required]") > 0, ", [Required]", "") & IIf(InStr(AStrCols, "[Optional Values]") > 0, ", [Optional Values]", "") & " from " & MStrTableName
                 End If
             Case "Views"
-                'SV 36
                 If strAGroupBy = "Web URL" Then
                     strQuery = "SELECT [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & ", [Base Template], [List Name]" & IIf(InStr(AStrCols, "[View Name]") > 0, ", [View Name]", "") & IIf(InStr(AStrCols, "[View Type]") > 0, ", [View Type]", "") & IIf(InStr(AStrCols, "[Default]") > 0, ", [Default]", "") & " from " & MStrTableName
                 ElseIf strAGroupBy = "Base Template" Then
@@ -115,7 +101,6 @@ Partial Public Class frmSchedule
                     strQuery = "SELECT [List Name], [Base Template], [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & IIf(InStr(AStrCols, "[View Name]") > 0, ", [View Name]", "") & IIf(InStr(AStrCols, "[View Type]") > 0, ", [View Type]", "") & IIf(InStr(AStrCols, "[Default]") > 0, ", [Default]", "") & " from " & MStrTableName
                 End If
             Case "List Users", "List Users (Site only)"
-                'SV 37
                 If strAGroupBy = "Web URL" Then
                     strQuery = "SELECT [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & ", [Base Template], [List Name]" & IIf(InStr(AStrCols, "[Permission(s)]") > 0, ", [Permission(s)]", "") & IIf(InStr(AStrCols, "[Type]") > 0, ", [Type]", "") & IIf(InStr(AStrCols, "[E-mail]") > 0, ", [E-mail]", "") & IIf(InStr(AStrCols, "[Display Name]") > 0, ", [Display Name]", "") & IIf(InStr(AStrCols, "[Rights]") > 0, ", [Rights]", "") & " from " & MStrTableName
                 ElseIf strAGroupBy = "Base Template" Then
@@ -124,7 +109,6 @@ Partial Public Class frmSchedule
                     strQuery = "SELECT [List Name], [Base Template], [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & IIf(InStr(AStrCols, "[Permission(s)]") > 0, ", [Permission(s)]", "") & IIf(InStr(AStrCols, "[Type]") > 0, ", [Type]", "") & IIf(InStr(AStrCols, "[E-mail]") > 0, ", [E-mail]", "") & IIf(InStr(AStrCols, "[Display Name]") > 0, ", [Display Name]", "") & IIf(InStr(AStrCols, "[Rights]") > 0, ", [Rights]", "") & " from " & MStrTableName
                 End If
             Case "List Templates"
-                'SV 38
                 If strAGroupBy = "Web URL" Then
                     ' Template tabs group only by Web URL or List Template Title and select no
                     ' list name or base template.
@@ -133,7 +117,6 @@ Partial Public Class frmSchedule
                     strQuery = "SELECT [List Template Title], [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & IIf(InStr(AStrCols, "[List Template Name]") > 0, ", [List Template Name]", "") & IIf(InStr(AStrCols, "[List Template Type]") > 0, ", [List Template Type]", "") & IIf(InStr(AStrCols, "[Description]") > 0, ", [Description]", "") & IIf(InStr(AStrCols, "[Is Custom Template]") > 0, ", [Is Custom Template]", "") & " from " & MStrTableName
                 End If
             Case "Top List Items"
-                'VC #143
                 If strAGroupBy = "Web URL" Then
                     strQuery = "SELECT [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & ",  [Base Template], [List Name]" & IIf(InStr(AStrCols, "[Number of Items]") > 0, ", [Number of Items]", "") & " from " & MStrTableName
                 ElseIf strAGroupBy = "Base Template" Then
@@ -142,7 +125,6 @@ Partial Public Class frmSchedule
                     strQuery = "SELECT [List Name], [Base Template], [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & IIf(InStr(AStrCols, "[Number of Items]") > 0, ", [Number of Items]", "") & " from " & MStrTableName
                 End If
             Case "Top List Size"
-                'VC #143
                 If strAGroupBy = "Web URL" Then
                     strQuery = "SELECT [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & ",  [Base Template], [List Name]" & IIf(InStr(AStrCols, "[Size (in MB)]") > 0, ", [Size (in MB)]", "") & " from " & MStrTableName
                 ElseIf strAGroupBy = "Base Template" Then
@@ -151,7 +133,6 @@ Partial Public Class frmSchedule
                     strQuery = "SELECT [List Name], [Base Template], [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & IIf(InStr(AStrCols, "[Size (in MB)]") > 0, ", [Size (in MB)]", "") & " from " & MStrTableName
                 End If
             Case "Date Last Modified"
-                'SV 39
                 If strAGroupBy = "Web URL" Then
 
                     ' This tab always selects [Last Modified Date]. Only [Web Title] depends on
@@ -165,21 +146,18 @@ Partial Public Class frmSchedule
                     strQuery = "SELECT [Last Modified Date], [List Name], [Base Template], [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & " from " & MStrTableName
                 End If
             Case "Newly Added Items"
-                'SV 40
                 If strAGroupBy = "Created Date" Then
                     strQuery = "SELECT [Created Date], [Created By], [Item URL]" & IIf(InStr(AStrCols, "[Size (in MB)]") > 0, ", [Size (in MB)]", "") & " from " & MStrTableName
                 ElseIf strAGroupBy = "Created By" Then
                     strQuery = "SELECT [Created By], [Created Date], [Item URL]" & IIf(InStr(AStrCols, "[Size (in MB)]") > 0, ", [Size (in MB)]", "") & " from " & MStrTableName
                 End If
             Case "Last Modified Items"
-                'SV 41
                 If strAGroupBy = "Modified Date" Then
                     strQuery = "SELECT [Modified Date], [Modified By], [Item URL]" & IIf(InStr(AStrCols, "[Version ID]") > 0, ", [Version ID]", "") & IIf(InStr(AStrCols, "[Size (in MB)]") > 0, ", [Size (in MB)]", "") & " from " & MStrTableName
                 ElseIf strAGroupBy = "Modified By" Then
                     strQuery = "SELECT [Modified By], [Modified Date], [Item URL]" & IIf(InStr(AStrCols, "[Version ID]") > 0, ", [Version ID]", "") & IIf(InStr(AStrCols, "[Size (in MB)]") > 0, ", [Size (in MB)]", "") & " from " & MStrTableName
                 End If
             Case "Last Deleted Items", "Last Deleted Items (Library only)"
-                'SV 42
                 If strAGroupBy = "Deleted Date" Then
                     ' [Deleted Date] and [Deleted By] are always selected, and [Item URL] only
                     ' when it is chosen.
@@ -188,7 +166,6 @@ Partial Public Class frmSchedule
                     strQuery = "SELECT [Deleted By]" & IIf(InStr(AStrCols, "[Item URL]") > 0, ", [Item URL]", "") & ", [Deleted Date] from " & MStrTableName
                 End If
             Case "List Hits Summary"
-                'SV 45
 
                 If InStr(AStrCols, "[Last Accessed Date]") > 0 Then
                     ' Both IIf results end in a comma, so the Max column is always preceded by
@@ -200,7 +177,6 @@ Partial Public Class frmSchedule
                     strQuery = "SELECT distinct [List URL]" & IIf(InStr(AStrCols, "[List Hits]") > 0, ", [List Hits]", "") & " from " & MStrTableName
                 End If
             Case "List Visits"
-                'SV 46
 
                 If strAGroupBy = "Item URL" Then
                     ' B counts rows per Accessed By and Item URL, and joining on both columns puts
@@ -216,7 +192,6 @@ Partial Public Class frmSchedule
                     strQuery = "SELECT A.[Accessed By], A.[User Hits] as [Total Visit Count], A.[Item URL]" & IIf(InStr(AStrCols, "[Visit Count]") > 0, ", B.[Visit Count]", "") & ", A.[Accessed Date]" & IIf(InStr(AStrCols, "[Accessed Time]") > 0, ", A.[Accessed Time]", "") & " from " & MStrTableName & " A,(select [Accessed By], [Item URL], count([Item URL]) as [Visit Count] from " & MStrTableName & " Group by [Accessed By], [Item URL]) B " & " Where(A.[Item URL] = B.[Item URL] and A.[Accessed By] = B.[Accessed By] and A.[Item URL]<>" & MObjGlobal.Quotes("") & ")"
                 End If
             Case "File Types", "File Types (Library only)"
-                'SV 47
                 If strAGroupBy = "Web URL" Then
                     strQuery = "SELECT [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & ", [Base Template], [List Name]" & IIf(InStr(AStrCols, "[File Type]") > 0, ", [File Type]", "") & IIf(InStr(AStrCols, "[Count]") > 0, ", [Count]", "") & " from " & MStrTableName
                 ElseIf strAGroupBy = "Base Template" Then
@@ -225,7 +200,6 @@ Partial Public Class frmSchedule
                     strQuery = "SELECT [List Name], [Base Template], [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & IIf(InStr(AStrCols, "[File Type]") > 0, ", [File Type]", "") & IIf(InStr(AStrCols, "[Count]") > 0, ", [Count]", "") & " from " & MStrTableName
                 End If
             Case "All Folder Items", "All Folder Items (Library only)"
-                'SV 48
                 If strAGroupBy = "Web URL" Then
                     strQuery = "SELECT [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & ", [Base Template], [List Name]" & IIf(InStr(AStrCols, "[Folder]") > 0, ", [Folder]", "") & IIf(InStr(AStrCols, "[Number of Items]") > 0, ", [Number of Items]", "") & " from " & MStrTableName
                 ElseIf strAGroupBy = "Base Template" Then
@@ -234,7 +208,6 @@ Partial Public Class frmSchedule
                     strQuery = "SELECT [List Name], [Base Template], [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & IIf(InStr(AStrCols, "[Folder]") > 0, ", [Folder]", "") & IIf(InStr(AStrCols, "[Number of Items]") > 0, ", [Number of Items]", "") & " from " & MStrTableName
                 End If
             Case "Version History", "Version History (Library only)"
-                'SV 51
                 If strAGroupBy = "Document URL" Then
                     ' Each check includes the brackets, so "[Last Modified Date]" in AStrCols does
                     ' not match "[Modified Date]", and "[List Template Type]" does not match
@@ -246,8 +219,6 @@ Partial Public Class frmSchedule
                     strQuery = "SELECT [Modified By]" & IIf(InStr(AStrCols, "[Modified Date]") > 0, ", [Modified Date]", "") & ", [Document URL]" & IIf(InStr(AStrCols, "[Number of Versions]") > 0, ", [Number of Versions]", "") & IIf(InStr(AStrCols, "[Latest Version]") > 0, ", [Latest Version]", "") & IIf(InStr(AStrCols, "[Version ID]") > 0, ", [Version ID]", "") & ", [Created By]" & IIf(InStr(AStrCols, "[Created Date]") > 0, ", [Created Date]", "") & IIf(InStr(AStrCols, "[Size (in MB)]") > 0, ", [Size (in MB)]", "") & " from " & MStrTableName
                 End If
             Case "Stale Lists"
-                'SV 43
-                'SV 220
                 If strAGroupBy = "Web URL" Then
                     strQuery = "SELECT [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & ", [Base Template], [List Name]" & IIf(InStr(AStrCols, "[Created Date]") > 0, ", [Created Date]", "") & IIf(InStr(AStrCols, "[Last Modified Date]") > 0, ", [Last Modified Date]", "") & IIf(InStr(AStrCols, "[Not used (in days)]") > 0, ", [Not used (in days)]", "") & " from " & MStrTableName
                 ElseIf strAGroupBy = "Base Template" Then
@@ -256,15 +227,12 @@ Partial Public Class frmSchedule
                     strQuery = "SELECT [List Name], [Base Template], [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & IIf(InStr(AStrCols, "[Created Date]") > 0, ", [Created Date]", "") & IIf(InStr(AStrCols, "[Last Modified Date]") > 0, ", [Last Modified Date]", "") & IIf(InStr(AStrCols, "[Not used (in days)]") > 0, ", [Not used (in days)]", "") & " from " & MStrTableName
                 End If
             Case "Unused Lists"
-                'SV 44
-                'Date:2008/09/08, Issue:985
                 If strAGroupBy = "Web URL" Then
                     strQuery = "SELECT [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & ", [Base Template], [List Name], [Last Modified Date] from " & MStrTableName
                 ElseIf strAGroupBy = "Base Template" Then
                     strQuery = "SELECT [Base Template], [List Name], [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & ", [Last Modified Date] from " & MStrTableName
                 ElseIf strAGroupBy = "List Name" Then
                     strQuery = "SELECT [List Name], [Base Template], [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & ", [Last Modified Date] from " & MStrTableName
-                    'SV 12 & SV 51
                 ElseIf strAGroupBy = "Last Modified Date" Then
                     strQuery = "SELECT [Last Modified Date], [List Name], [Base Template], [Web URL]" & IIf(InStr(AStrCols, "[Web Title]") > 0, ", [Web Title]", "") & " from " & MStrTableName
                 End If
@@ -290,12 +258,8 @@ Partial Public Class frmSchedule
                 strQuery = strQuery & " WHERE [ListName]=" & MObjGlobal.Quotes(MStrListName) & " AND ([SiteName] =" & MObjGlobal.Quotes(MStrUrl) & " OR" & " [SiteName] =" & MObjGlobal.Quotes(MStrUrl & "/") & ")"
             End If
 
-            'Date : 2008/10/7, Issue : 1385
-
         ElseIf MI_ConnectionType = 2 Then
 
-            'Date : 2008/09/11, Issue : 977
-            'ARKSP-102
             If MStrTabName = "List Visits" Then
                 strQuery = strQuery & " AND ([SiteName]=" & MObjGlobal.Quotes(MStrUrl) & " OR" & " [SiteName]=" & MObjGlobal.Quotes(MStrUrl & "/") & ")"
             ElseIf MStrTabName = "List Hits Summary" Then
@@ -317,7 +281,6 @@ Partial Public Class frmSchedule
         ElseIf MI_ConnectionType = 3 Then
             'To replace the filter url using '=' sign with LIKE '%' on any level of URL
             If MStrTabName = "List Visits" Then
-                'SV-30
                 strQuery = strQuery & " AND (A.[Item URL] LIKE " & MObjGlobal.Quotes(MStrUrl & "%") & " OR " & " A.[Item URL] LIKE " & MObjGlobal.Quotes(MStrUrl & "/%") & SubQueryForList(strAGroupBy, MStrTabName, True) & ")"
             ElseIf MStrTabName = "List Hits Summary" Then
                 ' Here the SubQueryForList text follows the closing parenthesis, whereas for List
@@ -329,7 +292,6 @@ Partial Public Class frmSchedule
             Else
                 If Not strListType = "All" Then
                     strListType = ARKSPSupport.clsInfo.GetListTemplate(MStrUrl, strListType)
-                    'SV 30
                     strQuery = strQuery & " WHERE " & strWhere & " ([Web URL] =" & MObjGlobal.Quotes(MStrUrl) & " OR [Web URL] " & " Like " & MObjGlobal.Quotes(MStrUrl & "/%") & ") and [Base Template]=" & MObjGlobal.Quotes(strListType) & ")"
 
                 Else
@@ -341,7 +303,6 @@ Partial Public Class frmSchedule
             End If
 
         Else
-            'Date : 2008/09/13, Issue : 977
             strQuery = strQuery & " WHERE [SiteName] =" & MObjGlobal.Quotes(MStrUrl)
         End If
 
@@ -351,7 +312,6 @@ Partial Public Class frmSchedule
         ' having already written a WHERE or, for List Visits, the join's own Where. Moving this
         ' block above that step would leave the query without a WHERE for these conditions.
         Select Case MStrTabName
-            'SV 213
             Case "Top List Items"
                 ' The subquery groups by [Number of Items] before taking the top rows, so N picks
                 ' N distinct counts and every list tied on one of them is returned. With counts
@@ -366,7 +326,6 @@ Partial Public Class frmSchedule
                 ' Version History keeps documents whose version count is among the top N distinct
                 ' counts. Unlike the two tabs above, zero is not excluded.
                 strQuery = strQuery & " And [Number of Versions] in (select top " & Val(strTemp1) & " [Number of Versions] from " & MStrTableName & " group by [Number of Versions] order by [Number of Versions] Desc)"
-            'SV 25 - SP
             Case "Stale Lists"
                 ' GetComparisonOperator limits strTemp3 to a fixed set of operators and Val turns
                 ' strTemp1 into a number, so only those two forms reach the query text here.

@@ -37,7 +37,6 @@ Partial Public Class frmSchedule
                 LObjTemp = Nothing
         End Select
         If MStrTabName = "User Profile" Then
-            'Modified on 30-03-2009
             'To get only the Custom properties
             Call clsInfo.LoadUserProfileFields(MObjGlobal)
         End If
@@ -89,7 +88,7 @@ Partial Public Class frmSchedule
             If LStrDefaultFields <> "" And MStrReportKey = "VIRTUALSERVER" And MBIsCustom = True Then
                 LStrCols = LStrDefaultFields & "," & LStrCols
             End If
-            If LStrDefaultFields <> "" And MStrReportKey = "PORTAL" And MBIsCustom = True Then '*** 21-MAY-2008 *** (Allow Portal name on custom) 
+            If LStrDefaultFields <> "" And MStrReportKey = "PORTAL" And MBIsCustom = True Then 'Allow Portal name on custom
                 If MStrTabName <> "User Profile" Then
                     LStrCols = LStrDefaultFields & "," & LStrCols
                 End If
