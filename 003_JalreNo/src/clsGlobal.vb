@@ -92,7 +92,7 @@ l0:
 #Region "has data"
     Function HasData(ByVal AStr_Query As String, ByVal AStr_DBPath As String)
         Dim ObjDbCon, ObjRs As Object
-        Dim Lbln_Blank As Boolean
+        Dim Lbln_HasRows As Boolean
         ObjDbCon = OpenConnection(AStr_DBPath)
         ObjRs = OpenQuery(AStr_Query, ObjDbCon)
         If ObjRs Is Nothing Then
@@ -100,13 +100,13 @@ l0:
             ObjDbCon = Nothing
             Return False
         End If
-        ' This is True when the query yields at least one row, despite the variable's name.
-        Lbln_Blank = Not ObjRs.Eof
+        ' This is True when the query yields at least one row.
+        Lbln_HasRows = Not ObjRs.Eof
         ObjRs.close()
         ObjRs = Nothing
         ObjDbCon.close()
         ObjDbCon = Nothing
-        Return Lbln_Blank
+        Return Lbln_HasRows
     End Function
 #End Region
 
