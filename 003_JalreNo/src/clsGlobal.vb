@@ -176,7 +176,7 @@ L0:
         ' Logging must never raise to the caller. A failing header step, such as the WMI query or
         ' the SharePoint admin object, is skipped and the remaining lines still run.
         On Error Resume Next
-        Dim IsNewFile As Boolean
+        Dim IsExistingLog As Boolean
         Dim i As Short
         Dim LStr_Dir As String
 
@@ -190,14 +190,14 @@ L0:
 
         ' This is True only for an existing, non-empty log. A missing or zero-length file gets the
         ' header, and Output mode truncates it first.
-        IsNewFile = File.Exists(GStr_LogPath)
+        IsExistingLog = File.Exists(GStr_LogPath)
 
-        If IsNewFile = True Then
-            If FileLen(GStr_LogPath) = 0 Then IsNewFile = False
+        If IsExistingLog = True Then
+            If FileLen(GStr_LogPath) = 0 Then IsExistingLog = False
 
         End If
 
-        If IsNewFile = False Then
+        If IsExistingLog = False Then
             ' FreeFile supplies an unused file number for the legacy file functions.
             i = FreeFile()
             FileOpen(i, GStr_LogPath, OpenMode.Output)
