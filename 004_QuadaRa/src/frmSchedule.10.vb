@@ -27,21 +27,21 @@ ErrHandler:
 	
 	Private Sub FillGrid(ByVal AStrQuery As String)
 		On Error GoTo ErrHandler
-		Dim LAdoRst As Object
+		Dim LAdoConn As Object
 		
 		If AStrQuery = "" Then
 			Exit Sub
 		End If
 		
-2:		LAdoRst = MObjGlobal.OpenConnection(LStrDataFile)
+2:		LAdoConn = MObjGlobal.OpenConnection(LStrDataFile)
 		
-		If Not (LAdoRst Is Nothing) Then
+		If Not (LAdoConn Is Nothing) Then
 			' InitSort must run while the data is still bound, because it reads the header in row
 			' 0.
-			vsFlexgrd.DataSource = LAdoRst.Execute(AStrQuery)
+			vsFlexgrd.DataSource = LAdoConn.Execute(AStrQuery)
 			InitSort(vsFlexgrd)
-13:			LAdoRst.Close()
-15:			LAdoRst = Nothing
+13:			LAdoConn.Close()
+15:			LAdoConn = Nothing
 			vsFlexgrd.AutoSize(0, vsFlexgrd.Cols - 1)
 			' The grid is unbound only after sizing. The rows it already holds stay in place.
 			vsFlexgrd.DataSource = Nothing
