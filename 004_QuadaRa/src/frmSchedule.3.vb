@@ -12,7 +12,7 @@ Partial Public Class frmSchedule : Inherits System.Windows.Forms.Form
     Private Sub CollectData()
         Dim LObj_RsSchedule As Object
         Dim LObj_RsCriteria As Object
-        Dim LObj_RsReportName As Object
+        Dim LObj_GlobalCn As Object
 
         Dim LStrUrl As String
         Dim LStrListInternal As String
@@ -25,21 +25,21 @@ Partial Public Class frmSchedule : Inherits System.Windows.Forms.Form
 
         'Short connection is made with global database to retrieve all
         'schedules configured for given task name
-        LObj_RsReportName = MObjGlobal.OpenConnection(LStrGlobalDb)
+        LObj_GlobalCn = MObjGlobal.OpenConnection(LStrGlobalDb)
 
-        If LObj_RsReportName Is Nothing = True Then
+        If LObj_GlobalCn Is Nothing = True Then
             MObjGlobal.Log_Error("Schedule exited due to error in connection to global database.")
             Exit Sub
         End If
 
-        LObj_RsSchedule = MObjGlobal.OpenQuery("Select * from tblSchedule where TaskName=" & MObjGlobal.Quotes(LStrTaskName), LObj_RsReportName)
+        LObj_RsSchedule = MObjGlobal.OpenQuery("Select * from tblSchedule where TaskName=" & MObjGlobal.Quotes(LStrTaskName), LObj_GlobalCn)
 
         'When no schedule is configured or else connection fails
         If LObj_RsSchedule Is Nothing Then
             ' The connection must be closed here because the normal close at the end is never
             ' reached.
-            LObj_RsReportName.Close()
-            LObj_RsReportName = Nothing
+            LObj_GlobalCn.Close()
+            LObj_GlobalCn = Nothing
 
             MObjGlobal.Log_Error("Schedule exited due to error in retrieving schedule details.")
             Exit Sub
@@ -68,7 +68,7 @@ Partial Public Class frmSchedule : Inherits System.Windows.Forms.Form
 
                 Case Else
                     'Database is opened for Report configuration
-                    LObj_SchCriteria = MObjGlobal.OpenQuery("Select * from tblReportHdr where ReportName=" & MObjGlobal.Quotes(MStrReportName), LObj_RsReportName)
+                    LObj_SchCriteria = MObjGlobal.OpenQuery("Select * from tblReportHdr where ReportName=" & MObjGlobal.Quotes(MStrReportName), LObj_GlobalCn)
 
                     ' If no header row matches, MStrReportKey is cleared, so nothing is collected.
                     If Not LObj_SchCriteria.Eof Then
@@ -82,7 +82,7 @@ Partial Public Class frmSchedule : Inherits System.Windows.Forms.Form
 
             End Select
 
-            LObj_RsCriteria = MObjGlobal.OpenQuery("Select * from tblCriteria where TaskName=" & MObjGlobal.Quotes(LStrTaskName) & " and ReportName = " & MObjGlobal.Quotes(MStrRepName) & " and TabName = " & MObjGlobal.Quotes(MStrTabName), LObj_RsReportName)
+            LObj_RsCriteria = MObjGlobal.OpenQuery("Select * from tblCriteria where TaskName=" & MObjGlobal.Quotes(LStrTaskName) & " and ReportName = " & MObjGlobal.Quotes(MStrRepName) & " and TabName = " & MObjGlobal.Quotes(MStrTabName), LObj_GlobalCn)
 
             If LObj_RsCriteria Is Nothing Then
                 MObjGlobal.Log_Error("Schedule skipped due to error in retrieving criteria details.")
@@ -233,8 +233,8 @@ NextSchedule:
         LObj_RsSchedule.Close()
         LObj_RsSchedule = Nothing
 
-        LObj_RsReportName.Close()
-        LObj_RsReportName = Nothing
+        LObj_GlobalCn.Close()
+        LObj_GlobalCn = Nothing
 
         Exit Sub
 
