@@ -18,7 +18,7 @@ Partial Public Class frmSchedule : Inherits System.Windows.Forms.Form
         Dim LStrListInternal As String
 
         Dim LObj_SchCriteria As Object
-        Dim LStrSiteName() As String
+        Dim LStrFilterLines() As String
         Dim LBlnIsPortal As Boolean
 
         On Error GoTo ErrHandler
@@ -152,14 +152,14 @@ Partial Public Class frmSchedule : Inherits System.Windows.Forms.Form
                         Case "Newly Added Items", "Last Modified Items", "List Visits", "Last Deleted Items", "Last Deleted Items (Library only)"
 
                             If InStr(LObj_RsCriteria("Filter").value.ToString, vbNewLine) > 0 Then
-                                LStrSiteName = Split(LObj_RsCriteria("Filter").value.ToString, vbNewLine)
+                                LStrFilterLines = Split(LObj_RsCriteria("Filter").value.ToString, vbNewLine)
 
                                 Dim LIntRowCount As Integer
 
-                                For LIntRowCount = 0 To UBound(LStrSiteName)
+                                For LIntRowCount = 0 To UBound(LStrFilterLines)
                                     ' The Filter text holds several lines, and the day count is on
                                     ' the second one. Exit For means only index 1 is ever read.
-                                    MIDays = LStrSiteName(LIntRowCount + 1)
+                                    MIDays = LStrFilterLines(LIntRowCount + 1)
                                     Exit For
                                 Next
                             End If
