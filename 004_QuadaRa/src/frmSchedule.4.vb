@@ -16,7 +16,7 @@ Partial Public Class frmSchedule
 	''' schedule row asks.
 	''' </summary>
 	Private Sub ExportData()
-		Dim RSUrl As Object
+		Dim RSReportHdr As Object
 		Dim RSTab As Object
 		Dim RSMain As Object
 		Dim FetchDB As Object
@@ -120,15 +120,15 @@ Partial Public Class frmSchedule
 23:						MStrReportKey = clsInfo.GetReportKey(MStrReportName)
 24:						MBIsCustom = False
 					Case Else
-26:						RSUrl = MObjGlobal.OpenQuery("Select * from tblReportHdr where ReportName=" & MObjGlobal.Quotes(MStrReportName), FetchDB)
-27:						If Not RSUrl.Eof Then
-							MStrReportKey = RSUrl("SrcReportKey").value.ToString
+26:						RSReportHdr = MObjGlobal.OpenQuery("Select * from tblReportHdr where ReportName=" & MObjGlobal.Quotes(MStrReportName), FetchDB)
+27:						If Not RSReportHdr.Eof Then
+							MStrReportKey = RSReportHdr("SrcReportKey").value.ToString
 						Else
 							MStrReportKey = ""
 						End If
 						MBIsCustom = True
-						RSUrl.Close()
-						RSUrl = Nothing
+						RSReportHdr.Close()
+						RSReportHdr = Nothing
 				End Select
 
 39:				If MStrReportKey = "VIRTUALSERVER" Then
@@ -291,7 +291,7 @@ Partial Public Class frmSchedule
 86:
 								End If
 
-87:								ExportDetails(FetchDB, RSUrl, StrUrl, LStrCriteria, LStrFilter, LStrObjName, LStrScope, LStrSiteUrl, BPrint, BPublish, RSTab, LStrStartMsg, LStrMessage, MStrExportPath, LStrFName, BBurst, BResult, BSuccess, MStrExportType, MStrPublishFormat, LStrListTemplate)
+87:								ExportDetails(FetchDB, RSReportHdr, StrUrl, LStrCriteria, LStrFilter, LStrObjName, LStrScope, LStrSiteUrl, BPrint, BPublish, RSTab, LStrStartMsg, LStrMessage, MStrExportPath, LStrFName, BBurst, BResult, BSuccess, MStrExportType, MStrPublishFormat, LStrListTemplate)
 
 							Else
 								If MBExport = True Then
@@ -302,7 +302,7 @@ Partial Public Class frmSchedule
 
 								End If
 
-								ExportDetails(FetchDB, RSUrl, StrUrl, LStrCriteria, LStrFilter, LStrObjName, LStrScope, LStrSiteUrl, BPrint, BPublish, RSTab, LStrStartMsg, LStrMessage, MStrExportPath, LStrFName, BBurst, BResult, BSuccess, MStrExportType, MStrPublishFormat, LStrListTemplate)
+								ExportDetails(FetchDB, RSReportHdr, StrUrl, LStrCriteria, LStrFilter, LStrObjName, LStrScope, LStrSiteUrl, BPrint, BPublish, RSTab, LStrStartMsg, LStrMessage, MStrExportPath, LStrFName, BBurst, BResult, BSuccess, MStrExportType, MStrPublishFormat, LStrListTemplate)
 
 							End If
 						End If
@@ -336,7 +336,7 @@ Partial Public Class frmSchedule
 
 							' This branch always passes "HTML" as the format, including print-only
 							' runs.
-							PublishDetails(FetchDB, RSUrl, StrUrl, LStrCriteria, LStrFilter, LStrObjName, LStrScope, LStrSiteUrl, BPrint, BPublish, RSTab, LStrStartMsg, LStrMessage, LStrPublishFolder, LStrFName, BBurst, BResult, BSuccess, "HTML", LStrListTemplate)
+							PublishDetails(FetchDB, RSReportHdr, StrUrl, LStrCriteria, LStrFilter, LStrObjName, LStrScope, LStrSiteUrl, BPrint, BPublish, RSTab, LStrStartMsg, LStrMessage, LStrPublishFolder, LStrFName, BBurst, BResult, BSuccess, "HTML", LStrListTemplate)
 
 						Else
 							If MStrPublishURL <> "" Then
@@ -347,7 +347,7 @@ Partial Public Class frmSchedule
 
 							End If
 
-							PublishDetails(FetchDB, RSUrl, StrUrl, LStrCriteria, LStrFilter, LStrObjName, LStrScope, LStrSiteUrl, BPrint, BPublish, RSTab, LStrStartMsg, LStrMessage, LStrPublishFolder, LStrFName, BBurst, BResult, BSuccess, MStrPublishFormat, LStrListTemplate)
+							PublishDetails(FetchDB, RSReportHdr, StrUrl, LStrCriteria, LStrFilter, LStrObjName, LStrScope, LStrSiteUrl, BPrint, BPublish, RSTab, LStrStartMsg, LStrMessage, LStrPublishFolder, LStrFName, BBurst, BResult, BSuccess, MStrPublishFormat, LStrListTemplate)
 						End If
 					End If
 				End If
