@@ -10,7 +10,7 @@ Partial Public Class frmSchedule
     ''' </summary>
     Private Function GetListQuery(ByVal AStrCols As String, ByVal AStrGroupBy As String, ByVal strListType As String)
 
-        Dim strQuery, strTemp1, strTemp3 As String
+        Dim strQuery, strNumber, strOperator As String
         Dim strArr() As String
         Dim iLoop As Integer
         On Error GoTo ErrHandler
@@ -39,24 +39,24 @@ Partial Public Class frmSchedule
                 ' exists.
                 For iLoop = 0 To UBound(strArr)
                     strAGroupBy = strArr(iLoop)
-                    strTemp1 = strArr(iLoop + 1)
+                    strNumber = strArr(iLoop + 1)
                     Exit For
                 Next iLoop
             End If
         ElseIf MStrTabName = "List Hits Summary" Then
-            strTemp1 = strAGroupBy
+            strNumber = strAGroupBy
         ElseIf MStrTabName = "Stale Lists" Then
             ' Stale Lists expects three lines: the group-by column, a comparison operator and a
             ' day count. "Web URL" & vbCrLf & ">=" & vbCrLf & "90" gives strAGroupBy "Web URL",
-            ' strTemp3 ">=" and strTemp1 "90", and the final filter becomes "[Not Used (in days)]
+            ' strOperator ">=" and strNumber "90", and the final filter becomes "[Not Used (in days)]
             ' >= 90". With only two lines, reading index 2 raises an error that ErrHandler logs,
-            ' and building continues with strTemp1 left unset.
+            ' and building continues with strNumber left unset.
             If InStr(AStrGroupBy, vbCrLf) > 0 Then
                 strArr = Split(AStrGroupBy, vbCrLf)
                 For iLoop = 0 To UBound(strArr)
                     strAGroupBy = strArr(iLoop)
-                    strTemp3 = strArr(iLoop + 1)
-                    strTemp1 = strArr(iLoop + 2)
+                    strOperator = strArr(iLoop + 1)
+                    strNumber = strArr(iLoop + 2)
                     Exit For
                 Next iLoop
             End If
@@ -317,19 +317,19 @@ Partial Public Class frmSchedule
                 ' N distinct counts and every list tied on one of them is returned. With counts
                 ' 50, 50, 40, 30 and N = 2 the kept values are 50 and 40, giving three rows. Lists
                 ' with zero items are dropped even when they would fall inside the top N.
-                strQuery = strQuery & " And [Number of Items] in (select top " & Val(strTemp1) & " [Number of Items] from " & MStrTableName & " group by [Number of Items] order by [Number of Items] Desc) And [Number of Items] <> 0"
+                strQuery = strQuery & " And [Number of Items] in (select top " & Val(strNumber) & " [Number of Items] from " & MStrTableName & " group by [Number of Items] order by [Number of Items] Desc) And [Number of Items] <> 0"
             Case "Top List Size"
                 ' Val reads only the leading number of the second group-by line, so "10" gives top
                 ' 10 and text with no leading digits gives 0.
-                strQuery = strQuery & " And [Size (in MB)] in (select top " & Val(strTemp1) & " [Size (in MB)] from " & MStrTableName & " group by [Size (in MB)] order by [Size (in MB)] Desc) And [Size (in MB)] <> 0"
+                strQuery = strQuery & " And [Size (in MB)] in (select top " & Val(strNumber) & " [Size (in MB)] from " & MStrTableName & " group by [Size (in MB)] order by [Size (in MB)] Desc) And [Size (in MB)] <> 0"
             Case "Version History", "Version History (Library only)"
                 ' Version History keeps documents whose version count is among the top N distinct
                 ' counts. Unlike the two tabs above, zero is not excluded.
-                strQuery = strQuery & " And [Number of Versions] in (select top " & Val(strTemp1) & " [Number of Versions] from " & MStrTableName & " group by [Number of Versions] order by [Number of Versions] Desc)"
+                strQuery = strQuery & " And [Number of Versions] in (select top " & Val(strNumber) & " [Number of Versions] from " & MStrTableName & " group by [Number of Versions] order by [Number of Versions] Desc)"
             Case "Stale Lists"
-                ' GetComparisonOperator limits strTemp3 to a fixed set of operators and Val turns
-                ' strTemp1 into a number, so only those two forms reach the query text here.
-                strQuery = strQuery & " And [Not Used (in days)] " & GetComparisonOperator(strTemp3) & " " & Val(strTemp1)
+                ' GetComparisonOperator limits strOperator to a fixed set of operators and Val turns
+                ' strNumber into a number, so only those two forms reach the query text here.
+                strQuery = strQuery & " And [Not Used (in days)] " & GetComparisonOperator(strOperator) & " " & Val(strNumber)
         End Select
 
         Return (strQuery)
