@@ -55,7 +55,7 @@ Partial Public Class frmSchedule
         On Error GoTo ErrHandler
 
         Dim LObjRsReportDetails As Object
-        Dim LStrTemp As String = LStrCriteria
+        Dim LStrOriginalCriteria As String = LStrCriteria
         Dim LStrArr() As String
         Dim i As Integer
         If blnWriteToDatabase = True Then
@@ -95,7 +95,7 @@ Partial Public Class frmSchedule
 
         If LStrCriteria <> "" Then
             LStrCriteria = ProcessCriteriaString(LStrCriteria)
-            LStrDispCriteria = LStrTemp
+            LStrDispCriteria = LStrOriginalCriteria
         Else
             LStrCriteria = ""
             LStrDispCriteria = "None"
