@@ -85,10 +85,10 @@ Module modSchedule
         End If
         ''Delete the error logfile while scheduling exit, If it's size is greater than 25 mb
         If System.IO.File.Exists(System.Windows.Forms.Application.StartupPath & "\Power Reports\PRErrorLog.txt") = True Then
-1:          Dim mintFunc As Integer = UBound(Diagnostics.Process.GetProcessesByName(Diagnostics.Process.GetCurrentProcess.ProcessName), 1)
+1:          Dim LIntOtherInstances As Integer = UBound(Diagnostics.Process.GetProcessesByName(Diagnostics.Process.GetCurrentProcess.ProcessName), 1)
             ' UBound is 0 only when this is the only running process with this name. The log is
             ' checked and deleted only then.
-            If mintFunc = 0 Then
+            If LIntOtherInstances = 0 Then
                 Dim mobjReader As System.IO.StreamReader
                 mobjReader = System.IO.File.OpenText(System.Windows.Forms.Application.StartupPath & "\Power Reports\PRErrorLog.txt")
                 LStrFileContents = mobjReader.ReadToEnd
