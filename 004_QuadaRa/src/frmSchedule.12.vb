@@ -21,7 +21,6 @@ Partial Public Class frmSchedule
         Dim LStrFirstCol As String
         Dim LStrSecondCol As String
         Dim LStrThirdCol As String
-        Dim LStrProcessCriteria As String
         Dim Arr() As String
         Dim i As Integer
         Dim rs As Object
@@ -84,9 +83,7 @@ Partial Public Class frmSchedule
         MStrTableName = ARKSPSupport.clsInfo.GetTableName(MStrReportKey, Trim(MStrTabName), blnIsArea)
 
         If LStrCriteria <> "" Then
-            LStrProcessCriteria = ProcessCriteriaString(LStrCriteria)
-            LStrCriteria = LStrProcessCriteria
-            LStrDispCriteria = LStrDispCriteria
+            LStrCriteria = ProcessCriteriaString(LStrCriteria)
         Else
             LStrCriteria = ""
             LStrDispCriteria = "None"
