@@ -35,7 +35,6 @@ Partial Public Class SPTreeNode
     ''' with VirtualServer, and None gives an empty string.
     ''' </summary>
     Public Function GetTypeAsString() As String
-        Dim typeNameString As String = Me.Type.ToString()
         Select Case Me.Type
             Case SPTreeNodeType.None
                 Return ""
@@ -60,7 +59,7 @@ Partial Public Class SPTreeNode
             Case SPTreeNodeType.File
                 Return "File"
             Case Else
-                Return typeNameString
+                Return Me.Type.ToString()
         End Select
     End Function
     Public Sub SetImageInfo(ByVal type As SPTreeNodeType)
@@ -125,7 +124,6 @@ Partial Public Class SPTreeNode
         End Select
     End Function
     Public Shared Function SearchNode(ByVal searchText As String) As SPTreeNode
-        Dim searchTreeNode As New SPTreeNode(SPTreeNodeType.Search, searchText)
-        Return searchTreeNode
+        Return New SPTreeNode(SPTreeNodeType.Search, searchText)
     End Function
 End Class
