@@ -158,15 +158,15 @@ Public Class SPProcessStatusDialog
         Me.Select()
         If Not started Then
             started = True
-            Dim stopProcessing As Boolean = False
+            Dim threadStarted As Boolean = False
             processThread = New System.Threading.Thread(AddressOf Me.StartProcessing)
             Try
                 processThread.Start()
                 ' Set only if Start returned; otherwise the finally block closes the dialog so
                 ' ShowDialog returns while the exception propagates.
-                stopProcessing = True
+                threadStarted = True
             Finally
-                If Not stopProcessing Then
+                If Not threadStarted Then
                     'process has not been started to execute
                     'Since thread corresponding to this process is not running
                     Me.Invoke(New EventHandler(AddressOf Me.CloseMe))
