@@ -6,7 +6,7 @@ Imports Microsoft.SharePoint
 Imports Xunit.Abstractions
 
 ''' <summary>
-''' Jobs 5, 8, 9 and 11 on an open report window, with the main window, Quick Reports and the
+''' Actions on an open report window, with the main window, Quick Reports and the
 ''' timer answering dialogs of ReportTests: Refresh re-collects a changed farm, Publish puts the
 ''' export into a library once, Print is refused to an evaluation and a grid's pages hold its
 ''' rows, a non-admin user's collection lists its errors. Each test works on a temp copy of the

@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Reflection
 
 ''' <summary>
-''' Issue 14: custom reports built in frmCustomReport are stored in TblReportHdr and TblReportTabs
+''' Custom reports built in frmCustomReport are stored in TblReportHdr and TblReportTabs
 ''' and load back for editing; frmReportMenu refuses to edit or delete one a power report task
 ''' names in tblCriteria.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports System.Xml.Linq
 
 ''' <summary>
-''' Issues 6 and 13: a report grid filled by FillGrid (query bound to the grid, InitSort) leaves
+''' A report grid filled by FillGrid (query bound to the grid, InitSort) leaves
 ''' through clsExporter as HTML, XML, CSV or MDB (at most 10 rows in an evaluation), and
 ''' frmCustomize's stored filter re-queries the grid with only the chosen columns and rows.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Issue 8: every form of the three programs builds itself from its designer and the resources
+''' Every form of the three programs builds itself from its designer and the resources
 ''' embedded under its class name.
 ''' </summary>
 Public Class FormResourceTests

@@ -5,7 +5,7 @@ Imports Microsoft.SharePoint
 Imports Xunit.Abstractions
 
 ''' <summary>
-''' Issue 12: Quick Reports and the five report windows. Each report is picked in frmQuickReports
+''' Quick Reports and the five report windows. Each report is picked in frmQuickReports
 ''' (tab, scope, URL, Finish) and opened as frmMain.GetAndShowReport opens it: the window by report
 ''' key, LoadTabs, Show, the report tab selected, which collects the sample farm (out/SampleFarm)
 ''' and fills the grid. No window manager is needed: nothing here waits for Activated.

@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Reflection
 
 ''' <summary>
-''' Issue 9: what ARKSP's start rests on, through its own code: the licence check (CheckEval), the
+''' What ARKSP's start rests on, through its own code: the licence check (CheckEval), the
 ''' default tables of ARKSP_Global.mdb (modDefaultTbls.CreateDefaultTables), the fresh
 ''' ARKSP_Data.mdb (clsInfo.CheckAndCreateTable) and the exit's ClearDB.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports ARKSPSupport
 Imports Microsoft.SharePoint
 
 ''' <summary>
-''' Issue 11: the report gatherers of ARKSPSupport collect the sample farm (out/SampleFarm) into
+''' The report gatherers of ARKSPSupport collect the sample farm (out/SampleFarm) into
 ''' the data .mdb, run as QuadaRa runs them (scheduled: no status dialog).
 ''' </summary>
 Public Class SupportTests

@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Reflection
 
 ''' <summary>
-''' Issues 15 and 16: Power Reports tasks through the project's own code. The task wizard (frmTask)
+''' Power Reports tasks through the project's own code. The task wizard (frmTask)
 ''' saves a task's schedule to the job scheduler and loads it back; QuadaRa runs a task saved in
 ''' the tables; BrasaRio /Uninstall clears a program folder holding tasks.
 ''' </summary>
