@@ -80,7 +80,7 @@ Partial Public Class List
                 subWeb = Nothing
                 ' Forces a collection after each subweb so released SharePoint objects do not
                 ' pile up during a deep walk.
-                GC.Collect()  ' v3.5.0 - BugID 1228
+                GC.Collect()
 7:              Next
         End If
         Exit Sub
@@ -119,7 +119,7 @@ ErrHandler:
         MObj_Rs.Fields("Web URL").Value = web.Url
         MObj_Rs.Fields("Web Title").Value = web.Title
 
-        MObj_Rs.Fields("Base Template").Value = objList.BaseTemplate.ToString ' Changes for the Bug ID 01350
+        MObj_Rs.Fields("Base Template").Value = objList.BaseTemplate.ToString
 
         MObj_Rs.Fields("List Name").Value = objList.Title
         MObj_Rs.Fields("Number of Items").value = objList.Items.Count
@@ -170,7 +170,7 @@ ErrHandler:
             If processCancelRequest Then Exit For
 
 4:              If clsInfo.IsValidWeb(MObj_Global, adminSPSite.OpenWeb(), GStr_InvalidWebs) Then
-5:                  adminSPWeb = New SPSite(adminSPSite.Url).OpenWeb()   ' BugId 1478 - rewrite the code for enumerating sites/subsites
+5:                  adminSPWeb = New SPSite(adminSPSite.Url).OpenWeb()
                 If MBlnScheduleReportType = False Then
                     Sitecount = Sitecount + 1
                     processStatusUpdater.OnProcessStatusUpdate("Retrieving list templates information for '" & adminSPWeb.Url & "'", Sitecount / sitescount * 100)

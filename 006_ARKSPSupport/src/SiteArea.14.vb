@@ -354,7 +354,6 @@ L0:
     '*  OUT PARAMETER       :   dblCount <-- Updated count
     '*  PURPOSE             :   Function Used to get total no of subsites for ViewSpace
     '*  RETURN              :   nothing
-    '* Modified for Issue: 17205
     '*******************************************************************************************************************************************
     Private Sub EnumurateWebCount(ByVal A_Web As Microsoft.SharePoint.SPWeb, ByRef dblCount As Double)
 
@@ -381,13 +380,11 @@ L0:
                     If processCancelRequest = True Then
                         Exit For
                     End If
-                    ' Modified for issue 17205
                     If objsubWeb Is Nothing Then
                         ' A Nothing subweb ends the walk of all remaining siblings, not just this
                         ' entry.
                         Exit Sub
                     End If
-                    ' End of issue 17205
 3:                  EnumurateWebCount(objsubWeb, dblCount)
                     ' Each subweb is closed and disposed only after its own subtree has been
                     ' counted.

@@ -46,9 +46,7 @@ Partial Public Class SiteArea
             For Each O_area In a_Ara.Areas()
                 ' On cancel, rows already written are kept.
                 If processCancelRequest Then Exit For
-                'Bugid - 892 - 20070615
                 If clsInfo.ISSpsWebTemplate(O_area) Or Not clsInfo.IsSystemArea(O_area) Then
-                    'end
                     LoadAreaAlerts(Urlid, O_area.Web.Url, O_area, processCount, processIndex)
                 End If
                 ' Releases the reference before the next sub-area.
@@ -66,16 +64,14 @@ Err_Renamed:
     ''' Writes one row per matching alert for this site, or a single placeholder row if none
     ''' match.
     ''' </summary>
-    Private Sub AddAlertDetails(ByVal urlid As String, ByVal StrWebUrl As String, ByVal StrWebName As String) 'BUG 759
+    Private Sub AddAlertDetails(ByVal urlid As String, ByVal StrWebUrl As String, ByVal StrWebName As String)
         Dim O_alert As Alert
         Dim O_colAlt As AlertCollection
         Dim O_usermgr As UserProfileManager
         Dim blncheck As Boolean
         Dim MStr_Desc As String
-        'Bugid 744 - 20070516
         'Code is Changed here due to object memory consumption
         Dim o_user As UserProfile
-        'end
 
 
         On Error GoTo Err_Renamed
@@ -95,30 +91,24 @@ Err_Renamed:
             If O_usermgr.Count() = 0 Then
                 MObj_Rs.addnew()
                 MObj_Rs.Fields("Site").Value = StrWebUrl
-                'Bugid - 758 - 20070604
                 MObj_Rs.Fields("Web Url").Value = StrWebUrl
                 MObj_Rs.Fields("Web Title").value = StrWebName
-                'End
                 MObj_Rs.Fields("Alert Title").Value = ""
                 MObj_Rs.Fields("Alert Url").Value = ""
                 MObj_Rs.Fields("Alert State").Value = ""
                 MObj_Rs.Fields("Delivery Text").Value = ""
                 MObj_Rs.Fields("Conditional Text").Value = ""
-                MObj_Rs.Fields("User").Value = "" 'BUG 503
+                MObj_Rs.Fields("User").Value = ""
                 MObj_Rs.Fields("E-mail").Value = ""
                 MObj_Rs.UpDate()
 
             Else
-                'Bugid 744 - 20070516
                 'Code is Changed here due to object memory consumption
                 For Each o_user In O_usermgr
-                    'end
                     If processCancelRequest Then Exit For
                     O_colAlt = o_user.Alerts
-                    'Bugid 744 - 20070516
                     'Code is Changed here due to object memory consumption
                     For Each O_alert In O_colAlt
-                        'end
                         If processCancelRequest Then Exit For
                         ' Alerts with a blank or whitespace-only name are ignored.
                         If Len(Trim(O_alert.Name)) > 0 Then
@@ -127,10 +117,8 @@ Err_Renamed:
                             If O_alert.ObjectUrl().ToLower.StartsWith(StrWebUrl.ToLower()) Then
                                 MObj_Rs.addnew()
                                 MObj_Rs.Fields("Site").Value = StrWebUrl
-                                'Bugid - 758 - 20070604
                                 MObj_Rs.Fields("Web Url").Value = StrWebUrl
                                 MObj_Rs.Fields("Web Title").value = StrWebName
-                                'End
                                 MObj_Rs.Fields("Alert Title").Value = O_alert.Name
                                 MObj_Rs.Fields("Alert Url").Value = O_alert.ObjectUrl
                                 MObj_Rs.Fields("Alert State").Value = IIf(O_alert.Active, "Active", "Deactivated")
@@ -157,10 +145,8 @@ Err_Renamed:
                 If blncheck = False Then
                     MObj_Rs.AddNew()
                     MObj_Rs.Fields("Site").Value = StrWebUrl
-                    'Bugid - 758 - 20070604
                     MObj_Rs.Fields("Web Url").Value = StrWebUrl
                     MObj_Rs.Fields("Web Title").value = StrWebName
-                    'End
                     MObj_Rs.UpDate()
                 End If
             End If
@@ -187,10 +173,8 @@ Err_Renamed:
         Dim O_usermgr As UserProfileManager
         Dim blncheck As Boolean
         Dim MStr_Desc As String
-        'Bugid 744 - 20070516
         'Code is Changed here due to object memory consumption
         Dim o_user As UserProfile
-        'end
         On Error GoTo Err_Renamed
 
         If MObj_Global.HasData("Select * From " & MStr_TableName & " where [Site]=" & MObj_Global.Quotes(StrWebUrl), MStr_DBPath) Then
@@ -198,7 +182,6 @@ Err_Renamed:
         Else
             O_usermgr = New UserProfileManager(MObj_Ctx)
             blncheck = False
-            'BugId 823 - 200706015
             'Prgaress Par Update Kiya Hai
             If Not MBlnScheduleReportType Then
                 processIndex = processIndex + 1
@@ -207,39 +190,30 @@ Err_Renamed:
             Else
                 SetStatus(PObj_Status, "Retrieving Alerts for' " & StrWebUrl & "'")
             End If
-            'end
             If O_usermgr.Count() = 0 Then
                 ' This placeholder sets only the site fields. The alert fields are left unset.
                 With MObj_Rs
                     .addnew()
-                    'Bugid - 758 - 20070604
                     .Fields("Site").Value = StrWebUrl
                     .Fields("Web Url").Value = StrWebUrl
                     .Fields("Web Title").value = StrWebName
-                    'End
                     .UpDate()
                 End With
             Else
-                'Bugid 744 - 20070516
                 'Code is Changed here due to object memory consumption
                 For Each o_user In O_usermgr
-                    'end
                     If processCancelRequest Then Exit For
                     O_colAlt = o_user.Alerts
-                    'Bugid 744 - 20070516
                     'Code is Changed here due to object memory consumption
                     For Each O_alert In O_colAlt
-                        'end
                         If processCancelRequest Then Exit For
                         If Len(Trim(O_alert.Name)) > 0 Then
                             If O_alert.ObjectUrl().ToLower.StartsWith(StrWebUrl.ToLower()) Then
                                 With MObj_Rs
                                     .addnew()
                                     .Fields("Site").Value = StrWebUrl
-                                    'Bugid - 758 - 20070604
                                     .Fields("Web Url").Value = StrWebUrl
                                     .Fields("Web Title").value = StrWebName
-                                    'End
                                     .Fields("Alert Title").Value = O_alert.Name
                                     .Fields("Alert Url").Value = O_alert.ObjectUrl
                                     .Fields("Alert State").Value = IIf(O_alert.Active, "Active", "Deactivated")
@@ -264,11 +238,9 @@ Err_Renamed:
                 If blncheck = False Then
                     With MObj_Rs
                         .AddNew()
-                        'Bugid - 758 - 20070604
                         .Fields("Site").Value = StrWebUrl
                         .Fields("Web Url").Value = StrWebUrl
                         .Fields("Web Title").value = StrWebName
-                        'End
                         .UpDate()
                     End With
                 End If
