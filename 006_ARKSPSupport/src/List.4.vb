@@ -158,36 +158,36 @@ PROC_ERR:
         Dim folder As SPFolder
         Dim blnIsNew As Boolean
         Dim intCount As Long
-        Dim abc As String
+        Dim strFoundType As String
 
-        Dim str As String
+        Dim strFileType As String
 
 
 1:      For Each AObjFile In ASPFolder.Files
             If processCancelRequest Then Exit For
-2:          str = AObjFile.Url
+2:          strFileType = AObjFile.Url
             ' Keeps the text after the last dot, e.g. "Docs/a/report.docx" gives "docx". With no
             ' dot, InStrRev returns 0 and the whole URL becomes the key.
-            str = Right(str, Len(str) - (InStrRev(str, ".")))
+            strFileType = Right(strFileType, Len(strFileType) - (InStrRev(strFileType, ".")))
 
             ' A missing key makes the lookup below raise an error. The handler then sets blnIsNew
             ' to True and resumes at the next statement, so the flag must be cleared here for each
             ' file.
             blnIsNew = False
-3:          abc = AClnFileTypes(str)
+3:          strFoundType = AClnFileTypes(strFileType)
             intCount = 1
 
 4:          If blnIsNew Then
                 ' The first collection keeps one entry per distinct type, in first-seen order. It
                 ' drives one report row per type.
-                AClnFileTypes.Add(Key:=str, Item:=str)
+                AClnFileTypes.Add(Key:=strFileType, Item:=strFileType)
             Else
                 ' Collection items cannot be replaced in place, so the old count is removed and
                 ' re-added with the same key.
-                intCount = AClnFileTypesCnt(str) + 1
-                AClnFileTypesCnt.Remove(str)
+                intCount = AClnFileTypesCnt(strFileType) + 1
+                AClnFileTypesCnt.Remove(strFileType)
             End If
-            AClnFileTypesCnt.Add(Key:=str, Item:=intCount)
+            AClnFileTypesCnt.Add(Key:=strFileType, Item:=intCount)
         Next
 
         For Each folder In ASPFolder.SubFolders

@@ -198,9 +198,9 @@ ErrHandler:
         Dim iCount As Integer
         Dim arrFiles() As String
         Dim strFoldername As String
-        Dim arrf As String
+        Dim strLogFile As String
         Dim iFilecount As Integer
-        Dim Fldr As String
+        Dim strLogFilePath As String
 
         MObj_AdminSite = New SPGlobalAdmin
         MObj_VirtualServer = MObj_AdminSite.OpenVirtualServer(New Uri(M_Web.Url))
@@ -219,12 +219,12 @@ ErrHandler:
         iFilecount = arrFiles.Length
 
         'Collects the log files.
-8:      For Each arrf In arrFiles
+8:      For Each strLogFile In arrFiles
             If MBlnScheduleReportType = False Then
                 iCount = iCount + 1
-                Me.processStatusUpdater.OnProcessStatusUpdate("Processing file '" + arrf + "'", (iCount / iFilecount) * 100)
+                Me.processStatusUpdater.OnProcessStatusUpdate("Processing file '" + strLogFile + "'", (iCount / iFilecount) * 100)
             Else
-                SetStatus(PObj_Status, "Processing file '" + arrf + "'")
+                SetStatus(PObj_Status, "Processing file '" + strLogFile + "'")
             End If
             ' The status for a file is posted before the cancel check, so the last file shown may
             ' not have been read.
@@ -232,8 +232,8 @@ ErrHandler:
                 If MObj_AdminSite IsNot Nothing Then MObj_AdminSite.Dispose()
                 Exit Sub
             End If
-9:          Fldr = arrf
-10:         CollectLogDetails(MObj_VirtualServer, Fldr, objIIS, MLng_VirtualServerInstanceId)
+9:          strLogFilePath = strLogFile
+10:         CollectLogDetails(MObj_VirtualServer, strLogFilePath, objIIS, MLng_VirtualServerInstanceId)
 11:     Next
         If MObj_AdminSite IsNot Nothing Then MObj_AdminSite.Dispose()
         Exit Sub

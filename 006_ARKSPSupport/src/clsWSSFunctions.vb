@@ -14,7 +14,7 @@ Public Class clsWSSFunctions
 
         Dim strWhere As String, strDefault As String
         Dim objFarm As SPVirtualServer
-        Dim y As Object, strArea As String
+        Dim objArea As Object, strArea As String
         objFarm = objSPAdmin.OpenVirtualServer(New Uri(Path))
         ' The trailing slash is dropped so Path & "/%" has no double slash and Path can be
         ' compared with the server URL.
@@ -32,8 +32,8 @@ Public Class clsWSSFunctions
 
                         If IsArea(GObjGlobal, Path) = True Then
 
-                            y = Area(GObjGlobal, Path)
-                            strWhere = " OR (A.[Item URL] like" & GObjGlobal.Quotes(Path & "/%") & " Or A.[Item URL] =" & GObjGlobal.Quotes(Path) & AreaEnumForLists(GObjGlobal, y, strArea) & ")"
+                            objArea = Area(GObjGlobal, Path)
+                            strWhere = " OR (A.[Item URL] like" & GObjGlobal.Quotes(Path & "/%") & " Or A.[Item URL] =" & GObjGlobal.Quotes(Path) & AreaEnumForLists(GObjGlobal, objArea, strArea) & ")"
 
 
                         ElseIf LCase(Mid(objFarm.Url.ToString, 1, objFarm.Url.ToString.Length - 1)) = LCase(Path) Then
@@ -60,8 +60,8 @@ Public Class clsWSSFunctions
 
                         If IsArea(GObjGlobal, Path) = True Then
 
-                            y = Area(GObjGlobal, Path)
-                            strWhere = " OR (A.[Item URL] like" & GObjGlobal.Quotes(Path & "/%") & " Or A.[Item URL] =" & GObjGlobal.Quotes(Path) & AreaEnumForLists(GObjGlobal, y, strDefault) & ")"
+                            objArea = Area(GObjGlobal, Path)
+                            strWhere = " OR (A.[Item URL] like" & GObjGlobal.Quotes(Path & "/%") & " Or A.[Item URL] =" & GObjGlobal.Quotes(Path) & AreaEnumForLists(GObjGlobal, objArea, strDefault) & ")"
 
 
                         ElseIf LCase(Mid(objFarm.Url.ToString, 1, objFarm.Url.ToString.Length - 1)) = LCase(Path) Then
@@ -91,8 +91,8 @@ Public Class clsWSSFunctions
 
                         If IsArea(GObjGlobal, Path) = True Then
 
-                            y = Area(GObjGlobal, Path)
-                            strWhere = " OR ([List URL] like" & GObjGlobal.Quotes(Path & "/%") & " Or [List URL] =" & GObjGlobal.Quotes(Path) & AreaEnumForLists(GObjGlobal, y, strDefault) & ")"
+                            objArea = Area(GObjGlobal, Path)
+                            strWhere = " OR ([List URL] like" & GObjGlobal.Quotes(Path & "/%") & " Or [List URL] =" & GObjGlobal.Quotes(Path) & AreaEnumForLists(GObjGlobal, objArea, strDefault) & ")"
 
                         ElseIf LCase(Mid(objFarm.Url.ToString, 1, objFarm.Url.ToString.Length - 1)) = LCase(Path) Then
 
@@ -125,8 +125,8 @@ Public Class clsWSSFunctions
 
                     If IsArea(GObjGlobal, Path) = True Then
 
-                        y = Area(GObjGlobal, Path)
-                        strWhere = " OR ([Item URL] like" & GObjGlobal.Quotes(Path & "/%") & " Or [Item URL] =" & GObjGlobal.Quotes(Path) & AreaEnumForLists(GObjGlobal, y, strDefault) & ")"
+                        objArea = Area(GObjGlobal, Path)
+                        strWhere = " OR ([Item URL] like" & GObjGlobal.Quotes(Path & "/%") & " Or [Item URL] =" & GObjGlobal.Quotes(Path) & AreaEnumForLists(GObjGlobal, objArea, strDefault) & ")"
 
                     ElseIf LCase(Mid(objFarm.Url.ToString, 1, objFarm.Url.ToString.Length - 1)) = LCase(Path) Then
 
@@ -179,13 +179,13 @@ Public Class clsWSSFunctions
         ElseIf iScope = 2 Then
 5:          lsql = "Where ([Site] like" & AObj_Global.Quotes(Path & "/%") & " Or [Site] =" & AObj_Global.Quotes(Path) & ")"
 6:          If clsInfo.GB_IsWss = False Then
-                Dim y As Object, strArea As String
+                Dim objArea As Object, strArea As String
 7:              If IsArea(AObj_Global, Path) = True Then
 
-                    y = Area(AObj_Global, Path)
+                    objArea = Area(AObj_Global, Path)
                     ' Replaces the clause built in step 5 so the area terms sit inside the same
                     ' parentheses.
-                    lsql = "Where ([Site] like" & AObj_Global.Quotes(Path & "/%") & " Or [Site] =" & AObj_Global.Quotes(Path) & AreaEnum(AObj_Global, y, strArea) & ")"
+                    lsql = "Where ([Site] like" & AObj_Global.Quotes(Path & "/%") & " Or [Site] =" & AObj_Global.Quotes(Path) & AreaEnum(AObj_Global, objArea, strArea) & ")"
 
 16:
                 Else
