@@ -434,8 +434,7 @@ Err_Renamed:
     ''' </summary>
     Private Function ToGUID(ByVal AStrValue As String) As Guid
         On Error GoTo incorrectformat
-        Dim Lg As New Guid(AStrValue)
-        ToGUID = Lg
+        ToGUID = New Guid(AStrValue)
         Exit Function
 incorrectformat:
         ToGUID = Guid.Empty
