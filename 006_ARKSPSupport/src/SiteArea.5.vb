@@ -126,7 +126,7 @@ Err_Renamed:
                                 ' the first "<". For example, "abcdefDaily<br>" becomes
                                 ' "Daily<br>" and then "Daily". With no "<", the remaining
                                 ' text is kept whole.
-                                MStr_Desc = CStr(Mid(O_alert.DeliveryText, 7))
+                                MStr_Desc = Mid(O_alert.DeliveryText, 7)
                                 If InStr(MStr_Desc, "<") > 0 Then
                                     MObj_Rs.Fields("Delivery Text").Value = Mid(MStr_Desc, 1, InStr(MStr_Desc, "<") - 1)
                                 Else
@@ -217,7 +217,7 @@ Err_Renamed:
                                     .Fields("Alert Title").Value = O_alert.Name
                                     .Fields("Alert Url").Value = O_alert.ObjectUrl
                                     .Fields("Alert State").Value = IIf(O_alert.Active, "Active", "Deactivated")
-                                    MStr_Desc = CStr(Mid(O_alert.DeliveryText, 7))
+                                    MStr_Desc = Mid(O_alert.DeliveryText, 7)
                                     If InStr(MStr_Desc, "<") > 0 Then
                                         .Fields("Delivery Text").Value = Mid(MStr_Desc, 1, InStr(MStr_Desc, "<") - 1)
                                     Else
