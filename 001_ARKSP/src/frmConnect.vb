@@ -39,7 +39,6 @@ Inherits System.Windows.Forms.Form
         ' Example titles are "Select a SharePoint List", "Select a Windows SharePoint Services
         ' Site" or "Select a Virtual Server".
         Me.Text = "Select a " & IIf(GObjInputInfo.blnIsList, "" & IIf(GBlnIsWSS, "Windows SharePoint Services", "SharePoint") & " List", IIf(GObjInputInfo.blnIsSite, "" & IIf(GBlnIsWSS, "Windows SharePoint Services Site", "SharePoint Site/Area") & "", "Virtual Server"))
-        '''modified ft4.0 new feature support for wss v3
         If GBlnIsWSS Then
             lblOption.Text = "Show Sites by:"
         End If
@@ -121,12 +120,10 @@ Inherits System.Windows.Forms.Form
                         tmpTvNode.ImageIndex = 25
                         tmpTvNode.SelectedImageIndex = 25
                     Else
-                        'corrected as by bug#:293
                         tmpTvNode.ImageIndex = 5
                         tmpTvNode.SelectedImageIndex = 5
                     End If
                 Else
-                    'corrected as by bug#:293
                     tmpTvNode.ImageIndex = 5
                     tmpTvNode.SelectedImageIndex = 5
                 End If
@@ -268,7 +265,6 @@ Err_Renamed:
                     ModSPS.AddAreas(e.Node, grdTemp, optTitle.Checked, MBAllowMultiSelect)
                 End If
 5:              If e.Node.Tag.ToString.StartsWith("S") Then
-                    '''modified ft4.0 new feature support for wss v3.*(New feature-List View Webpart)
                     AddWebs(e.Node)
                 End If
 6:              If GObjInputInfo.blnIsList Then
@@ -316,7 +312,6 @@ Err_Renamed:
         ' not Ready.
         Me.cmdOk.Enabled = Not (e.Node.Text.EndsWith("(NeedExtend)") Or e.Node.Text.EndsWith("(NeedUpgrade)") Or e.Node.Text.EndsWith("(NotAdministrable)"))
 LoopForward:
-        '''modified ft4.0 new feature support for wss v3.
 12:     If GObjInputInfo.blnIsSite Then
             ' Unless the quick report covers all sites in a virtual server, a virtual server node
             ' is not accepted as a site.
@@ -521,7 +516,6 @@ Err_1:
 6:              If Not GBlnIsWSS And web.WebTemplate = "SPS" Then
                     strTitle = ModSPS.GetAreaTitle(web.Url)
                 Else
-                    'corrected as bug#:297
                     strTitle = web.Title
                 End If
                 tmpTvNode = New FennodexTreeNode(IIf(optTitle.Checked, strTitle, Mid(web.Url, web.Url.LastIndexOf("/") + 2)), modFunctions.GetImageIndex(site.RootWeb, ""), IIf(optTitle.Checked, web.Url, strTitle))
@@ -530,7 +524,6 @@ Err_1:
                 ' Tags carry a one-letter prefix, "S" for a site and "A" for a portal area, ahead
                 ' of the URL. Mid(Tag, 2) strips it everywhere else.
                 If GBlnIsWSS Or Not web.WebTemplate = "SPS" Then
-                    '''modified ft4.0 new feature support for wss v3.
 7:                  tmpTvNode.Tag = "S" & web.Url   'wss tag
                 Else
 9:                  tmpTvNode.Tag = "A" & web.Url   'areas tag
@@ -604,7 +597,6 @@ Err_1:
 4:          tvNode = New FennodexTreeNode(IIf(optTitle.Checked, web.Title, web.Name), modFunctions.GetImageIndex(web, ""), IIf(optTitle.Checked, web.Url, web.Title))
             tvNode.ToolTipText = "URL: " & web.Url & vbCrLf & "Title: " & web.Title & vbCrLf & "Name: " & Mid(web.Url, web.Url.LastIndexOf("/") + 2)
 
-            '''modified ft4.0 new feature support for wss v3.
 6:          tvNode.Tag = "S" & web.Url   'wss tag
             If MBAllowMultiSelect And Not GObjInputInfo.blnIsList Then
                 tvNode.ImageIndex = 25

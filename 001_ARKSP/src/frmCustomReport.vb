@@ -301,7 +301,7 @@ L0:
         StrDefaultFields = clsInfo.GetDefaultFields(AStrReportKey, AStrTabName)
         StrArrayFields = Split(StrFields, "|")
 
-        ' 8.0.2.0, 08-Nov-2007, Remove the fields which are excluded by the default tab.
+        ' Remove the fields which are excluded by the default tab.
         If StrExcludedFields <> "" Then
             ' Each item carries one enclosing character on each side, stripped here: "[Title]"
             ' becomes "Title". It is matched against the field list before that list's own
@@ -314,7 +314,7 @@ L0:
             Next
         End If
 
-        ' 8.0.2.0, 08-Nov-2007, Remove the fields which appear by default in the default tab.
+        ' Remove the fields which appear by default in the default tab.
         If StrDefaultFields <> "" Then
             StrARTempArray4 = Split(StrDefaultFields, ",")
             For i = 0 To UBound(StrARTempArray4)
@@ -344,7 +344,7 @@ L0:
                     Next
                 End If
 
-                ' 8.0.2.0, 08-Nov-2007, Remove the fields which are excluded by the default tab.
+                ' Remove the fields which are excluded by the default tab.
                 If StrExcludedFields <> "" Then
                     For J = 0 To UBound(StrARTempArray3)
                         ArrSourceField = Mid(Trim(StrARTempArray3(J)), 2)

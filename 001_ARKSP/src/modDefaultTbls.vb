@@ -59,7 +59,6 @@ LineError:
         AObj_Cn.Execute("Create Table TblCriteria       ([TaskName] Text(255), [ReportName] Text(255), [TabName] Text(255), [URL] Memo, [Criteria] Memo, [Filter] Text(100), [Scope] Text(255), [List Template] Text(255))")
         AObj_Cn.Execute("Create Table TblTaskHistory    ([TaskName] Text(255), [TaskRunTime] Date,[TaskEndTime] Date,[TaskFolder] Text(255))")
 
-        'Bug 201 - 11504
         AObj_Cn.Execute("Create Table TblErrorReport    ([ReportCategory] Text(255), [ReportName] Text(255),[Name] Text(255), [URL] Memo, [Solution] Memo, [RefURL] Memo, [Type] Text(25))")
         AObj_Cn.Execute("Create Table TblReportDetails  ([TaskName] Text(255), [ReportName] Text(255),[URL] Memo,[Criteria] Memo, [ExportSettings] Memo, [FileOptions] Text(100), [Scope] Text(100), [Filter] Text(100), [ExportedPath] Memo, [PublishedTo] Memo, [StartTime] Date, [IsApplicable] Text(10))")
         Exit Sub
@@ -77,7 +76,6 @@ LineError:
         ATree.Nodes.Clear()
         ATree.ImageList = modVariables.MDIform.ImageList1
 
-        'Bug#61581
         ATree.ImageIndex = IIf(ABCheckBox, 16, 9)
         ATree.SelectedImageIndex = IIf(ABCheckBox, 16, 9)
 
@@ -105,7 +103,6 @@ LineError:
         'Now add custom reports to tree 
         LoadReports(True, CustomReportNode, ABCheckBox)
 
-        'Bug 33626
         If CustomReportNode.GetNodeCount(False) = 0 Then
             ' With checkboxes, the empty custom node is removed instead of holding a placeholder.
             ' This leaves nothing to tick.
@@ -311,8 +308,6 @@ LineError:
 
             If AFrm.MBIsCustom Then
 
-                'Bug#38703
-                'Bug#47985
                 If AFrm.name = "frmlistdetails" Then
                     If AFrm.PortalTab.SelectedTab.Text = "Views" Or AFrm.PortalTab.SelectedTab.Text = "Columns" Then
                         Dim strFields As String
@@ -406,7 +401,6 @@ LineError:
                             If Not (objcn1 Is Nothing) Then
                                 objrs1 = GObjGlobal.OpenQuery("Select * from tblPortal_UsersProfile", objcn1)
                                 For l1 = 0 To STRPROFCOLS.Length - 1
-                                    'Bug#38703 And Bug#101197
                                     For idx = 0 To CInt(objrs1.Fields.Count - 1)
                                         strColname = "[" & objrs1.Fields(idx).Name & "]"
                                         If (VB.Trim(LCase(strColname)) = VB.Trim(LCase(STRPROFCOLS(l1)))) Then
@@ -463,11 +457,9 @@ LineError:
                             If Not (objcn1 Is Nothing) Then
                                 objrs1 = GObjGlobal.OpenQuery("Select * from tblPortal_UsersProfile", objcn1)
                                 For l1 = 0 To strarrFields.Length - 1
-                                    'Bug#38703 And Bug#101197
                                     For idx = 0 To CInt(objrs1.Fields.Count - 1)
                                         strColname = "[" & objrs1.Fields(idx).Name & "]"
                                         If (VB.Trim(LCase(strColname)) = VB.Trim(LCase(strarrFields(l1)))) Then
-                                            'bug#41903
                                             If (InStr(VB.Trim(LCase(StrCols)), VB.Trim(LCase(strarrFields(l1))))) Then
                                                 Exit For
                                             End If

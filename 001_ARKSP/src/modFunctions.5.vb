@@ -282,7 +282,6 @@ ErrHandler:
             Case "Inherits Security", "Alerts Enabled", "Services Enabled", "Update Support Enabled", _
                 "On Quick Launch Bar", "Generate Versions", "Content Approval Required", "Permission Inheritance", "Event Handlers Enabled", _
                 "Mask Field1", "Mask Field2", "Mask Field3", "Mask Field4", "Mask Field5"
-                'Added for issue id 5307 - Event Handlers Enabled
 
                 ACmbField.Items.Add("Yes")
                 ACmbField.Items.Add("No")
@@ -291,13 +290,12 @@ ErrHandler:
                 ' DropDown.
                 ACmbField.DropDownStyle = ComboBoxStyle.DropDownList
 
-            Case "Default", "Is Custom Template", "Required", "E-Mail Inserts Enabled" 'Added E-Mail Inserts Enabled for issue ID 5388
+            Case "Default", "Is Custom Template", "Required", "E-Mail Inserts Enabled"
                 'True and False values....
                 ACmbField.Items.Add("True")
                 ACmbField.Items.Add("False")
 
                 ACmbField.DropDownStyle = ComboBoxStyle.DropDownList
-                'Changed for item 72 - Added Account Type
             Case "Account Type"
                 'Group and Individual Account
                 ACmbField.Items.Add("Group")
@@ -308,7 +306,6 @@ ErrHandler:
             ' The style stays DropDown from above, so a time zone can also be typed.
             Case "Time Zone", "Default Time Zone"
 
-                '-- Added for 4303
                 '-- Get the timezone values from Subweb
                 LObjGlobalAdmin = New STB.SPGlobalAdmin
 
@@ -321,7 +318,6 @@ ErrHandler:
                 End Try
 
             Case "Last Compilation", "Last Rule Update"
-                '-- Added for 4303
                 ACmbField.Items.Add("Not applicable")
                 ACmbField.Items.Add("Not compiled")
                 ACmbField.DropDownStyle = ComboBoxStyle.DropDown
@@ -345,13 +341,11 @@ ErrHandler:
         End If
     End Sub
 
-    'Modified for issue id 8637
     Sub ShowError(ByRef AStrPermError As String, ByVal AStrTabName As String)
 
         ' Nothing is displayed here. The ByRef string is rewritten into an indented bullet list
         ' for the caller.
         Dim IIndex As Short
-        'Added for issue id 8637
         Dim StrPermError As Object
 
         'Exit sub if the permError is of zero length
@@ -362,14 +356,12 @@ ErrHandler:
         '-- Reset the permerror....
         AStrPermError = ""
 
-        'Added for issue id 8637
         For IIndex = 0 To UBound(StrPermError) - 1
             ' The loop stops one short of UBound, so the input is expected to end with a comma.
             ' "A,B," gives "- A", "- B", and a last item without a trailing comma is dropped.
             AStrPermError = AStrPermError & "- " & StrPermError(IIndex).ToString() & vbCrLf & "    "
         Next IIndex
     End Sub
-    'Added for Defect id 5631
     Sub ShowSiteTemplateError(ByVal AStrTabName As String, ByRef AStrInvalidWebs As String)
 
         Dim IIndex As Short
@@ -442,7 +434,6 @@ ErrHandler:
 
     End Function
 
-    'Added for issue id 8633
     Public Function PortalPermCheck(ByVal AStrTabName As String) As String
         ' Tab names not listed here, and in the checks below, return Nothing.
         Select Case AStrTabName
@@ -452,21 +443,18 @@ ErrHandler:
         End Select
     End Function
 
-    'Added for issue id 8633 
     Public Function VirtualServerPermCheck(ByVal AStrTabName As String) As String
         'changed the word Item with Items to display correct permission error 
         Select Case AStrTabName
             Case "Site Collection Summary"
                 Return " - Manage Browse Directories" & vbCrLf & "     - View Pages" & vbCrLf & "     - Manage Web Site" & vbCrLf & "     - Manage Site Groups"
             Case "Disk Quota Limits and Usage"
-                Return " - Manage Browse Directories" & vbCrLf & "     - View Pages" & vbCrLf & "     - View Usage Data" 'added for issue id 8495 change from Manage Web Site permission to View usage Data permission for Disk Quota Limits and Usage report
+                Return " - Manage Browse Directories" & vbCrLf & "     - View Pages" & vbCrLf & "     - View Usage Data" 'change from Manage Web Site permission to View usage Data permission for Disk Quota Limits and Usage report
             Case "List Templates", "Web Parts"
                 Return " - View Items"
         End Select
     End Function
 
-    'Changed for Issue ID 8829
-    'Issue id 9721 added "Site Users", "Site Groups", "Cross-site Groups"
     Public Function SitePermCheck(ByVal AStrTabName As String) As String
         Select Case AStrTabName
             Case "Site Summary"
@@ -475,9 +463,9 @@ ErrHandler:
                 Return " - View Pages" & vbCrLf & "     - Manage Site Groups"
             Case "Alerts"
                 Return " - Manage Browse Directories" & vbCrLf & "     - View Pages" & vbCrLf & "     - Manage Web Site" & vbCrLf & "     - Manage List Permissions"
-            Case "Site Users", "Site Groups", "Cross-site Groups", "Cross-site Groups (Site only)" '9721
+            Case "Site Users", "Site Groups", "Cross-site Groups", "Cross-site Groups (Site only)"
                 Return " - Manage Browse Directories" & vbCrLf & "     - View Pages" & vbCrLf & "     - Manage Site Groups"
-            Case "Page Hits", "Site Visitors", "Site Hits Summary" 'Issue ID 5144 Changed for View Usage Date as Manage Web Site
+            Case "Page Hits", "Site Visitors", "Site Hits Summary" 'Changed for View Usage Date as Manage Web Site
                 Return " - Manage Browse Directories" & vbCrLf & "     - View Pages" & vbCrLf & "     - View Usage Data"
             Case "Web Pages"
                 Return " - Manage Browse Directories" & vbCrLf & "     - View Pages" & vbCrLf & "     - View Items"
