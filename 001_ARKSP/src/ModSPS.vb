@@ -334,7 +334,7 @@ error_handler:
         ' Node tags carry a one-character type prefix, "A" for areas, before the URL; Mid from
         ' position 2 strips it.
         Dim MyWeb As Microsoft.SharePoint.SPWeb
-7:      Dim MySite As New Microsoft.SharePoint.SPSite(CStr(Mid(AObjNode.Tag, 2)))
+7:      Dim MySite As New Microsoft.SharePoint.SPSite(Mid(AObjNode.Tag, 2))
         MyWeb = MySite.OpenWeb
 8:      id = MyWeb.ID
 9:      myarea = Microsoft.SharePoint.Portal.SiteData.AreaManager.GetArea(ctx, id)
@@ -446,7 +446,7 @@ error_handler:
         web = site.OpenWeb
 6:      Dim ctx As Microsoft.SharePoint.Portal.PortalContext = Microsoft.SharePoint.Portal.PortalApplication.GetContext(aVsrv)
         Dim MyWeb As Microsoft.SharePoint.SPWeb
-7:      Dim MySite As New Microsoft.SharePoint.SPSite(CStr(Mid(AObjNode.Tag, 2)))
+7:      Dim MySite As New Microsoft.SharePoint.SPSite(Mid(AObjNode.Tag, 2))
         MyWeb = MySite.OpenWeb
 8:      id = MyWeb.ID
 9:      myarea = Microsoft.SharePoint.Portal.SiteData.AreaManager.GetArea(ctx, id)

@@ -330,7 +330,7 @@ Err_Renamed:
 
 
     lobjfrmUrl = New frmReportUrl
-    With CType(lobjfrmUrl, frmReportUrl)
+    With lobjfrmUrl
       .Text = "Select URL(s)"
       .lblDescription.Text = "Specified criteria will be applied to the selected URL(s) given below. You may click 'Select All' to choose all the URL(s)."
       .LstURL.View = View.Details
@@ -862,7 +862,7 @@ Err_Renamed:
       Next lintCount
       ' Takes the text between the first pair of single quotes of the first rule. Example: "[Port
       ' Number] = '80'" gives 80.
-      StrNextLine = CStr(Mid(lArrCriteriaDesc(0), InStr(lArrCriteriaDesc(0), "'") + 1))
+      StrNextLine = Mid(lArrCriteriaDesc(0), InStr(lArrCriteriaDesc(0), "'") + 1)
       StrNextLine = Strings.Left(StrNextLine, InStr(StrNextLine, "'") - 1)
     End If
     If MObjSrcFrm.grdCriteria.TextMatrix(MObjSrcFrm.grdCriteria.Row, 1) <> "" Then
@@ -918,13 +918,13 @@ Err_Renamed:
       Else
         lintBeginPosition = 1
       End If
-      lintTempPosition = CInt(InStr(AStrSource, "["))
+      lintTempPosition = InStr(AStrSource, "[")
     Else
       If AStrSource.EndsWith(")") = False Then Return 0
-      lintTempPosition = CInt(Len(AStrSource))
-      lintBeginPosition = CInt(InStrRev(AStrSource, "'"))
+      lintTempPosition = Len(AStrSource)
+      lintBeginPosition = InStrRev(AStrSource, "'")
     End If
-    Return (CType(lintTempPosition, Integer) - CType(lintBeginPosition, Integer))
+    Return (lintTempPosition - lintBeginPosition)
 
   End Function
   ''' <summary>
