@@ -22,11 +22,11 @@ Module ModSPS
 1:      Dim perms As PermissionCollection = Microsoft.SharePoint.Portal.Security.SecurityManager.ManageAreaSecurity(ctx, web.ID)
 
 2:      MDIform.Status.Panels(2).Text = "Retrieving user information for '" & web.Url & "'"
-        Dim ars
-        ars = GObjGlobal.OpenConnection(GStrDBName)
+        Dim connection
+        connection = GObjGlobal.OpenConnection(GStrDBName)
 
         Dim rs
-3:      rs = GObjGlobal.OpenQuery("select * from " & strTbl, ars)
+3:      rs = GObjGlobal.OpenQuery("select * from " & strTbl, connection)
 
         Dim perm As Permission
         Dim usr As Microsoft.SharePoint.Portal.Security.User
@@ -69,8 +69,8 @@ Module ModSPS
         rs.Close()
         rs = Nothing
 
-        ars.Close()
-        ars = Nothing
+        connection.Close()
+        connection = Nothing
         Exit Sub
 
         '''''---------------------------------------------------------------------------
@@ -88,7 +88,7 @@ error_handler:
 
         If ara Is Nothing Then Exit Sub
 
-        Dim temp As Microsoft.SharePoint.Portal.SiteData.Area
+        Dim childArea As Microsoft.SharePoint.Portal.SiteData.Area
 
         Dim web As Microsoft.SharePoint.SPWeb
         Dim site As Microsoft.SharePoint.SPSite
@@ -97,12 +97,12 @@ error_handler:
 
 2:      AreaUsers(Vserver, ctx, web, strTbl)
 
-3:      For Each temp In ara.Areas
+3:      For Each childArea In ara.Areas
             ' Keyword items are skipped together with their whole subtree.
-            If Not temp.IsKeywordItem Then
-4:              EnumAreaUsers(temp, ctx, Vserver, strTbl)
+            If Not childArea.IsKeywordItem Then
+4:              EnumAreaUsers(childArea, ctx, Vserver, strTbl)
             End If
-        Next temp
+        Next childArea
         If Not web Is Nothing Then web.Dispose()
         If Not site Is Nothing Then site.Dispose()
         Exit Sub
@@ -121,7 +121,7 @@ error_handler:
         ' An area is included if it is neither a keyword item nor a system area, or if its web
         ' template is SPS in any letter case. Children of an excluded area are never counted.
         If (Ara.IsKeywordItem = False And Ara.System = False) Or Ara.Web.WebTemplate.ToUpper = "SPS" Then
-            Dim Temp As Microsoft.SharePoint.Portal.SiteData.Area
+            Dim childArea As Microsoft.SharePoint.Portal.SiteData.Area
             Dim web As Microsoft.SharePoint.SPWeb
             Dim site As New Microsoft.SharePoint.SPSite(Ara.Web.Url)
             web = site.OpenWeb
@@ -129,9 +129,9 @@ error_handler:
             If Not web Is Nothing Then web.Dispose()
             If Not site Is Nothing Then site.Dispose()
 
-            For Each Temp In Ara.Areas
-                EnumAreas(Temp, intCount)
-            Next Temp
+            For Each childArea In Ara.Areas
+                EnumAreas(childArea, intCount)
+            Next childArea
         End If
 
         Exit Sub
@@ -146,7 +146,7 @@ error_handler:
         On Error GoTo error_handler
 
         Dim Ara As Microsoft.SharePoint.Portal.SiteData.Area
-        Dim Temp As Microsoft.SharePoint.Portal.SiteData.Area
+        Dim childArea As Microsoft.SharePoint.Portal.SiteData.Area
         Dim ctx As Microsoft.SharePoint.Portal.PortalContext
 
 6:      ctx = GetCntxt(vserver.Url.ToString)
@@ -159,15 +159,15 @@ error_handler:
         rootWeb.Dispose()
         rootSite.Dispose()
 
-8:      For Each Temp In Ara.Areas
+8:      For Each childArea In Ara.Areas
             ' The root area itself is never passed to AreaUsers; only its non-keyword descendants
             ' are recorded.
-            If Not Temp Is Nothing Then
-9:              If Not Temp.IsKeywordItem Then
-14:                 EnumAreaUsers(Temp, ctx, vserver, strTbl)
+            If Not childArea Is Nothing Then
+9:              If Not childArea.IsKeywordItem Then
+14:                 EnumAreaUsers(childArea, ctx, vserver, strTbl)
                 End If
             End If
-        Next Temp
+        Next childArea
 
         Exit Sub
 
@@ -181,18 +181,18 @@ error_handler:
     Public Function FindPortalSite(ByVal aGuid As Guid) As Object
         Dim MyTopMgr As New TopologyManager
         Dim psite As PortalSite
-        Dim tst As Guid
+        Dim candidateId As Guid
 
         ' The first portal site whose virtual server ID or own ID equals aGuid wins. Nothing is
         ' returned when neither matches.
         For Each psite In MyTopMgr.PortalSites
-            tst = psite.VirtualServer.ID
-            If tst.Equals(aGuid) Then
+            candidateId = psite.VirtualServer.ID
+            If candidateId.Equals(aGuid) Then
                 MyTopMgr = Nothing
                 Return psite
             End If
-            tst = psite.ID
-            If tst.Equals(aGuid) Then
+            candidateId = psite.ID
+            If candidateId.Equals(aGuid) Then
                 MyTopMgr = Nothing
                 Return psite
             End If
@@ -214,26 +214,26 @@ error_handler:
         Dim vsrv As Microsoft.SharePoint.Administration.SPVirtualServer
 5:      vsrv = VS.OpenVirtualServer(wurl)
 
-        Dim temp, ps As Microsoft.SharePoint.Portal.Topology.PortalSite
+        Dim candidateSite, ps As Microsoft.SharePoint.Portal.Topology.PortalSite
 
-        Dim tst As Guid
+        Dim candidateId As Guid
 
 
 
 6:      Dim topology As New Microsoft.SharePoint.Portal.Topology.TopologyManager
-        For Each temp In topology.PortalSites
-            tst = temp.VirtualServer.ID
-            If tst.Equals(vsrv.VirtualServerId) Then
-                ps = temp
+        For Each candidateSite In topology.PortalSites
+            candidateId = candidateSite.VirtualServer.ID
+            If candidateId.Equals(vsrv.VirtualServerId) Then
+                ps = candidateSite
                 Exit For
             End If
-            tst = temp.ID
-            If tst.Equals(vsrv.VirtualServerId) Then
-                ps = temp
+            candidateId = candidateSite.ID
+            If candidateId.Equals(vsrv.VirtualServerId) Then
+                ps = candidateSite
                 Exit For
             End If
 
-        Next temp
+        Next candidateSite
         topology = Nothing
         VS = Nothing
         vsrv = Nothing
@@ -256,7 +256,7 @@ error_handler:
     End Function
 
     Public Function EnumerateAreas(ByVal Area As Microsoft.SharePoint.Portal.SiteData.Area, ByRef strQuery As String) As String
-        Dim Temp As Microsoft.SharePoint.Portal.SiteData.Area
+        Dim childArea As Microsoft.SharePoint.Portal.SiteData.Area
         Dim web As Microsoft.SharePoint.SPWeb
         Dim site As New Microsoft.SharePoint.SPSite(Area.Web.Url)
         web = site.OpenWeb
@@ -267,19 +267,19 @@ error_handler:
         strQuery = strQuery & " OR [Site] =" & GObjGlobal.Quotes(web.Url)
         web.Dispose()
         site.Dispose()
-        For Each Temp In Area.Areas
-            If (Temp.IsKeywordItem = False And Temp.System = False) Or _
-                Temp.Web.WebTemplate.ToUpper = "SPS" Then
-                EnumerateAreas(Temp, strQuery)
+        For Each childArea In Area.Areas
+            If (childArea.IsKeywordItem = False And childArea.System = False) Or _
+                childArea.Web.WebTemplate.ToUpper = "SPS" Then
+                EnumerateAreas(childArea, strQuery)
             End If
-        Next Temp
+        Next childArea
         Return strQuery
 
     End Function
 
 
     Public Function GetSubQueryForList(ByVal Area As Microsoft.SharePoint.Portal.SiteData.Area, ByRef strQuery As String) As String
-        Dim Temp As Microsoft.SharePoint.Portal.SiteData.Area
+        Dim childArea As Microsoft.SharePoint.Portal.SiteData.Area
         Dim web As Microsoft.SharePoint.SPWeb
         Dim site As New Microsoft.SharePoint.SPSite(Area.Web.Url)
         web = site.OpenWeb
@@ -288,12 +288,12 @@ error_handler:
         strQuery = strQuery & " OR [SiteName] =" & GObjGlobal.Quotes(web.Url)
         web.Dispose()
         site.Dispose()
-        For Each Temp In Area.Areas
-            If (Temp.IsKeywordItem = False And Temp.System = False) Or _
-                Temp.Web.WebTemplate.ToUpper = "SPS" Then
-                GetSubQueryForList(Temp, strQuery)
+        For Each childArea In Area.Areas
+            If (childArea.IsKeywordItem = False And childArea.System = False) Or _
+                childArea.Web.WebTemplate.ToUpper = "SPS" Then
+                GetSubQueryForList(childArea, strQuery)
             End If
-        Next Temp
+        Next childArea
         Return strQuery
 
     End Function
@@ -301,14 +301,14 @@ error_handler:
     Public Function AddAreas(ByRef AObjNode As System.Windows.Forms.TreeNode, ByRef grdTemp As Object, ByVal blnTitle As Boolean, ByVal ABAllowMultiSelect As Boolean)
         On Error GoTo error_handler
 
-        Dim nde As Microsoft.SharePoint.Portal.SiteData.Area
+        Dim childArea As Microsoft.SharePoint.Portal.SiteData.Area
         Dim id As Guid
         Dim web As Microsoft.SharePoint.SPWeb
         Dim myarea As Microsoft.SharePoint.Portal.SiteData.Area
         Dim strArea As String
-        Dim arawl As System.Windows.Forms.TreeNode
+        Dim areaNode As System.Windows.Forms.TreeNode
         Dim k As Integer
-        Dim scrId As Object
+        Dim matchingSite As Object
         Dim aVsrv As Guid
 1:      Dim vsrv As System.Windows.Forms.TreeNode = AObjNode
 
@@ -320,12 +320,12 @@ error_handler:
         ' vsrv2 stops at the node just below the tree root, whose Tag must expose VirtualServerId.
         ' If a portal site matches, its ID is used to open the site and context; otherwise the
         ' virtual server ID itself is used.
-        scrId = Nothing
-        scrId = FindPortalSite(vsrv2.Tag.VirtualServerId)
-        If scrId Is Nothing Then
+        matchingSite = Nothing
+        matchingSite = FindPortalSite(vsrv2.Tag.VirtualServerId)
+        If matchingSite Is Nothing Then
             aVsrv = vsrv2.Tag.VirtualServerId
         Else
-            aVsrv = scrId.ID
+            aVsrv = matchingSite.ID
         End If
 
         Dim site As New Microsoft.SharePoint.SPSite(aVsrv)
@@ -339,29 +339,29 @@ error_handler:
 8:      id = MyWeb.ID
 9:      myarea = Microsoft.SharePoint.Portal.SiteData.AreaManager.GetArea(ctx, id)
 10:
-11:     For Each nde In myarea.Areas
-12:         If Not nde Is Nothing Then
-13:             If Not nde.Web Is Nothing Then
-                    If nde.System = False Then
-                        strArea = web.Url & nde.WebUrl
+11:     For Each childArea In myarea.Areas
+12:         If Not childArea Is Nothing Then
+13:             If Not childArea.Web Is Nothing Then
+                    If childArea.System = False Then
+                        strArea = web.Url & childArea.WebUrl
                         strArea = Mid(strArea, InStrRev(strArea, "/") + 1)
-14:                     arawl = New FennodexTreeNode(IIf(blnTitle, nde.Title, strArea), 12, IIf(blnTitle, web.Url & nde.WebUrl, nde.WebUrl))
-                        arawl.ToolTipText = "URL: " & nde.Web.Url & vbCrLf & "Title: " & nde.Title & vbCrLf & "Name: " & Mid(nde.Web.Url, nde.Web.Url.LastIndexOf("/") + 2)
-15:                     arawl.Text = nde.Title
-16:                     arawl.Tag = "A" & web.Url & nde.WebUrl
+14:                     areaNode = New FennodexTreeNode(IIf(blnTitle, childArea.Title, strArea), 12, IIf(blnTitle, web.Url & childArea.WebUrl, childArea.WebUrl))
+                        areaNode.ToolTipText = "URL: " & childArea.Web.Url & vbCrLf & "Title: " & childArea.Title & vbCrLf & "Name: " & Mid(childArea.Web.Url, childArea.Web.Url.LastIndexOf("/") + 2)
+15:                     areaNode.Text = childArea.Title
+16:                     areaNode.Tag = "A" & web.Url & childArea.WebUrl
                         ' Image 25 marks an unselected area in multi-select mode; 26 marks one
                         ' whose URL is already in column 1 of the grid.
                         If ABAllowMultiSelect And Not GObjInputInfo.blnIsList Then
-                            arawl.ImageIndex = 25
-                            arawl.SelectedImageIndex = 25
+                            areaNode.ImageIndex = 25
+                            areaNode.SelectedImageIndex = 25
                         End If
 
                         If ABAllowMultiSelect Then
                             ' Row 0 is not compared.
                             For k = 1 To CInt(grdTemp.Rows) - 1
-                                If grdTemp.TextMatrix(k, 1) = Mid(arawl.Tag.ToString, 2) Then
-                                    arawl.ImageIndex = 26
-                                    arawl.SelectedImageIndex = 26
+                                If grdTemp.TextMatrix(k, 1) = Mid(areaNode.Tag.ToString, 2) Then
+                                    areaNode.ImageIndex = 26
+                                    areaNode.SelectedImageIndex = 26
                                     Exit For
                                 End If
                             Next
@@ -374,24 +374,24 @@ error_handler:
                                 vsrv = vsrv.Parent
                                 If vsrv.Tag.GetType.FullName = "Microsoft.SharePoint.Administration.SPVirtualServer" Then
                                     If vsrv.ImageIndex = 26 Then
-                                        arawl.ImageIndex = 26
-                                        arawl.SelectedImageIndex = 26
+                                        areaNode.ImageIndex = 26
+                                        areaNode.SelectedImageIndex = 26
                                     ElseIf vsrv.ImageIndex = 25 Then
-                                        arawl.ImageIndex = 25
-                                        arawl.SelectedImageIndex = 25
+                                        areaNode.ImageIndex = 25
+                                        areaNode.SelectedImageIndex = 25
                                     End If
                                     Exit While
                                 End If
                             End While
                         End If
-                        arawl.NodeFont = New System.Drawing.Font(System.Windows.Forms.Control.DefaultFont, System.Drawing.FontStyle.Regular)
+                        areaNode.NodeFont = New System.Drawing.Font(System.Windows.Forms.Control.DefaultFont, System.Drawing.FontStyle.Regular)
                         ' The empty child added next makes the tree show the node as expandable.
-                        AObjNode.Nodes.Add(arawl)
-20:                     arawl.Nodes.Add("")
+                        AObjNode.Nodes.Add(areaNode)
+20:                     areaNode.Nodes.Add("")
 21:                 End If
 22:             End If
             End If
-23:     Next nde
+23:     Next childArea
         If Not IsNothing(web) Then
             web.Close()
             web.Dispose()
@@ -420,12 +420,12 @@ error_handler:
     Public Function Areas(ByRef AObjNode As System.Windows.Forms.TreeNode, ByRef grdTemp As Object)
         On Error GoTo error_handler
 1:
-        Dim nde As Microsoft.SharePoint.Portal.SiteData.Area
+        Dim childArea As Microsoft.SharePoint.Portal.SiteData.Area
         Dim id As Guid
         Dim web As Microsoft.SharePoint.SPWeb
         Dim myarea As Microsoft.SharePoint.Portal.SiteData.Area
-        Dim arwl As System.Windows.Forms.TreeNode
-        Dim scrId As Object
+        Dim areaNode As System.Windows.Forms.TreeNode
+        Dim matchingSite As Object
         Dim aVsrv As Guid
 
 2:      Dim vsrv2 As System.Windows.Forms.TreeNode = AObjNode
@@ -433,12 +433,12 @@ error_handler:
 4:          vsrv2 = vsrv2.Parent
 5:      End While
 
-        scrId = Nothing
-        scrId = FindPortalSite(vsrv2.Tag.VirtualServerId)
-        If scrId Is Nothing Then
+        matchingSite = Nothing
+        matchingSite = FindPortalSite(vsrv2.Tag.VirtualServerId)
+        If matchingSite Is Nothing Then
             aVsrv = vsrv2.Tag.VirtualServerId
         Else
-            aVsrv = scrId.ID
+            aVsrv = matchingSite.ID
         End If
 
         'get web
@@ -451,17 +451,17 @@ error_handler:
 8:      id = MyWeb.ID
 9:      myarea = Microsoft.SharePoint.Portal.SiteData.AreaManager.GetArea(ctx, id)
 10:
-11:     For Each nde In myarea.Areas
-12:         If Not nde Is Nothing Then
-13:             If Not nde.Web Is Nothing Then
-                    If nde.System = False Then
-14:                     arwl = New System.Windows.Forms.TreeNode
-15:                     arwl.Text = nde.Title
-16:                     arwl.Tag = "A" & web.Url & nde.WebUrl
+11:     For Each childArea In myarea.Areas
+12:         If Not childArea Is Nothing Then
+13:             If Not childArea.Web Is Nothing Then
+                    If childArea.System = False Then
+14:                     areaNode = New System.Windows.Forms.TreeNode
+15:                     areaNode.Text = childArea.Title
+16:                     areaNode.Tag = "A" & web.Url & childArea.WebUrl
 21:                 End If
 22:             End If
             End If
-23:     Next nde
+23:     Next childArea
         If Not IsNothing(web) Then
             web.Close()
             web.Dispose()
