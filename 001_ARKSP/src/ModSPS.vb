@@ -245,9 +245,7 @@ error_handler:
             Return Nothing
         End If
 
-        Dim tcn As Microsoft.SharePoint.Portal.PortalContext = Microsoft.SharePoint.Portal.PortalApplication.GetContext(ps.ID)
-
-        Return tcn
+        Return Microsoft.SharePoint.Portal.PortalApplication.GetContext(ps.ID)
 
 error_handler:
         GObjGlobal.Log_Error("MODSPS", System.Reflection.MethodBase.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, AStr_Url)
