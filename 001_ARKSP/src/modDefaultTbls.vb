@@ -17,11 +17,11 @@ Module modDefaultTbls
             Exit Sub
         End If
 
-        Dim objCN, obj As Object
-        obj = CreateObject("ADOX.catalog")
+        Dim objCN, catalog As Object
+        catalog = CreateObject("ADOX.catalog")
         ' ADOX writes the empty Jet file here. OpenConnection below needs that file to exist
         ' first.
-        obj.Create("Provider = Microsoft.Jet.OLEDB.4.0;Data Source = " & GStrFilterDBName)
+        catalog.Create("Provider = Microsoft.Jet.OLEDB.4.0;Data Source = " & GStrFilterDBName)
 
         objCN = GObjGlobal.OpenConnection(GStrFilterDBName)
 
@@ -154,7 +154,7 @@ ErrLine:
 
             Dim NodeRoot As TreeNode
 
-            Dim RepNameCount As Integer
+            Dim tabIndex As Integer
 
             ' Each entry must split into at least three parts (name, image index, tooltip). A
             ' shorter entry raises an error that is logged, and the node is left partly set.
@@ -172,10 +172,10 @@ ErrLine:
                 'Get all the tabs information from config (mdb) file
                 Dim arrTabs() As String = Split(ARKSPSupport.clsInfo.GetTabs(ABIsCustom, GObjGlobal, arrToken(0), GStrFilterDBName), ";")
                 'For all tabs associated with current report, creating tree node
-                For RepNameCount = 0 To arrTabs.Length - 1
-                    Dim GTxtTab As TreeNode
-                    GTxtTab = NodeRoot.Nodes.Add(arrTabs(RepNameCount))
-                    GTxtTab.NodeFont = NodeRoot.NodeFont
+                For tabIndex = 0 To arrTabs.Length - 1
+                    Dim tabNode As TreeNode
+                    tabNode = NodeRoot.Nodes.Add(arrTabs(tabIndex))
+                    tabNode.NodeFont = NodeRoot.NodeFont
                 Next
             Next
         End If
@@ -187,18 +187,18 @@ LErr:
     Private Sub SetNodeSelected(ByVal ATree As TreeView)
         On Error GoTo LErr
         Dim blnisMatchFound As Boolean = False
-        Dim RootCnt As TreeNode
-        Dim ChildCnt1 As TreeNode
-        Dim ChildCnt2 As TreeNode
+        Dim rootNode As TreeNode
+        Dim reportNode As TreeNode
+        Dim tabNode As TreeNode
         'Traverse the tree to find the GStrtreeviewnode and its parent node
-        For Each RootCnt In ATree.Nodes
-            For Each ChildCnt1 In RootCnt.Nodes
-                For Each ChildCnt2 In ChildCnt1.Nodes
+        For Each rootNode In ATree.Nodes
+            For Each reportNode In rootNode.Nodes
+                For Each tabNode In reportNode.Nodes
                     ' Only third-level nodes are matched: tab under report under root. Exit For
                     ' leaves only the innermost loop, so scanning continues. With duplicate tab
                     ' names under one root, the last match is selected.
-                    If ChildCnt2.Text = GStrTreeViewNode And RootCnt.Text = GStrReportType Then
-                        ATree.SelectedNode = ChildCnt2
+                    If tabNode.Text = GStrTreeViewNode And rootNode.Text = GStrReportType Then
+                        ATree.SelectedNode = tabNode
                         blnisMatchFound = True
                         Exit For
                     End If
@@ -342,12 +342,12 @@ LineError:
                 End If
             End If
         Else
-            Dim cnt As Object
+            Dim filterConnection As Object
             Dim objrs As Object
-            cnt = GObjGlobal.OpenConnection(GStrFilterDBName)
+            filterConnection = GObjGlobal.OpenConnection(GStrFilterDBName)
 
-            If Not (cnt Is Nothing) Then
-                objrs = GObjGlobal.OpenQuery("SELECT FieldColumns, FieldRows from tblFilter where ReportName=" & GObjGlobal.Quotes(AFrm.MStrRepName & "." & AFrm.PortalTab.SelectedTab.Text) & " And [Path]=" & GObjGlobal.Quotes(AFrm.Path) & " And [GroupBy]=" & GObjGlobal.Quotes(Objfrm.MStrGrpText), cnt)
+            If Not (filterConnection Is Nothing) Then
+                objrs = GObjGlobal.OpenQuery("SELECT FieldColumns, FieldRows from tblFilter where ReportName=" & GObjGlobal.Quotes(AFrm.MStrRepName & "." & AFrm.PortalTab.SelectedTab.Text) & " And [Path]=" & GObjGlobal.Quotes(AFrm.Path) & " And [GroupBy]=" & GObjGlobal.Quotes(Objfrm.MStrGrpText), filterConnection)
 
                 ' blnFiltered is True exactly when a saved filter row exists for this report, tab,
                 ' path and group.
@@ -505,8 +505,8 @@ LineError:
                     objrs.Close()
                     objrs = Nothing
                 End If
-                cnt.close()
-                cnt = Nothing
+                filterConnection.close()
+                filterConnection = Nothing
             End If
         End If
 
