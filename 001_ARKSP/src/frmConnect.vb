@@ -670,7 +670,7 @@ Err_Renamed:
     Private Sub UpdateToList(ByRef AObjNode As System.Windows.Forms.TreeNode)
         On Error GoTo Err_1
 1:
-        Dim a_site As Microsoft.SharePoint.SPWeb
+        Dim web As Microsoft.SharePoint.SPWeb
         Dim site As Microsoft.SharePoint.SPSite
         Dim strFolder, strList As String
 3:
@@ -682,45 +682,45 @@ Err_Renamed:
         If GObjInputInfo.blnIsList Then
 6:          If Not AObjNode.Tag = "DocLib" Then Exit Sub
 8:          site = New Microsoft.SharePoint.SPSite(Mid(AObjNode.Parent.Tag, 2))
-            a_site = site.OpenWeb
-9:          GetPath(AObjNode, GStrGlobalList, MStrFolderUrl, a_site)
-            a_site.Close()
-10:         a_site.Dispose()
+            web = site.OpenWeb
+9:          GetPath(AObjNode, GStrGlobalList, MStrFolderUrl, web)
+            web.Close()
+10:         web.Dispose()
             site.Dispose()
-11:         a_site = Nothing
+11:         web = Nothing
             System.GC.Collect()
 12:         GObjInputInfo.Input = Mid(AObjNode.Parent.Tag.ToString, 2) & "/"
             strList = GStrGlobalList
             site = New Microsoft.SharePoint.SPSite(GObjInputInfo.Input)
-            a_site = site.OpenWeb
+            web = site.OpenWeb
 
-17:         strFolder = GObjInputInfo.Input & GetListInternalName(strList, a_site)
-            a_site.Close()
-            a_site.Dispose()
+17:         strFolder = GObjInputInfo.Input & GetListInternalName(strList, web)
+            web.Close()
+            web.Dispose()
             site.Dispose()
-            a_site = Nothing
+            web = Nothing
             System.GC.Collect()
         ElseIf GObjInputInfo.blnIsSite Then
 19:         strFolder = Mid(AObjNode.Tag.ToString, 2)
 20:         site = New Microsoft.SharePoint.SPSite(strFolder)
-            a_site = site.OpenWeb
-21:         title = a_site.Title.ToString
-            a_site.Close()
-            a_site.Dispose()
+            web = site.OpenWeb
+21:         title = web.Title.ToString
+            web.Close()
+            web.Dispose()
             site.Dispose()
-            a_site = Nothing
+            web = Nothing
             System.GC.Collect()
         Else
             VirtualServer = AObjNode.Tag
             site = New Microsoft.SharePoint.SPSite(VirtualServer.Url.ToString)
-            a_site = site.OpenWeb
-            strFolder = a_site.Url
-            title = a_site.Title.ToString
+            web = site.OpenWeb
+            strFolder = web.Url
+            title = web.Title.ToString
 
-            a_site.Close()
-            a_site.Dispose()
+            web.Close()
+            web.Dispose()
             site.Dispose()
-            a_site = Nothing
+            web = Nothing
             System.GC.Collect()
 29:
         End If
