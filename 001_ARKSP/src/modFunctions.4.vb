@@ -201,11 +201,9 @@ CatchErr:
     Public Sub FillGrid(ByVal AGrd As AxVSFlex7U.AxVSFlexGrid, ByVal AStrQuery As String)
         On Error GoTo CatchErr
 
-        Dim Arst As Object
+        Dim rsColumns As Object
         Dim I As Integer, J As Integer
         Dim MyConnection As Object
-
-        Dim CmdXcel As Object
 
         ' An empty query leaves the grid and the window lock untouched.
         If AStrQuery = "" Then
@@ -216,17 +214,15 @@ CatchErr:
 
 2:      MyConnection = GObjGlobal.OpenConnection(GStrDBName)
 
-3:      Arst = GObjGlobal.OpenQuery(AStrQuery, MyConnection)
+3:      rsColumns = GObjGlobal.OpenQuery(AStrQuery, MyConnection)
         With AGrd
-4:          .Cols = Arst.Fields.Count
+4:          .Cols = rsColumns.Fields.Count
 5:          .Rows = 1
         End With
 
-        ' Arst only supplies the column count; the rows come from a second Execute of the same
+        ' rsColumns only supplies the column count; the rows come from a second Execute of the same
         ' query on this connection.
-        CmdXcel = MyConnection
-
-9:      AGrd.DataSource = CmdXcel.Execute(AStrQuery)
+9:      AGrd.DataSource = MyConnection.Execute(AStrQuery)
 
 
         ' Only the header row remains when the query returned nothing. A single "No record found"
@@ -260,9 +256,9 @@ CatchErr:
 11:         ShowPanel(Objfrm.BlnCanFilter, Objfrm.blnFiltered)
         End If
 
-12:     Arst.Close()
+12:     rsColumns.Close()
 13:     MyConnection.Close()
-14:     Arst = Nothing
+14:     rsColumns = Nothing
 15:     MyConnection = Nothing
 
 16:     Application.DoEvents()
