@@ -18,7 +18,7 @@ Partial Module modFunctions
 
         Dim lObjAdo As Object
 
-        Dim lObjRsRs As Object
+        Dim lObjRs As Object
 
 25:     Select Case ReportCategory                'columns this function returns :  Report category in ReportHdr
 
@@ -32,15 +32,15 @@ Partial Module modFunctions
         End Select
         lObjAdo = GObjGlobal.OpenConnection(GStrFilterDBName)
 
-        lObjRsRs = GObjGlobal.OpenQuery("Select * from tblReportHdr where ReportName=" & GObjGlobal.Quotes(ReportCategory), lObjAdo)
+        lObjRs = GObjGlobal.OpenQuery("Select * from tblReportHdr where ReportName=" & GObjGlobal.Quotes(ReportCategory), lObjAdo)
 
-29:     If Not lObjRsRs.Eof Then
+29:     If Not lObjRs.Eof Then
             'columns this function returns :  Report category in ReportHdr
-            ReportKey = lObjRsRs("SrcReportKey").value.ToString
+            ReportKey = lObjRs("SrcReportKey").value.ToString
         End If
 
-30:     lObjRsRs.close()
-31:     lObjRsRs = Nothing
+30:     lObjRs.close()
+31:     lObjRs = Nothing
 
         lObjAdo.close()
         lObjAdo = Nothing
@@ -51,8 +51,8 @@ Partial Module modFunctions
 
 ErrHandler:
         GObjGlobal.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description, "")
-        If Not lObjRsRs Is Nothing Then lObjRsRs.close()
-        lObjRsRs = Nothing
+        If Not lObjRs Is Nothing Then lObjRs.close()
+        lObjRs = Nothing
         If Not lObjAdo Is Nothing Then lObjAdo.close()
         lObjAdo = Nothing
 
