@@ -275,6 +275,10 @@ Partial Public Class frmCriteria
               & vbCrLf & vbCrLf & "In Last " & txt_N_Days.Text & " Days"
               ' Leaves only the inner URL loop; the outer loop goes on to the next grid row.
               Exit For
+            ElseIf MObjSrcFrm.grdCriteria.TextMatrix(lintCount, 0).ToString.StartsWith("List Hits Summary") Then
+              MObjSrcFrm.grdCriteria.TextMatrix(lintCount, 3) = txt_N_Days.Text
+              MObjSrcFrm.grdCriteria.TextMatrix(lintCount, 6) = "In Last " & txt_N_Days.Text & " Days"
+              Exit For
             ElseIf MObjSrcFrm.grdCriteria.TextMatrix(lintCount, 0).ToString.StartsWith("Stale Lists") Then
               MObjSrcFrm.grdCriteria.TextMatrix(lintCount, 3) = cmbGrpBy.Text & vbCrLf & cmbStaleOperator.Text & vbCrLf & txtDays.Text
               MObjSrcFrm.grdCriteria.TextMatrix(lintCount, 6) = "Group By: " & cmbGrpBy.Text & vbCrLf & vbCrLf _
