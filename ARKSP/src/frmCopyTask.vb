@@ -241,6 +241,9 @@ LocalErr:
         Exit Sub
 LocalErr:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description)
+        CloseQuietly(lObjRSI)
+        CloseQuietly(lObjRS)
+        CloseQuietly(lObjDB)
     End Sub
 
     ''' <summary>
@@ -287,6 +290,9 @@ LocalErr:
         Exit Sub
 LocalErr:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description)
+        CloseQuietly(lObjRSI)
+        CloseQuietly(lObjRS)
+        CloseQuietly(lObjDB)
     End Sub
     ''' <summary>
     ''' Same copy pattern for tblList. Here the column is "ListTemplate" without a space, unlike
