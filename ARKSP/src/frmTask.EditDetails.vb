@@ -101,6 +101,7 @@ Partial Public Class frmTask
         ObjfrmDeliveryCriteria = New frmDeliveryOptions
         ObjfrmDeliveryCriteria.MObjFrmTask = Me
         ObjfrmDeliveryCriteria.ShowDialog()
+        ObjfrmDeliveryCriteria.Dispose()
 
         Exit Sub
 ErrHandle:
@@ -322,7 +323,7 @@ ErrHandle:
         ObjfrmEditCriteria.MObjSrcFrm = Me
         ObjfrmEditCriteria.PrepareForLoad()
         ObjfrmEditCriteria.ShowDialog()
-        ObjfrmEditCriteria = Nothing
+        ObjfrmEditCriteria.Dispose()
 
         ' Rows may have changed in the dialog, so all columns are resized afterwards.
         grdCriteria.AutoSize(0, grdCriteria.Cols - 1)
