@@ -234,7 +234,7 @@ ErrHandler:
 
         If Err.Number Then
             varScheduleClass = ""
-            GObjGlobal.Log_Error("Mod Functions", System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Number, Err.Description, "ModGlob", "GetScheduleDescription")
+            GObjGlobal.Log_Error("Mod Functions", System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description, "")
         End If
 
         Dim varSchedules As Object = objJob.getschedules(varScheduleMgmt)
