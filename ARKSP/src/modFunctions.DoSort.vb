@@ -63,10 +63,10 @@ Partial Module modFunctions
                         End If
 22:
                     Case 2, 4, 6
-                        If Grd.ColData(k) = 2 Then
+                        If Grd.ColData(k) = 1 Or Grd.ColData(k) = 2 Then
                             Grd.ColSort(k) = VSFlex7U.SortSettings.flexSortStringNoCaseDescending
                         Else
-                            If Grd.ColData(k) = 4 Then
+                            If Grd.ColData(k) = 3 Or Grd.ColData(k) = 4 Then
                                 Grd.ColSort(k) = VSFlex7U.SortSettings.flexSortNumericDescending
                             Else
                                 Grd.ColSort(k) = VSFlex7U.SortSettings.flexSortGenericDescending
