@@ -342,9 +342,9 @@ ErrHandler:
     Private Sub grdCriteria_RowColChange(ByVal sender As Object, ByVal e As System.EventArgs) Handles grdCriteria.RowColChange
         Dim strReportName, strElement As String
 
-        ' Column 0 holds "Name (Element)" and must contain " (". Without it LastIndexOf returns -1
-        ' and Mid gets a negative length, which raises an error. Example: for "Usage (Web)",
+        ' Column 0 holds "Name (Element)"; a row without " (" is left alone. Example: for "Usage (Web)",
         ' LastIndexOf gives 5, so the name is "Usage", and Mid from 8 gives "Web)".
+        If grdCriteria.Row < 1 OrElse grdCriteria.TextMatrix(grdCriteria.Row, 0).LastIndexOf(" (") < 0 Then Exit Sub
         strReportName = Mid(grdCriteria.TextMatrix(grdCriteria.Row, 0), 1, grdCriteria.TextMatrix(grdCriteria.Row, 0).LastIndexOf(" ("))
         strElement = Mid(grdCriteria.TextMatrix(grdCriteria.Row, 0), grdCriteria.TextMatrix(grdCriteria.Row, 0).LastIndexOf(" (") + 3)
         ' Drops the closing parenthesis, so "Web)" becomes "Web".
