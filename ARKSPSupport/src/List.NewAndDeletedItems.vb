@@ -213,7 +213,7 @@ ErrHandler:
             Exit Sub
 5:      End If
 
-6:      strFoldername = GetIISLogPath(MLng_VirtualServerInstanceId) & "\W3SVC" & MLng_VirtualServerInstanceId
+6:      strFoldername = System.Environment.ExpandEnvironmentVariables(GetIISLogPath(MLng_VirtualServerInstanceId)) & "\W3SVC" & MLng_VirtualServerInstanceId
 7:      arrFiles = Directory.GetFiles(strFoldername)
         ' With no files the loop never runs, so a zero count is never used as a divisor.
         iFilecount = arrFiles.Length
