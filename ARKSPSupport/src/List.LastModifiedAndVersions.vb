@@ -15,8 +15,8 @@ Partial Public Class List
 
     Private Sub CollectListLastModifiedItems_OtherLists(ByVal web As SPWeb, ByVal list As SPList, ByVal processCount As Integer, ByRef processIndex As Integer)
 
-        ' Any failing statement is logged and execution resumes at the next statement, so one bad
-        ' item does not stop the rest of the list.
+        ' A failing statement is logged and execution resumes at the next one, so one bad item
+        ' does not stop the rest of the list. A page of items that cannot be fetched ends the list.
         On Error GoTo ErrHandler
 
         Dim _listItem As SPListItem

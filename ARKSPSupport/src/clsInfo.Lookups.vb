@@ -331,8 +331,8 @@ ErrProc:
                                 ' Identity properties are left out of the field list.
                                 Case "UserProfile_GUID", "SID", "ADGuid"
                                 Case Else
-                                    ' Names already present after a "|" are skipped, comparing in
-                                    ' lower case, so a property shared by several portals is
+                                    ' Names already in the list are skipped, comparing whole names
+                                    ' in lower case, so a property shared by several portals is
                                     ' listed once.
                                     If InStr("|" & LCase$(strUserProps) & "|", "|" & LCase$(spProp.Name) & "|") = 0 Then
                                         strUserProps = strUserProps & IIf(strUserProps = "", spProp.Name, "|" & spProp.Name)
