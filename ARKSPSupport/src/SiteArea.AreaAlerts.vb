@@ -133,7 +133,7 @@ Err_Renamed:
                                     MObj_Rs.Fields("Delivery Text").Value = MStr_Desc
                                 End If
                                 MObj_Rs.Fields("Conditional Text").Value = O_alert.ConditionText
-                                MObj_Rs.Fields("User").Value = o_user.Item("Accountname").ToString ' BUG 503
+                                MObj_Rs.Fields("User").Value = o_user.Item("Accountname").ToString
                                 MObj_Rs.Fields("E-mail").Value = Nvl(o_user.Item("WorkEmail"))
                                 MObj_Rs.Update()
                                 blncheck = True

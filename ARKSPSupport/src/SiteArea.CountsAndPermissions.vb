@@ -279,7 +279,6 @@ L0:
         If clsInfo.IsKeyWordItem(A_ara) Then
             Exit Sub
         End If
-        ' 16606
         If clsInfo.ISSpsWebTemplate(A_ara) Or Not clsInfo.IsSystemArea(A_ara) Then
 1:          objspsSite = New Microsoft.SharePoint.SPSite(A_ara.Web.Url)
             objspsWeb = objspsSite.OpenWeb()

@@ -73,7 +73,6 @@ ErrHandler:
         Resume Next
     End Sub
 
-    'SWS-347
     Private Sub EnumWebAlerts(ByVal A_Web As SPWeb, ByVal processCount As Integer, ByRef processIndex As Integer)
         On Error GoTo ErrHandler
         Dim objAlert As SPAlert
@@ -161,7 +160,6 @@ ErrHandler:
 
     End Sub
 
-    'SWS-347
     Private Sub EnumWebAlerts_SPS(ByVal A_Web As SPWeb, ByVal processCount As Integer, ByRef processIndex As Integer)
         On Error GoTo ErrHandler
         Dim objAlert As SPAlert
@@ -174,7 +172,7 @@ ErrHandler:
         ' An "SPSBWEB" web adds no rows of its own, but its subwebs are still walked.
         If A_Web.WebTemplate <> "SPSBWEB" Then
             If Not clsInfo.IsWebSiteInConfigDB(MObj_Global, A_Web.Url, GStr_ConfigDBError) Or Not clsInfo.IsValidWeb(MObj_Global, A_Web, GStr_InvalidWebs) Then GoTo ChangePermissions
-            'SWS-373, 382 & 384 - Ignore personal My Sites
+            'Ignore personal My Sites
             If Not clsInfo.IsValidSite(MObj_Global, A_Web, GStr_ConfigDBError) Then GoTo ChangePermissions
 
             If MBlnScheduleReportType = True Then
@@ -264,7 +262,7 @@ ErrHandler:
         If Not clsInfo.IsWebSiteInConfigDB(MObj_Global, A_Web.Url, GStr_ConfigDBError) Or Not clsInfo.IsValidWeb(MObj_Global, A_Web, GStr_InvalidWebs) Then GoTo Nxt
         ' A web that fails IsValidSite reports nothing but still falls through to Nxt, so its
         ' subwebs are walked.
-        If clsInfo.IsValidSite(MObj_Global, A_Web, GStr_ConfigDBError) Then 'SWS-373, 382 & 384 - Ignore personal My Sites
+        If clsInfo.IsValidSite(MObj_Global, A_Web, GStr_ConfigDBError) Then 'Ignore personal My Sites
             If MBlnScheduleReportType = True Then
                 If MObj_Global.HasData("Select * From " & MStr_TableName & " where [Site]=" & MObj_Global.Quotes(A_Web.Url), MStr_DBPath) = True Then
                     GoTo Nxt
