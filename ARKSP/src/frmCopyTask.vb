@@ -343,12 +343,6 @@ LocalErr:
         CloseQuietly(lObjRS)
         CloseQuietly(lObjDB)
     End Sub
-    Private Sub CloseQuietly(ByVal AObj As Object)
-        Try
-            If AObj IsNot Nothing Then AObj.Close()
-        Catch
-        End Try
-    End Sub
     ''' <summary>
     ''' Fills ATaskInfo from the scheduler job named AStrTaskName. ScheduleInfo must be a reference
     ''' type for the Is Nothing test to compile, so fields set here reach the caller even though it

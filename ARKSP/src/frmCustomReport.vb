@@ -387,16 +387,6 @@ L0:
         Next
     End Sub
 
-    ''' <summary>
-    ''' Closes a connection or recordset if present, ignoring errors from the close.
-    ''' </summary>
-    Private Sub CloseObject(ByVal AObj As Object)
-        Try
-            If Not AObj Is Nothing Then AObj.Close()
-        Catch
-        End Try
-    End Sub
-
 
     ''' <summary>
     ''' Works one level deep only, and each assignment raises AfterCheck for that child.
@@ -446,7 +436,7 @@ L0:
 L0:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, CStr(Erl()), CStr(Err.Number()), Err.Description, "")
         blnSaveFailed = True
-        CloseObject(objCn)
+        CloseQuietly(objCn)
     End Sub
 
     Private Sub StoreReportDetails(ByRef AObjCn As Object)
@@ -756,7 +746,7 @@ L1:
 
 L0:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodBase.GetCurrentMethod.Name, CStr(Erl()), CStr(Err.Number()), Err.Description, "")
-        CloseObject(objCn)
+        CloseQuietly(objCn)
     End Sub
 
     Private Sub LoadFields(ByVal AStrNode As String)

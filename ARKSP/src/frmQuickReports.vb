@@ -169,14 +169,6 @@ L0:
         GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, Err.Erl, Err.Number, Err.Description, "")
     End Sub
 
-    Private Sub CloseQuietly(ByVal AObj As Object)
-        'close a recordset or connection, ignoring any error
-        Try
-            If Not AObj Is Nothing Then AObj.Close()
-        Catch
-        End Try
-    End Sub
-
     Private Sub LoadSavedUrls(ByVal AStrReport As String, ByVal strReportKey As String)
         ': Retrieves urls for the specified report
         'param[in]: AStrReport - report name

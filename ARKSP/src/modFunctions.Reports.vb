@@ -474,4 +474,14 @@ ErrHandler:
         End Select
     End Function
 
+    ''' <summary>
+    ''' Closes a connection or recordset if present, ignoring errors from the close.
+    ''' </summary>
+    Public Sub CloseQuietly(ByVal AObj As Object)
+        Try
+            If Not AObj Is Nothing Then AObj.Close()
+        Catch
+        End Try
+    End Sub
+
 End Module
