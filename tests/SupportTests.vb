@@ -62,6 +62,14 @@ Public Class SupportTests
         Assert.DoesNotContain("How satisfied are you with the intranet?", Column(rows, "Column Name"))
     End Sub
 
+    ' QuadaRa finds a connected list by its address, given with or without a closing slash.
+    <Fact>
+    Public Sub ListAddressGivesTheListsFolderName()
+        For Each u As String In {"http://localhost/Lists/Announcements", "http://localhost/Lists/Announcements/"}
+            Assert.Equal("Announcements", clsInfo.GetInternalListNameFromUrl(MGlobal, u))
+        Next
+    End Sub
+
 #End Region
 
 #Region "Dispatch by tab and scope"

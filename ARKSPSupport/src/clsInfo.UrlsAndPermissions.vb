@@ -37,18 +37,22 @@ Partial Public Class clsInfo
         For Each objList In splist
             ' The list's address is rebuilt from its web and root folder and compared without
             ' regard to case.
-            If LCase(objList.ParentWeb.Url & "/" & objList.RootFolder.Url) = LCase(AStrUrl) Then
+            If LCase(objList.ParentWeb.Url & "/" & objList.RootFolder.Url) = LCase(AStrUrl.TrimEnd("/"c)) Then
                 flag = True
                 Exit For
             End If
         Next
+        ' This is the root folder name, which can differ from the list's display title. It is read
+        ' before the web and its site are released.
+        If flag Then mystrListName = objList.RootFolder.Name
+        spWeb.Dispose()
+        spWeb.Site.Dispose()
 
         ' No list matched, so the caller gets Nothing rather than an empty string.
         If Not flag Then
             Return Nothing
         End If
-        ' This returns the root folder name, which can differ from the list's display title.
-        Return objList.RootFolder.Name
+        Return mystrListName
     End Function
 
 #Region "ModFunctions_Ftn"
@@ -141,6 +145,8 @@ LocalError:
         Dim objWeb As SPWeb
         objWeb = objsite.OpenWeb
         GetSiteNameFromURL = objWeb.Title
+        objWeb.Dispose()
+        objsite.Dispose()
         Exit Function
 LocalError:
         AObj_Global.Log_Error(Name, System.Reflection.MethodBase.GetCurrentMethod().Name, Err.Erl, Err.Number, Err.Description, AStr_VSURL)
@@ -190,6 +196,8 @@ LocalError:
         objPortalContext = GetCntxt(AObj_Global, AStr_URL)
         ' The area is looked up by the web's ID within the portal context from GetCntxt.
         objArea = Microsoft.SharePoint.Portal.SiteData.AreaManager.GetArea(objPortalContext, objWeb.ID)
+        objWeb.Dispose()
+        objWeb.Site.Dispose()
         Return objArea
     End Function
 
