@@ -81,14 +81,15 @@ Public Class ActionTests
             ' The export is made in TempExport under the program's folder.
             Environment.CurrentDirectory = MFarmDir
             Try
-                For LTry As Integer = 1 To 2
-                    ' As the toolbar's Publish opens the dialog; Don't overwrite, Publish.
+                For LTry As Integer = 1 To 3
+                    ' As the toolbar's Publish opens the dialog; Don't overwrite, Publish. The third
+                    ' goes to the folder "Lists", which holds no files and refuses the upload.
                     Dim p As New ARKSP.frmPublish
                     p.LoadExportDetails(frm.MStrRepName, frm.PortalTab.SelectedTab.Text)
                     p.MStrURL = frm.Path
                     p.MObjGrid = frm.vsFlexgrd
                     p.Show()
-                    CType(Ctl(p, "txtExportTo"), TextBox).Text = "http://localhost/Shared Documents"
+                    CType(Ctl(p, "txtExportTo"), TextBox).Text = If(LTry = 3, "http://localhost/Lists", "http://localhost/Shared Documents")
                     CType(Ctl(p, "optDontOverwrite"), RadioButton).Checked = True
                     R.MMessages.Clear()
                     CType(Ctl(p, "cmdPublish"), Button).PerformClick()
@@ -97,7 +98,8 @@ Public Class ActionTests
                         Assert.Contains("Published successfully", String.Join(" ", R.MMessages))
                         Assert.True(p.IsDisposed)
                     Else
-                        Assert.Contains("already exists", String.Join(" ", R.MMessages))
+                        Assert.Contains(If(LTry = 2, "already exists", "Unable to publish"), String.Join(" ", R.MMessages))
+                        Assert.DoesNotContain("Published successfully", String.Join(" ", R.MMessages))
                         Assert.True(p.Visible)
                         p.Close()
                     End If

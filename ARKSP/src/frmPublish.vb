@@ -344,9 +344,9 @@ ErrExport:
         Exit Sub
 ErrUploadFile:
         GObjGlobal.Log_Error(Me.Name, Reflection.MethodInfo.GetCurrentMethod().Name, Err.Erl.ToString, Err.Number, Err.Description, "Publish - " & siteURL)
-        ' Continues after the failing statement. blnCloseForm keeps its earlier value unless a
-        ' later branch sets it.
-        Resume Next
+        ' A failed step ends the upload: the failure is shown and the dialog stays open.
+        ShowMessage("Unable to publish the report.", MessageBoxIcon.Warning)
+        blnCloseForm = False
     End Sub
 
     Private Sub cmbFileType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbFileType.SelectedIndexChanged
