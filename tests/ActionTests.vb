@@ -118,6 +118,39 @@ Public Class ActionTests
         End Sub)
     End Sub
 
+    <Fact>
+    Public Sub PortalUsersAsANonAdminStoresTheErrorsOfEveryPortal()
+        ' A second portal, a copy of the first on its own port with ids of its own, and the first
+        ' portal's personal site without its template.
+        Dim LFarm As String = Path.Combine(MFarmDir, "farm.xml")
+        Dim x As XDocument = XDocument.Load(LFarm)
+        Dim LCopy As New XElement(x.Descendants("VirtualServer").First(Function(v) v.@Description = "Portal"))
+        LCopy.SetAttributeValue("Description", "Portal Two")
+        LCopy.SetAttributeValue("Url", "http://localhost:8083/")
+        LCopy.SetAttributeValue("IISInstanceId", "3")
+        For Each a As XAttribute In LCopy.DescendantsAndSelf().Attributes().Where(Function(i) i.Name = "Id" Or i.Name = "ID").ToList()
+            a.Value = Guid.NewGuid().ToString()
+        Next
+        x.Descendants("VirtualServer").Last().AddAfterSelf(LCopy)
+        x.Descendants("Web").First(Function(w) w.@Title = "John Smith").SetAttributeValue("Template", "")
+        x.Save(LFarm)
+        Environment.SetEnvironmentVariable("ARKSP_USER", "CONTOSO\mgarcia")
+        R.OnUiThread(Sub()
+            R.StartApp(False)
+            R.Report("PORTAL", "Portal", "Portal Users")
+            Dim LRows As New List(Of String)
+            Dim cn As Object = R.MGlobal.OpenConnection(R.MDir & "ARKSP_Global.mdb")
+            Dim rs As Object = R.MGlobal.OpenQuery("Select * from tblErrorReport where ReportName = 'Portal Users'", cn)
+            While Not rs.EOF
+                LRows.Add(rs("Name").Value & " " & rs("URL").Value)
+                rs.MoveNext()
+            End While
+            rs.Close()
+            cn.Close()
+            Assert.Equal({"Portal http://localhost:8081", "Portal Two http://localhost:8083", "Portal http://localhost:8081/personal/jsmith"}, LRows.ToArray())
+        End Sub)
+    End Sub
+
     ' The pages clsGridPrint lays out for a grid of ARows rows of three columns, each page drawn
     ' on a bitmap's graphics as the print document raises its events.
     Private Shared Function PageCount(ByVal ARows As Integer) As Integer

@@ -257,8 +257,10 @@ Err_:
             If (ObjRec Is Nothing) Then Exit Sub
             If ObjRec.State <> 1 Then Exit Sub
 
+            ' Permission errors are de-duplicated per virtual server within this report and tab.
+            RecsExist = False
             While Not ObjRec.Eof
-                If ObjRec.Fields("ReportCategory").value = MStrRepName And ObjRec.Fields("ReportName").value = PortalTab.SelectedTab.Text Then
+                If ObjRec.Fields("ReportCategory").value = MStrRepName And ObjRec.Fields("ReportName").value = PortalTab.SelectedTab.Text And ObjRec.Fields("Name").value = CType(AErrTable(Cnt), String) Then
                     RecsExist = True
                     Exit While
                 End If
@@ -288,6 +290,7 @@ Err_:
             If (ObjRec Is Nothing) Then Exit Sub
             If ObjRec.State <> 1 Then Exit Sub
 
+            RecsExist = False
             While Not ObjRec.Eof
                 ' Invalid-site entries are de-duplicated per URL within this report and tab.
                 If ObjRec.Fields("ReportCategory").value = MStrRepName And ObjRec.Fields("ReportName").value = PortalTab.SelectedTab.Text And ObjRec.Fields("URL").value = CType(AErrTable(Cnt), String) Then
