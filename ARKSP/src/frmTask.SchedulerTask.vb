@@ -44,8 +44,7 @@ Partial Public Class frmTask
 
         End If
 
-        ' From here on errors no longer reach LineError; failures in the rest of the function are
-        ' skipped without logging unless Err is checked.
+        ' From here on errors no longer reach LineError; Err is checked after each save.
         On Error Resume Next
         VB.Err.Clear()
         LObjService.SaveTask()
@@ -161,8 +160,13 @@ Partial Public Class frmTask
         End Select
 
         ' The second save stores the trigger; the first only stored account, program and
-        ' parameters.
+        ' parameters. A failure since the schedule was opened is shown and reported to the caller.
         LObjService.SaveTask()
+        If VB.Err.Number <> 0 Then
+            MBlnErrorTask = True
+            MessageBox.Show("The schedule of the task could not be set." & vbCr & vbLf & "The specific error is:" & vbCr & vbLf & VB.Err.Description & vbCr & vbLf, "ARKSP", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            GObjGlobal.Log_Error(Me.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, VB.Err.Erl, VB.Err.Number, VB.Err.Description, "")
+        End If
         Exit Function
 
 LineError:
