@@ -353,7 +353,7 @@ HandleErr:
     End Class
 
     Public Class User32
-        Declare Unicode Function LockWindowUpdate Lib "user32.DLL" (ByVal hwndLock As Long) As Long
+        Declare Unicode Function LockWindowUpdate Lib "user32.DLL" (ByVal hwndLock As IntPtr) As Integer
 
     End Class
 
