@@ -157,6 +157,9 @@ Public Class ExportTests
         For Each n As TreeNode In rows.Nodes
             If n.Text <> "http://localhost/w03" And n.Text <> "http://localhost/w07" Then n.ImageIndex = 1
         Next
+        ' Space with no row selected changes nothing.
+        rows.SelectedNode = Nothing
+        GetType(ARKSP.frmCustomize).GetMethod("TvOnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dlg, {rows, New KeyEventArgs(Keys.Space)})
         GetType(ARKSP.frmCustomize).GetMethod("StoreDetails", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dlg, Nothing)
         ' Reopened, exactly the saved rows are ticked.
         GetType(ARKSP.frmCustomize).GetMethod("LoadInfo", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dlg, Nothing)

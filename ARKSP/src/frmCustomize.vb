@@ -109,6 +109,7 @@ Public Class frmCustomize
         If e.KeyCode <> Keys.Space Then Exit Sub
         Dim objItem
         objItem = sender.SelectedNode
+        If objItem Is Nothing Then Exit Sub
         If objItem.ImageIndex = 1 Then
             objItem.ImageIndex = 2
             objItem.SelectedImageIndex = objItem.ImageIndex
