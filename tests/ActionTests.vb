@@ -138,18 +138,24 @@ Public Class ActionTests
         R.OnUiThread(Sub()
             R.StartApp(False)
             R.Report("PORTAL", "Portal", "Portal Users")
-            Dim LRows As New List(Of String)
-            Dim cn As Object = R.MGlobal.OpenConnection(R.MDir & "ARKSP_Global.mdb")
-            Dim rs As Object = R.MGlobal.OpenQuery("Select * from tblErrorReport where ReportName = 'Portal Users'", cn)
-            While Not rs.EOF
-                LRows.Add(rs("Name").Value & " " & rs("URL").Value)
-                rs.MoveNext()
-            End While
-            rs.Close()
-            cn.Close()
-            Assert.Equal({"Portal http://localhost:8081", "Portal Two http://localhost:8083", "Portal http://localhost:8081/personal/jsmith"}, LRows.ToArray())
+            Assert.Equal({"Portal http://localhost:8081", "Portal Two http://localhost:8083", "Portal http://localhost:8081/personal/jsmith"},
+                         ErrorRows("Portal Users", Function(rs) rs("Name").Value & " " & rs("URL").Value).ToArray())
         End Sub)
     End Sub
+
+    ' The rows tblErrorReport holds for a report tab, each as AText gives it.
+    Private Function ErrorRows(ByVal ATab As String, ByVal AText As Func(Of Object, String)) As List(Of String)
+        Dim LRows As New List(Of String)
+        Dim cn As Object = R.MGlobal.OpenConnection(R.MDir & "ARKSP_Global.mdb")
+        Dim rs As Object = R.MGlobal.OpenQuery("Select * from tblErrorReport where ReportName = '" & ATab & "'", cn)
+        While Not rs.EOF
+            LRows.Add(AText(rs))
+            rs.MoveNext()
+        End While
+        rs.Close()
+        cn.Close()
+        Return LRows
+    End Function
 
     ' The pages clsGridPrint lays out for a grid of ARows rows of three columns, each page drawn
     ' on a bitmap's graphics as the print document raises its events.
@@ -213,15 +219,7 @@ Public Class ActionTests
             Assert.True(frm.blnError)
             Assert.Equal(55, R.MMain.Status.Panels(0).Width)
             ' The error report window lists the rows stored for the report and tab.
-            Dim LNames As New List(Of String)
-            Dim cn As Object = R.MGlobal.OpenConnection(R.MDir & "ARKSP_Global.mdb")
-            Dim rs As Object = R.MGlobal.OpenQuery("Select * from tblErrorReport where ReportName = 'Site Collection Summary'", cn)
-            While Not rs.EOF
-                LNames.Add(rs("Name").Value)
-                rs.MoveNext()
-            End While
-            rs.Close()
-            cn.Close()
+            Dim LNames As List(Of String) = ErrorRows("Site Collection Summary", Function(rs) rs("Name").Value)
             Assert.NotEmpty(LNames)
             Dim er As New ARKSP.frmErrorReport
             er.Show()
